@@ -1,0 +1,928 @@
+Option Strict Off
+Option Explicit
+
+Imports System.IO
+Imports System.Text
+Imports System.Threading
+
+Friend Module CatalogSearch
+    Public iSearchState As Integer
+    Public iReserved1 As Integer
+    Public iReserved2 As Integer
+    Public iReserved3 As Integer
+    Public sReserved1 As String
+    Public iReserved4 As Integer
+    Public iReserved5 As Integer
+    Public sReserved2 As String
+    Public sReserved3 As String
+    Public sReserved4 As String
+    Public sReserved5 As String
+    Public iReserved6 As Integer
+    Public iReserved7 As Integer
+
+    Dim cReserved As Char
+
+    Public sReserved6 As String
+    Public sReserved7 As String
+    Public htReserved As Hashtable
+    Public iReserved8 As Integer
+    Public swTimer As Stopwatch
+    Public sReserved8 As String
+
+    Dim iScan1 As Integer
+    Dim iScan2 As Integer
+    Dim iScan3 As Integer
+    Dim iScan4 As Integer
+    Dim sScan As String
+
+    Public oReserved As c
+    ''' <summary>
+    ''' Holds the catalog currently being read by the searches and by UpdateCatalogs; CloseCatalog
+    ''' closes whatever it still points to.
+    ''' </summary>
+    Dim CatalogStream As FileStream
+
+    Public iResultIndex As Integer = -1
+    ''' <summary>
+    ''' A Thread object can be started only once, so this instance runs RunSearch a single time; a
+    ''' later search needs a new Thread.
+    ''' </summary>
+    Public SearchThread As New Threading.Thread(AddressOf RunSearch)
+    Public htOptions As New Hashtable
+
+
+    Public iCounterA As Integer = 0
+    Public iCounterB As Integer = 0
+    Public iCounterC As Integer = 0
+
+    Dim iMaxCatalog As Integer = 9
+
+    Dim iCatalogTotal As Integer = 0  'Total files in catalog
+    Dim iCatalogRead As Integer = 0
+    Dim iCatalogFound As Integer = 0
+    Dim iDirectoryTotal As Integer = 0  'Total files in directory
+
+    Dim cBuffer(1000) As Char
+
+    ''' <summary>
+    ''' Catalog files live here as the drive key followed by a suffix from sCatalogFiles, e.g. key
+    ''' "C" gives "C_media_catalog.dat".
+    ''' </summary>
+    Dim sCatalogPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\insight\"
+    Dim sCatalogFiles(7) As String
+
+    ''' <summary>
+    ''' Indexes 0 to 6 are the catalogs searched and pruned; index 7 names the same file as index 6.
+    ''' </summary>
+    Public Sub InitCatalogFiles()
+        sCatalogFiles(0) = "_application_catalog.dat"
+        sCatalogFiles(1) = "_media_catalog.dat"
+        sCatalogFiles(2) = "_omedia_catalog.dat"
+        sCatalogFiles(3) = "_document_catalog.dat"
+        sCatalogFiles(4) = "_image_catalog.dat"
+        sCatalogFiles(5) = "_gen_catalog.dat"
+        sCatalogFiles(6) = "_folder_catalog.dat"
+        sCatalogFiles(7) = "_folder_catalog.dat"
+    End Sub
+
+    Public Sub RunSearch()
+        õ.â = True
+
+        iResultIndex = -1
+
+        ù.ë = New Hashtable()
+        ù.í.Clear()
+
+        ' Skipped while õ.âý or õ.ù is True; UpdateCatalogs keeps õ.ù True while it rewrites
+        ' catalog files, so a search does not read a file being replaced.
+        If õ.âý = False And õ.ù = False Then
+            ParseFilters()
+            õ.ë = False
+            ' Every search loop stops as soon as õ.ë becomes True, so it is cleared first.
+            ' Exceptions from the search are swallowed so the flags below are still set when
+            ' StartSearch fails.
+            Try
+                StartSearch()
+            Catch e As Exception
+            End Try
+        End If
+
+        õ.ââ = True
+        õ.â = False
+    End Sub
+#Region "Filter and Sort"
+    ''' <summary>
+    ''' Splits õ.ê into õ.ä and õ.î into õ.ó at each " or ", lowercase with single spaces. "ab or
+    ''' cd" gives "ab" and "cd". A trailing " or " adds no empty token, but text before a leading "
+    ''' or " becomes an empty token.
+    ''' </summary>
+    Public Sub ParseFilters()
+        Dim sFilter As String = õ.ê
+
+        Dim iStart As Integer = 0
+        Dim iOrMode As Integer = 1
+        Dim iPos As Integer
+
+        õ.ä.Clear()
+
+        If õ.ê.Length > 0 Then
+            iStart = 0
+            iOrMode = 0
+
+            For iPos = 0 To sFilter.Length - 1
+                If sFilter(iPos) = " " Then
+                    ' At least four characters from here are needed to read iPos+1 to iPos+3
+                    ' without running past the end.
+                    If (sFilter.Length - iPos) >= 4 Then
+                        If ((sFilter(iPos + 1) = "o") = True And (sFilter(iPos + 2) = "r") = True And (sFilter(iPos + 3) = " ") = True) Then
+                            Dim tOrToken As New õ.ñ
+                            tOrToken.è = sFilter.Substring(iStart, iPos - iStart)
+                            ' Only the last name token gets â = True; tokens before an " or " get
+                            ' False. Every token in õ.ó gets True.
+                            tOrToken.â = False
+                            õ.ä.Add(tOrToken)
+
+                            iStart = iPos + 4
+                            iOrMode = 1
+                            ' The For loop's Next adds one, so the scan resumes at iStart, the
+                            ' first character after " or ".
+                            iPos = iStart - 1
+
+                        End If
+                    End If
+                End If
+            Next
+
+            If sFilter.Length - iStart >= 1 Then
+                Dim sRest As String = sFilter.Substring(iStart, sFilter.Length - iStart)
+                If sRest.Length > 0 Then
+                    Dim tLastToken As New õ.ñ
+                    tLastToken.è = sRest
+                    tLastToken.â = True
+                    õ.ä.Add(tLastToken)
+                End If
+            End If
+
+        End If
+
+        sFilter = õ.î
+        õ.ó.Clear()
+        If õ.î.Length > 0 Then
+            iStart = 0
+            iOrMode = 1
+            For iPos = 0 To sFilter.Length - 1
+                If sFilter(iPos) = " " Then
+                    If (sFilter.Length - iPos) >= 4 Then
+                        If ((sFilter(iPos + 1) = "o") = True And (sFilter(iPos + 2) = "r") = True And (sFilter(iPos + 3) = " ") = True) Then
+                            Dim tOrToken As New õ.ñ
+                            tOrToken.è = sFilter.Substring(iStart, iPos - iStart)
+                            tOrToken.â = True
+                            õ.ó.Add(tOrToken)
+
+                            iStart = iPos + 4
+                            iOrMode = 1
+                            iPos = iStart - 1
+                        End If
+                    End If
+                End If
+            Next
+
+            If sFilter.Length - iStart >= 1 Then
+                Dim sRest As String = sFilter.Substring(iStart, sFilter.Length - iStart)
+                If sRest.Length > 0 Then
+                    Dim tLastToken As New õ.ñ
+                    tLastToken.è = sRest
+                    tLastToken.â = True
+                    õ.ó.Add(tLastToken)
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Public Sub StartSearch()
+        iSearchState = 1
+
+        ù.î.Clear()
+
+        iResultIndex = -1
+        ù.í.Clear()
+        ù.ó.Clear()
+
+        ' õ.í picks the scope: 0 runs the overview, 1 to 7 one catalog, 10 the media catalog; 8, 9
+        ' and values above 10 list nothing.
+        If õ.í = 0 And Not õ.ë Then
+            SearchOverview()
+        ElseIf õ.í < 8 And Not õ.ë Then
+            SearchCatalog(õ.í)
+        ElseIf (õ.í = 10) And Not õ.ë Then
+            SearchMediaCatalog()
+        End If
+    End Sub
+#End Region
+
+#Region "Catalog Startup"
+    ''' <summary>
+    ''' Reads only sCatalogFiles(1) on every drive key and lists an entry only when its file still
+    ''' exists. Result.ã is always "0" because iCurrID never changes.
+    ''' </summary>
+    Public Sub SearchMediaCatalog()
+        Dim iIndex As Integer = 1
+        Dim pItem As DictionaryEntry
+
+        Dim x As Integer
+        Dim iCurrID As Integer
+        Dim iParentID As Integer
+        Dim iTries As Integer
+
+        Dim sbTmp As New Text.StringBuilder
+        Dim sCurrDir As String = ""
+
+        Dim FolderList As ìâ
+
+        iCurrID = 0
+        x = 0
+        iParentID = -1
+
+        iResultIndex = -1
+        õ.ââ = True
+
+        Dim Result As New âë
+
+        õ.ââ = True
+
+        For Each pItem In ù.ý
+            iTries = 0
+            While iTries < 250
+                Try
+                    CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(iIndex), FileMode.Open)
+                    Exit While
+                Catch e As FileNotFoundException
+                    iTries = 250
+                    Continue For
+                Catch e As Exception
+                    iTries = iTries + 1
+                    Continue For
+                End Try
+            End While
+
+            FolderList = New ìâ(CatalogStream)
+            iCurrID = 0
+
+            While Not FolderList.â() And Not õ.ë
+                sbTmp.Length = 0
+                sbTmp.Append(FolderList.è())
+
+                If sbTmp(0) = "#" Then
+                    sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
+                ElseIf MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
+                    x = x + 1
+
+                    Result = New âë()
+
+                    SplitEntry(sbTmp.ToString, Result.è, Result.ì)
+
+                    Result.ã = CStr(iCurrID)
+                    Result.â = sCurrDir
+                    Result.ý = 1
+
+                    ' ù.ë is cleared after each catalog file, so duplicates of directory plus name
+                    ' are dropped only within one drive's catalog.
+                    If ù.ë.Contains(Result.â & Result.è) = False Then
+                        If File.Exists(Result.â & Result.è) = True Then
+
+                            ù.ë.Add(Result.â & Result.è, 0)
+
+                            If iIndex = 0 Then
+                                Result.ý = 0
+                                If Result.ì.Length = 0 Then Result.ì = Result.â
+                            End If
+
+                            Result.ò = True
+                            ù.í.Add(Result)
+                            iResultIndex = iResultIndex + 1
+                            õ.ââ = True
+                        End If
+                    End If
+                End If
+            End While
+
+            ù.ë.Clear()
+            FolderList = Nothing
+            CatalogStream.Close()
+
+            If õ.ë = True Then Exit For
+        Next
+
+        If Not õ.ë And iResultIndex > -1 Then
+            âô.â(õ.ba.ct, 0)
+        End If
+
+    End Sub
+
+    Public Sub SearchCatalog(ByVal iIndex As Integer)
+        Dim x As Integer
+
+        ' õ.í counts from 1 and sCatalogFiles from 0, so õ.í 7 reads index 6, the folder catalog.
+        iIndex = iIndex - 1
+
+        Dim pItem As DictionaryEntry
+        Dim iTries As Integer
+
+        Dim sbTmp As New Text.StringBuilder
+        Dim sCurrDir As String = ""
+
+        Dim y As Integer
+        Dim z As Integer
+
+        Dim FolderList As ìâ
+
+        x = 0
+        y = 0
+        z = -1
+
+        Dim Result As New âë
+        õ.ââ = True
+
+        ' For index 2 the count and iResultIndex carry on from the index 1 pass that recursed
+        ' here. Its results are appended, and "No Results Found" appears only when both catalogs
+        ' are empty.
+        If Not iIndex = 2 Then
+            y = 0
+            iResultIndex = -1
+        Else
+            y = iResultIndex + 1
+        End If
+
+        ShowResultBar(iIndex)
+
+        For Each pItem In ù.ý
+            iTries = 0
+
+            ' Drives whose root is absent are skipped before their catalog is opened.
+            If Not (Directory.Exists(pItem.Key & ":\")) Then Continue For
+
+            While iTries < 250
+                Try
+                    CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(iIndex), FileMode.Open)
+                    Exit While
+                Catch e As FileNotFoundException
+                    iTries = 250
+                    Continue For
+                Catch e As Exception
+                    iTries = iTries + 1
+                    Continue For
+                End Try
+            End While
+
+            FolderList = New ìâ(CatalogStream)
+
+            x = 0
+
+            While Not FolderList.â() And Not õ.ë
+                sbTmp.Length = 0
+                sbTmp.Append(FolderList.è())
+
+                ' A "#" line sets the directory for the entries that follow it. In the folder
+                ' catalog the header itself also becomes a result, named by the text after the
+                ' last backslash.
+                If sbTmp(0) = "#" Then
+                    sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
+                    If iIndex = 6 Then
+                        'Use the folder's own name as the entry
+                        Dim iPos As Integer = sCurrDir.LastIndexOf("\")
+                        If iPos <> -1 Then
+                            sbTmp.Length = 0
+                            sbTmp.Append(sCurrDir.Substring((iPos + 1)))
+
+                            If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
+
+                                y = y + 1
+
+                                Result = New âë()
+
+                                Result.ã = ""
+                                Result.â = sCurrDir
+                                Result.ý = 5
+                                Result.è = sbTmp.ToString
+
+                                Result.ò = False
+
+                                ù.í.Add(Result)
+                                iResultIndex = iResultIndex + 1
+
+                            End If
+                        End If
+                    End If
+
+                ElseIf sbTmp(0) = "!" Then 'Shortcut or some command
+
+                Else
+                    ' Unlike the overview, entries here are listed without checking that the file
+                    ' still exists.
+                    If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
+                        y = y + 1
+
+                        Result = New âë()
+
+                        SplitEntry(sbTmp.ToString, Result.è, Result.ì)
+
+
+                        Result.ã = ""
+                        Result.â = sCurrDir
+                        Result.ý = 1
+
+                        If ù.ë.Contains(Result.â & Result.è) = False Then
+
+                            ù.ë.Add(Result.â & Result.è, 0)
+
+                            If iIndex = 0 Then
+                                Result.ý = 0
+                                If Result.ì.Length = 0 Then Result.ì = Result.â
+                            End If
+                            Result.ò = False
+                            ù.í.Add(Result)
+                            iResultIndex = iResultIndex + 1
+                            õ.ââ = True
+                        End If
+                    End If
+                End If
+                x = FolderList.ý()
+            End While
+
+            ù.ë.Clear()
+            FolderList = Nothing
+            CatalogStream.Close()
+
+            If õ.ë = True Then
+                Exit For
+            End If
+        Next
+
+        ' Index 1 adds no placeholder; its recursive call for index 2 decides whether one is
+        ' needed.
+        If Not iIndex = 1 Then
+            If y = 0 Then
+                Result = New âë
+                Result.è = "No Results Found"
+                Result.â = ""
+                Result.ý = 19
+                Result.ì = ""
+                ù.í.Add(Result)
+                ù.î.Add(Result)
+                iResultIndex = iResultIndex + 1
+                õ.ââ = True
+            End If
+        End If
+
+        If iIndex = 1 Then
+            SearchCatalog(3)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Lists at most two rows per category for indexes 0 to 6. It pads with a "No Results Found"
+    ''' row and spacers so each block is two rows. Index 1 neither resets y nor pads, so its rows
+    ''' and index 2's share one two-row block.
+    ''' </summary>
+    Public Sub SearchOverview()
+        Dim pItem As DictionaryEntry
+
+        Dim x As Integer
+        Dim y As Integer
+        Dim iParentID As Integer
+        Dim iTries As Integer
+
+        Dim sbTmp As New Text.StringBuilder
+        Dim sCurrDir As String = ""
+
+        Dim Current As âë
+        Dim FolderList As ìâ
+
+        x = 0
+        y = 0
+        iParentID = -1
+
+
+        iResultIndex = -1
+
+        Dim i As Integer
+
+        õ.ââ = True
+
+        For i = 0 To 6
+            Current = New âë
+            õ.ââ = True
+
+            If Not i = 2 Then y = 0
+
+            ShowResultBar(i)
+
+            For Each pItem In ù.ý
+                If Not (Directory.Exists(pItem.Key & ":\")) Then
+                    Continue For
+                End If
+
+                iTries = 0
+                While iTries < 250
+                    Try
+                        CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(i), FileMode.Open)
+                        Exit While
+                    Catch e As FileNotFoundException
+                        iTries = 250
+                        Continue For
+                    Catch e As Exception
+                        iTries = iTries + 1
+                        Continue For
+                    End Try
+                End While
+
+                FolderList = New ìâ(CatalogStream)
+
+                x = CInt(CatalogStream.Position)
+
+                While Not FolderList.â() And Not õ.ë
+                    ' Reaching two rows closes the file and leaves the drive loop, so the
+                    ' remaining drives of this category are not read.
+                    If y = 2 Then
+                        CatalogStream.Close()
+                        Exit For
+                    End If
+
+                    sbTmp.Length = 0
+                    sbTmp.Append(FolderList.è())
+
+                    If sbTmp(0) = "#" Then
+                        sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
+                        If i = 6 Then
+                            'Use the folder's own name as the entry
+                            Dim iPos As Integer = sCurrDir.LastIndexOf("\")
+                            If iPos <> -1 Then
+                                sbTmp.Length = 0
+                                sbTmp.Append(sCurrDir.Substring((iPos + 1)))
+
+                                If (MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1) Then
+                                    If Directory.Exists(sCurrDir) Then
+                                        Current = New âë()
+
+                                        Current.ã = ""
+                                        Current.â = sCurrDir
+                                        Current.ý = 5
+                                        Current.è = sbTmp.ToString
+
+                                        Current.ò = False
+
+                                        ù.í.Add(Current)
+
+                                        iResultIndex = iResultIndex + 1
+                                        y = y + 1
+                                    End If
+                                End If
+                            End If
+                        End If
+
+                    ElseIf sbTmp(0) = "!" Then 'Shortcut or some command
+
+                    Else
+                        If MatchesName(sbTmp) = 1 Then
+                            If MatchesFilter(sbTmp, sCurrDir) = 1 Then
+                                Current = New âë()
+
+                                SplitEntry(sbTmp.ToString, Current.è, Current.ì)
+
+                                ' Entries whose file no longer exists are left out.
+                                If File.Exists(sCurrDir & Current.è) Then
+
+                                    Current.ã = ""
+                                    Current.â = sCurrDir
+                                    Current.ý = 4
+
+                                    If ù.ë.Contains(Current.â & Current.è) = False Then
+                                        ù.ë.Add(Current.â & Current.è, 0)
+
+                                        If i = 0 Then
+                                            Current.ý = 3
+                                            If Current.ì.Length = 0 Then Current.ì = Current.â
+                                        End If
+
+                                        Current.ò = False
+                                        ù.í.Add(Current)
+                                        iResultIndex = iResultIndex + 1
+                                        y = y + 1
+
+                                        õ.ââ = True
+                                    End If
+                                End If
+                            End If
+                        End If
+                    End If
+
+                    x = FolderList.ý()
+                End While
+
+                ù.ë.Clear()
+                FolderList = Nothing
+                CatalogStream.Close()
+
+                If õ.ë = True Then Exit For
+            Next
+
+            ' AddSpacer raises y, so an empty category ends as placeholder plus spacer and a
+            ' one-row category gains one spacer; both fill two rows.
+            If Not i = 1 Then
+                If y = 0 Then
+                    Current = New âë
+                    Current.è = "No Results Found"
+                    Current.â = ""
+                    Current.ý = 19
+                    Current.ì = ""
+                    ù.í.Add(Current)
+                    ù.î.Add(Current)
+
+                    iResultIndex = iResultIndex + 1
+                    õ.ââ = True
+
+                    AddSpacer(y)
+
+                ElseIf y = 1 Then
+                    AddSpacer(y)
+
+                End If
+
+
+
+            End If
+
+            If õ.ë = True Then Exit For
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Splits "name::extra" at the position ìã.è returns for "::", e.g. "a.exe::b" gives "a.exe"
+    ''' and "b". When it returns -1, sName and sExtra keep the values they came in with.
+    ''' </summary>
+    Public Sub SplitEntry(ByRef sEntry As String, ByRef sName As String, ByRef sExtra As String)
+        Dim x As Short
+        Dim y As String = "::"
+
+        x = ìã.è(sEntry, y)
+
+        If Not x = -1 Then
+            sName = sEntry.Substring(0, x)
+            sExtra = sEntry.Substring(x + 2)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Adds an empty row with ý 19 and raises both iResultIndex and the caller's count through
+    ''' ByRef.
+    ''' </summary>
+    Public Sub AddSpacer(ByRef iCount As Integer)
+        Dim Current As New âë
+        Current.è = ""
+        Current.â = ""
+        Current.ý = 19
+        Current.ì = ""
+        ù.í.Add(Current)
+        iResultIndex = iResultIndex + 1
+        iCount = iCount + 1
+    End Sub
+
+    ''' <summary>
+    ''' In the overview, bars sit 84 pixels apart from y 70, with indexes above 2 moved up one slot:
+    ''' 0 → 70, 1 → 154, 2 → 238, 3 → 238, 4 → 322. A single-catalog search always puts the bar at
+    ''' 70.
+    ''' </summary>
+    Public Sub ShowResultBar(ByVal iIndex As Integer)
+        Dim ptLocation As Point
+        Dim tEntry As New âë
+
+        If õ.í = 0 Then
+            If iIndex > 2 Then
+                ptLocation = New Point(0, 70 + (84 * (iIndex - 1)))
+            Else
+                ptLocation = New Point(0, 70 + (84 * iIndex))
+            End If
+        Else
+            ptLocation = New Point(0, 70)
+        End If
+
+        'The first results app bar
+        âï.âõ(iIndex, ptLocation)
+    End Sub
+
+    ''' <summary>
+    ''' Returns 1 when any token in õ.ä matches, otherwise -1; with no tokens nothing matches. A
+    ''' one-character token is compared only with the first character of the name, ignoring case.
+    ''' </summary>
+    Public Function MatchesName(ByRef sbName As StringBuilder) As Integer
+        Dim tToken As õ.ñ
+        Dim sName As String
+
+        For Each tToken In õ.ä
+
+            If tToken.è.Length = 1 Then
+                If String.Compare(sbName(0), tToken.è(0), True) = 0 Then
+                    Return 1
+                End If
+            Else
+                sName = sbName.ToString
+
+                If Not (ìã.è(sName, tToken.è) = -1) Then Return 1
+            End If
+        Next
+
+
+        Return -1
+    End Function
+
+    ''' <summary>
+    ''' Returns 1 to accept, 0 when a "-" token excludes the name and -1 when no token matches;
+    ''' callers accept only 1. An empty õ.ó accepts everything.
+    ''' </summary>
+    Public Function MatchesFilter(ByRef sbName As StringBuilder, ByRef sDir As String) As Integer
+
+        Dim tToken As õ.ñ
+
+        Dim sName As String
+        Dim sText As String
+
+        If õ.ó.Count > 0 Then
+            For Each tToken In õ.ó
+                ' "@x" tests the directory. With one letter after "@" only the directory's first
+                ' character is compared, ignoring case, so "@d" matches directories on D.
+                If (tToken.è(0) = "@") = True And (tToken.è.Length > 1) Then
+                    If tToken.è.Length = 2 Then
+                        If String.Compare(sDir(0), tToken.è(1), True) = 0 Then Return 1
+                    Else
+                        If Not (ìã.è(sDir, tToken.è.Substring(1)) = -1) Then Return 1
+                    End If
+                ElseIf (tToken.è(0) = "-") = True And (tToken.è.Length > 1) Then
+                    If tToken.è.Length = 2 Then
+                        If String.Compare(sbName(0), tToken.è(1), True) = 0 Then Return 0
+
+
+                    Else
+
+                        sName = sbName.ToString
+                        sText = tToken.è.Substring(1)
+
+                        If Not (ìã.è(sName, sText) = -1) Then Return 0
+                    End If
+                    Return 1
+                ElseIf (tToken.è.Length = 1) Then
+                    If String.Compare(sbName(0), tToken.è(0), True) = 0 Then
+                        Return 1
+                    End If
+                Else
+                    sText = sbName.ToString
+
+                    If Not (ìã.è(sText, tToken.è) = -1) Then Return 1
+                End If
+            Next
+
+            Return -1
+
+        Else
+            Return 1
+        End If
+    End Function
+#End Region
+    ''' <summary>
+    ''' Does nothing when no catalog stream is open.
+    ''' </summary>
+    Public Sub CloseCatalog()
+        If IsNothing(CatalogStream) = False Then
+            CatalogStream.Close()
+            CatalogStream = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Rewrites catalogs 0 to 6 on every drive key, keeping every "#" header and only the entries
+    ''' whose file still exists. A header stays even when all of its entries are dropped.
+    ''' </summary>
+    Public Sub UpdateCatalogs()
+        Dim sw As New Stopwatch()
+
+        Dim x As String
+        Dim y As String
+
+        Dim pItem As DictionaryEntry
+
+
+        Dim sbTmp As New Text.StringBuilder
+        Dim sCurrDir As String = ""
+
+        Dim FilesTotal As Integer
+        Dim FilesProcessed As Integer
+
+        Dim iIndex As Integer = 0
+        Dim iTries As Integer
+
+        Dim MstrIndex As FileInfo
+        Dim MstrStream As FileStream
+
+        Dim FolderList As ìâ
+
+        Dim MstrList As ìì
+
+        Dim OldStatus As String
+        Dim OldEnable As Boolean
+
+        If õ.ù = False And õ.âý = False Then
+            õ.ù = True
+
+            OldStatus = õ.ba.cn.âù().Text
+            OldEnable = õ.ba.cn.âù().Enabled
+
+            õ.ba.âæ()
+            ó.ì(õ.ba.cn)
+            õ.ba.cn.âù().Enabled = False
+            õ.ba.cn.âù().Text = " Updating :  0%"
+
+            ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
+            ' the end, so the next update waits again.
+            While õ.âò = False
+                Thread.Sleep(0)
+            End While
+
+            sbTmp = New Text.StringBuilder
+            sCurrDir = ""
+            ' Progress counts each drive key for each of the seven catalogs, skipped drives
+            ' included. With 3 keys the total is 21, and after 7 steps the text shows Floor(7 / 21
+            ' * 100) = 33%.
+            FilesTotal = (ù.ý.Count * 7)
+            FilesProcessed = 0
+
+            For iIndex = 0 To 6
+
+                For Each pItem In ù.ý
+                    FilesProcessed = FilesProcessed + 1
+                    If Not (Directory.Exists(pItem.Key & ":\")) Then Continue For
+
+                    õ.ba.cn.âù().Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                    iTries = 0
+                    While iTries < 250
+                        Try
+                            CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(iIndex), FileMode.Open)
+                            Exit While
+                        Catch e As System.IO.FileNotFoundException
+                            iTries = 250
+                            Continue For
+                        Catch e As Exception
+                            iTries = iTries + 1
+                            Continue For
+                        End Try
+                    End While
+
+                    FolderList = New ìâ(CatalogStream)
+                    ' temp.dat is reused for every catalog; FileMode.Create truncates it each
+                    ' time.
+                    MstrStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
+                    MstrList = New ìì(MstrStream)
+                    While Not FolderList.â()
+                        sbTmp.Length = 0
+                        sbTmp.Append(FolderList.è())
+
+                        If sbTmp(0) = "#" Then
+                            sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
+                            MstrList.è(sbTmp.ToString)
+                        Else
+                            SplitEntry(sbTmp.ToString, x, y)
+                            If File.Exists(sCurrDir & x) Then
+                                MstrList.è(sbTmp.ToString)
+                            End If
+                        End If
+                    End While
+
+                    MstrList = Nothing
+                    FolderList = Nothing
+                    ' Both streams must be closed before the delete and move below, as neither
+                    ' file can be replaced while open.
+                    CatalogStream.Close()
+                    MstrStream.Close()
+
+                    ' MoveTo throws when the destination exists, so the old catalog is deleted
+                    ' first.
+                    File.Delete(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                    MstrIndex = New FileInfo(sCatalogPath & "temp.dat")
+                    MstrIndex.MoveTo(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                Next
+
+            Next
+
+            õ.ù = False
+            õ.âò = False
+            õ.ba.cn.âù().Text = OldStatus
+            õ.ba.cn.âù().Enabled = OldEnable
+
+
+            ó.ã(õ.ba.cn)
+        End If
+    End Sub
+
+End Module

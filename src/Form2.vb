@@ -1,0 +1,387 @@
+Imports System.Runtime.InteropServices
+Imports System.Drawing.Imaging
+Imports System.Globalization
+Imports System.Threading
+
+Public Class Form2
+    Inherits System.Windows.Forms.Form
+
+    Public loadthread As System.Threading.Thread
+    Dim rem2 As Integer
+    Dim rems As String
+    Dim firstdigtis As Integer
+    Dim seconddigits As Integer
+    Dim thismonth As Integer
+    Dim today As Integer
+    Dim lastchecked As Date
+
+#Region "CONSTRUCTORS"
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+        AddHandler PictureBox3.MouseDown, AddressOf PictureBox3_MouseDown
+    End Sub
+
+#End Region
+
+#Region "LOAD"
+    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
+        Me.ShowInTaskbar = False
+        ' loadtime2 runs on a worker thread and sets Label1 and Label2. This turns off the check
+        ' that would otherwise throw on those cross-thread calls.
+        Form.CheckForIllegalCrossThreadCalls = False
+
+        Me.Location = New Point(Form1.getins.getlocation.Location.X + 5, Form1.getins.getlocation.Location.Y + 6)
+        form2callerfade.reverser()
+        ' A foreground thread by default, so it keeps the process alive until fr.gostop turns
+        ' False.
+        loadthread = New System.Threading.Thread(AddressOf Me.loadtime2)
+        loadthread.Start()
+        Me.TextBox1.Visible = False
+        Me.PictureBox1.Visible = False
+        Me.PictureBox3.Visible = False
+        Me.PictureBox2.Visible = False
+        ToolTip1.SetToolTip(Me.PictureBox1, "Configuration Menu")
+        ToolTip2.SetToolTip(Me.PictureBox2, "Hide InSight.")
+        Dim myTimeSpan As TimeSpan
+
+        Dim timenow As Date = Now
+        If timenow.Hour > 3 Then
+            ' Schedules the daily check for 03:01:00. At 14:30:20 it adds 12:30:40, giving
+            ' 03:01:00 the next day. At 01:15:10 it adds 1:45:50, giving 03:01:00 today. At
+            ' 03:10:00 the hour part is -1, which also lands on 03:01:00 today.
+            myTimeSpan = New TimeSpan(24 - timenow.Hour + 2, 60 - timenow.Minute, 60 - timenow.Second)
+            timenow = timenow.Add(myTimeSpan)
+        Else
+            myTimeSpan = New TimeSpan(2 - timenow.Hour, 60 - timenow.Minute, 60 - timenow.Second)
+            timenow = timenow.Add(myTimeSpan)
+        End If
+        ' One day back from the target. After 03:00 this is today's date, so the check waits for
+        ' tomorrow. Up to 03:59 it is yesterday's date, so the check can still run today.
+        lastchecked = timenow.Subtract(New TimeSpan(1, 0, 0, 0))
+
+
+    End Sub
+#End Region
+
+#Region "PAINT"
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+
+
+        ' Follows the main window at a 5,6 offset, except while the bar is being dragged.
+        If Not fr.ismoving Then
+            Me.Location = New Point(Form1.getins.getlocation.Location.X + 5, Form1.getins.getlocation.Location.Y + 6)
+        End If
+
+
+        If CurrentStyle = 1 Then
+            Dim newG As Graphics = Me.CreateGraphics()
+            Style_Analog(newG)
+        End If
+
+    End Sub
+#End Region
+
+    Public Sub Style_Analog(ByVal g As System.Drawing.Graphics)
+
+        ' Any parse or draw exception is swallowed, leaving the previous digits on screen.
+        Try
+
+
+            rem2 = 0
+            ' TimeOfDay.ToString gives "hh:mm:ss.fffffff" with no day part. The text before the
+            ' first colon is the 24-hour hour, converted to Integer by assignment.
+            rems = Date.Now.TimeOfDay.ToString()
+            rem2 = rems.Substring(0, rems.IndexOf(":"))
+            rems = rems.Substring(rems.IndexOf(":") + 1)
+
+
+            ' The hour stays 24-hour here, so 14:05 draws "14" with the pm image.
+            If rem2 >= 12 Then
+                g.DrawImage(My.Resources.pm, New Rectangle(154, 0, 27, 32))
+            Else
+                g.DrawImage(My.Resources.am, New Rectangle(154, 0, 27, 32))
+            End If
+
+            ' Splits a two-digit value into tens and units, so 14 gives 1 and 4. hands is indexed
+            ' by digit and must hold entries 0 through 9.
+            seconddigits = rem2 Mod 10
+            firstdigtis = CInt((rem2 - seconddigits) / 10)
+            g.DrawImage(hands(firstdigtis), New Rectangle(52, 0, 15, 32))
+            g.DrawImage(hands(seconddigits), New Rectangle(67, 0, 15, 32))
+
+            Dim ret As Integer = rems.IndexOf(":")
+            rem2 = rems.Substring(0, rems.IndexOf(":"))
+            rems = rems.Substring(rems.IndexOf(":") + 1)
+            seconddigits = rem2 Mod 10
+            firstdigtis = CInt((rem2 - seconddigits) / 10)
+            g.DrawImage(hands(firstdigtis), New Rectangle(87, 0, 15, 32))
+            g.DrawImage(hands(seconddigits), New Rectangle(102, 0, 15, 32))
+
+            ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
+            ' makes "." the decimal point in every locale, and Floor yields 7.
+            rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
+            seconddigits = rem2 Mod 10
+            firstdigtis = CInt((rem2 - seconddigits) / 10)
+            g.DrawImage(hands(firstdigtis), New Rectangle(122, 0, 15, 32))
+            g.DrawImage(hands(seconddigits), New Rectangle(137, 0, 15, 32))
+
+            ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
+            ' Setting lastchecked to Now blocks further runs until the day changes.
+            If Date.Now.Hour = 3 And lastchecked.Day <> Date.Now.Day Then
+                Dim eql As New Thread(AddressOf Form3.checkforl)
+                eql.Start()
+                lastchecked = Now
+            End If
+        Catch
+        End Try
+
+    End Sub
+    Public Sub loadtime2()
+
+        Dim thortn As Integer = 0
+        Dim holss2 As Integer = 0
+
+        ' One Graphics is created here and reused on every tick of the loop.
+        Dim newG As Graphics = Me.CreateGraphics()
+        today = Date.Now.Day
+
+
+        ' Pads the day to two digits, so 5 shows as "05".
+        If today < 10 Then
+            Me.Label2.Text = "0" + CStr(today)
+        Else
+            Me.Label2.Text = CStr(today)
+        End If
+        thismonth = Date.Now.Month
+        DEC(Me.Label1, thismonth)
+
+        Do While fr.gostop
+            Try
+                If Not fr.ismoving And CurrentStyle = 1 And fr.gostop Then
+                    Style_Analog(newG)
+                End If
+
+                holss2 += 1
+                ' The loop sleeps 999 ms, so this forces a collection roughly every 100 seconds.
+                If holss2 Mod 100 = 0 Then
+                    System.GC.Collect()
+                End If
+            Catch
+            End Try
+            Thread.Sleep(999)
+        Loop
+
+    End Sub
+#Region "MOUSE"
+    Private Sub PictureBox2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
+        Me.PictureBox1.Image = My.Resources.settings_icon_enter
+
+
+    End Sub
+
+    Private Sub PictureBox2_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseLeave
+        Me.PictureBox1.Image = My.Resources.settings_icon
+
+
+    End Sub
+
+    Private Sub PictureBox5_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseEnter
+        Me.PictureBox2.Image = My.Resources.sleep_icon_enter
+
+
+    End Sub
+
+    Private Sub PictureBox5_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseLeave
+        Me.PictureBox2.Image = My.Resources.sleep_icon
+
+    End Sub
+
+    Private Sub PictureBox5_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseDown
+        Me.PictureBox2.Image = My.Resources.sleep_icon_click
+    End Sub
+
+    Private Sub PictureBox5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseUp
+
+        If Not fr.licensewnd Then
+            Form1.getins.getlocation.hide()
+        End If
+
+    End Sub
+
+    Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
+        Me.PictureBox1.Image = My.Resources.settings_icon_click
+    End Sub
+
+    Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
+        Me.PictureBox1.Image = My.Resources.settings_icon_enter
+
+        If form2callerfade.FormClicked = 0 And Not fr.licensewnd And Not fr.updateinprog Then
+            Form1.getins.getlocation.configmenu(1)
+        End If
+
+
+    End Sub
+
+    Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
+        Try
+            If Not fr.nosco And sender.enabled = True Then
+                Dim ct2 As String = TextBox1.Text
+                fr.getinc.Button1.getinitiated.Text = ""
+                fr.clickf = ct2.ToLower
+                fr.complete = ""
+
+                ' Empty text clears the query state but starts no search.
+                If ct2.Length = 0 Then
+                    Exit Sub
+                End If
+
+                fr.getinc.Button1.getsearchicon.Value = 0
+
+                ' With a scan active, the running search is aborted and released before each new
+                ' keystroke starts another.
+                If fr.ActiveScanEnabled Then
+                    Form3.searchput.Abort()
+                    Form3.releasesearch()
+                    Form3.searchput = New Thread(AddressOf Form3.searchfolders)
+                    Form3.searchput.Start()
+                Else
+                    Form3.searchput = New Thread(AddressOf Form3.searchfolders)
+                    Form3.searchput.Start()
+                End If
+
+                ' Switches the view, then returns focus and the caret to the end of the text so
+                ' typing continues.
+                If form2callerfade.FormSelected = 0 Then
+                    Form3.getform3.formselector(2)
+                    Me.Focus()
+                    TextBox1.Focus()
+                    TextBox1.SelectionStart = TextBox1.TextLength
+                    TextBox1.SelectionLength = 0
+                End If
+
+                If fr.musicplaying Then
+
+                    If Not IsNothing(form2callerfade.tx) Then
+                        ' Seeking to Duration moves playback to its end before the music controls
+                        ' are reset.
+                        form2callerfade.tx.CurrentPosition = form2callerfade.tx.Duration
+                    End If
+
+                    Form3.getform3.Button1.buttload.Abort()
+                    Form3.getform3.Button1.bsw = 0
+                    fr.musicplaying = False
+                    buttono(Form3.getform3.Button1, 0)
+                    Form3.getform3.Button1.getbackgroundbutton().Image = My.Resources.music_background
+                    Form3.getform3.Button1.getplsButton().Image = My.Resources.play_button
+                    Form3.getform3.Button1.s = 0
+
+
+                End If
+
+
+                fr.getinc.Button1.bsw = 0
+
+            End If
+
+        Catch
+        End Try
+    End Sub
+    Private Sub Form2_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
+
+        If Not fr.ismoving And Not fr.nosco And Not fr.licensewnd Then
+            If gethideToggle = 0 Then
+                Dim mousepos As Point
+                Dim area As Rectangle
+                If Not fr.ismoving Then
+                    mousepos = New Point(MousePosition.X, MousePosition.Y)
+                    mousepos = Form1.getins.getlocation.PointToClient(mousepos)
+                    area = Form1.getins.getlocation.ClientRectangle
+                    ' Hides only when the cursor is also outside the main window. gethideToggle
+                    ' stays 1 until MouseEnter resets it, so this runs once per exit.
+                    If Not area.Contains(mousepos) And form2callerfade.fadestate = 0 And Not fr.chec2 = 12 Then
+                        gethideToggle = 1
+                        If Not fr.keepvisible Then
+                            Form1.getins.getlocation.starthide()
+                        End If
+                    End If
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Private Sub Form2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+
+
+    End Sub
+
+    Private Sub Form2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
+
+        If Not fr.ismoving And Not fr.nosco And Not fr.licensewnd Then
+            If getshowToggle = 0 Then
+                If Form1.getins.getlocation.shownstate = 0 Then
+                    gethideToggle = 0
+                    ' shownstate is set before fading in, so repeated enters don't start a second
+                    ' fade.
+                    Form1.getins.getlocation.shownstate = 1
+                    fadein(Form1.getins.getlocation.fadetarget)
+                    If Form1.getins.getlocation.openmenu > 0 Then
+                        Form1.getins.getlocation.configmenu(Form1.getins.getlocation.openmenu)
+                    End If
+                    getshowToggle = 1
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Protected Overrides ReadOnly Property CreateParams() _
+    As System.Windows.Forms.CreateParams
+        Get
+            Dim cp As CreateParams = MyBase.CreateParams
+            ' &H80 is WS_EX_TOOLWINDOW, which keeps the bar off the taskbar and out of Alt+Tab.
+            cp.ExStyle = cp.ExStyle Or &H80
+            Return cp
+        End Get
+    End Property
+
+    Protected Overrides Function ProcessTabKey(ByVal forward As Boolean) As Boolean
+        If TextBox1.Focused Then
+            ' Tab from the search box moves focus to getinitiated only for these chec2 values.
+            If fr.chec2 < 8 Or fr.chec2 = 10 Then
+                fr.getinc.Button1.getinitiated.Focus()
+            End If
+        End If
+    End Function
+
+
+    Public Sub callclose()
+
+        ' Detaches from the owner before closing.
+        Me.Owner = Nothing
+        Me.Close()
+    End Sub
+#End Region
+
+    Private Sub PictureBox3_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox3.MouseEnter
+        Me.Cursor = Cursors.SizeAll
+    End Sub
+
+    Private Sub PictureBox3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox3.MouseUp
+        Me.Cursor = Cursors.Arrow
+        ' Ending the drag lets OnPaint and the clock loop resume repositioning and drawing.
+        fr.ismoving = False
+    End Sub
+
+    Private Sub PictureBox3_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox3.MouseLeave
+        Me.Cursor = Cursors.Arrow
+    End Sub
+
+End Class

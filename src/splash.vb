@@ -1,0 +1,6 @@
+''' <summary>
+''' Borderless splash form. All of its setup is in InitializeComponent.
+''' </summary>
+Public Class ìè
+
+End Class
