@@ -35,7 +35,7 @@ Friend Module CatalogSearch
     Dim iScan4 As Integer
     Dim sScan As String
 
-    Public oReserved As c
+    Public oReserved As Form1
     ''' <summary>
     ''' Holds the catalog currently being read by the searches and by UpdateCatalogs; CloseCatalog
     ''' closes whatever it still points to.
@@ -315,7 +315,7 @@ Friend Module CatalogSearch
         Next
 
         If Not õ.ë And iResultIndex > -1 Then
-            âô.â(õ.ba.ct, 0)
+            âô.â(õ.ba.frm_preview, 0)
         End If
 
     End Sub
@@ -360,7 +360,7 @@ Friend Module CatalogSearch
             iTries = 0
 
             ' Drives whose root is absent are skipped before their catalog is opened.
-            If Not (Directory.Exists(pItem.Key & ":\")) Then Continue For
+            If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
 
             While iTries < 250
                 Try
@@ -390,7 +390,7 @@ Friend Module CatalogSearch
                     sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                     If iIndex = 6 Then
                         'Use the folder's own name as the entry
-                        Dim iPos As Integer = sCurrDir.LastIndexOf("\")
+                        Dim iPos As Integer = sCurrDir.LastIndexOf(Path.DirectorySeparatorChar)
                         If iPos <> -1 Then
                             sbTmp.Length = 0
                             sbTmp.Append(sCurrDir.Substring((iPos + 1)))
@@ -520,7 +520,7 @@ Friend Module CatalogSearch
             ShowResultBar(i)
 
             For Each pItem In ù.ý
-                If Not (Directory.Exists(pItem.Key & ":\")) Then
+                If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then
                     Continue For
                 End If
 
@@ -557,7 +557,7 @@ Friend Module CatalogSearch
                         sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                         If i = 6 Then
                             'Use the folder's own name as the entry
-                            Dim iPos As Integer = sCurrDir.LastIndexOf("\")
+                            Dim iPos As Integer = sCurrDir.LastIndexOf(Path.DirectorySeparatorChar)
                             If iPos <> -1 Then
                                 sbTmp.Length = 0
                                 sbTmp.Append(sCurrDir.Substring((iPos + 1)))
@@ -836,13 +836,13 @@ Friend Module CatalogSearch
         If õ.ù = False And õ.âý = False Then
             õ.ù = True
 
-            OldStatus = õ.ba.cn.âù().Text
-            OldEnable = õ.ba.cn.âù().Enabled
+            OldStatus = õ.ba.frm_search.TextBox1.Text
+            OldEnable = õ.ba.frm_search.TextBox1.Enabled
 
-            õ.ba.âæ()
-            ó.ì(õ.ba.cn)
-            õ.ba.cn.âù().Enabled = False
-            õ.ba.cn.âù().Text = " Updating :  0%"
+            õ.ba.ShowMain()
+            ó.ì(õ.ba.frm_search)
+            õ.ba.frm_search.TextBox1.Enabled = False
+            õ.ba.frm_search.TextBox1.Text = " Updating :  0%"
 
             ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
             ' the end, so the next update waits again.
@@ -862,9 +862,9 @@ Friend Module CatalogSearch
 
                 For Each pItem In ù.ý
                     FilesProcessed = FilesProcessed + 1
-                    If Not (Directory.Exists(pItem.Key & ":\")) Then Continue For
+                    If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
 
-                    õ.ba.cn.âù().Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                    õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
                     iTries = 0
                     While iTries < 250
                         Try
@@ -917,11 +917,11 @@ Friend Module CatalogSearch
 
             õ.ù = False
             õ.âò = False
-            õ.ba.cn.âù().Text = OldStatus
-            õ.ba.cn.âù().Enabled = OldEnable
+            õ.ba.frm_search.TextBox1.Text = OldStatus
+            õ.ba.frm_search.TextBox1.Enabled = OldEnable
 
 
-            ó.ã(õ.ba.cn)
+            ó.ã(õ.ba.frm_search)
         End If
     End Sub
 

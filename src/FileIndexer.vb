@@ -85,6 +85,7 @@ Public Class FileIndexer
     Private lastMediaFolder As String = ""
     Private lastOtherMediaFolder As String = ""
     Private lastImageFolder As String = ""
+    Private lastFolderEntry As String = ""
 
     Private catalogFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\"
     Private localAppDataFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData)
@@ -97,14 +98,14 @@ Public Class FileIndexer
 
     Public Sub New()
         Dim entry As DictionaryEntry
-        For Each entry In DriveList.Drives
+        For Each entry In ù.ý
             Dim drive As New System.IO.DriveInfo(CStr(entry.Key))
             Dim driveName As String = drive.Name
             If drive.IsReady = True Then
                 ' Only drives whose general catalog already exists are watched. "D:\" minus its
                 ' last two characters gives "D", so the file checked is "D_gen_catalog.dat".
-                If System.IO.File.Exists(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\" + driveName.Substring(0, driveName.Length - 2) & "_gen_catalog.dat") And drive.IsReady Then
-                    Watchers(WatcherCount) = New System.IO.FileSystemWatcher(driveName, "*")
+                If System.IO.File.Exists(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\" + CStr(entry.Key) & "_gen_catalog.dat") And drive.IsReady Then
+                    Watchers(WatcherCount) = New System.IO.FileSystemWatcher(modMain.DriveRoot(CStr(entry.Key)), "*")
                     Watchers(WatcherCount).EnableRaisingEvents = True
                     Watchers(WatcherCount).IncludeSubdirectories = True
                     AddHandler Watchers(WatcherCount).Renamed, AddressOf OnRenamed
@@ -120,12 +121,12 @@ Public Class FileIndexer
     Public Sub WorkLoop()
         ' The stop flag is only read here, so StopIndexing takes effect after the current pass
         ' finishes.
-        Do While stopRequested = 0 And IndexerState.IsRunning
-            If IsNothing(DriveList.Owner) Then
+        Do While stopRequested = 0 And õ.âì
+            If IsNothing(õ.ba) Then
                 System.Threading.Thread.Sleep(10)
             Else
-                If IndexerState.IsSearching Or IndexerState.IsBusy Then
-                    IndexerState.IsPaused = True
+                If õ.â Or õ.ù Then
+                    õ.âò = True
                     System.Threading.Thread.Sleep(10)
                 Else
                     ' Each pass handles at most one queued file and one created folder, with short
@@ -148,7 +149,7 @@ Public Class FileIndexer
 
             Dim nameStart As Integer
             For nameStart = folderPath.Length - 1 To 1 Step -1
-                If folderPath(nameStart) = "\" Then Exit For
+                If folderPath(nameStart) = System.IO.Path.DirectorySeparatorChar Then Exit For
             Next
             nameStart += 1
             Dim folderName As String = folderPath.Substring(nameStart)
@@ -161,7 +162,7 @@ Public Class FileIndexer
             Do While index <> DeletedHead
                 Dim deletedPath As String = DeletedPaths(index)
                 For deletedNameStart = deletedPath.Length - 1 To 1 Step -1
-                    If deletedPath(deletedNameStart) = "\" Then Exit For
+                    If deletedPath(deletedNameStart) = System.IO.Path.DirectorySeparatorChar Then Exit For
                 Next
                 deletedNameStart += 1
                 Dim deletedName As String = deletedPath.Substring(deletedNameStart)
@@ -222,7 +223,7 @@ Public Class FileIndexer
         Dim dotIndex As Integer = 0
 
         separatorIndex = filePath.Length - 1
-        Do Until filePath(separatorIndex) = "\"
+        Do Until filePath(separatorIndex) = System.IO.Path.DirectorySeparatorChar
             separatorIndex -= 1
         Loop
         folder = filePath.Substring(0, separatorIndex + 1)
@@ -251,99 +252,108 @@ Public Class FileIndexer
     Public Function WriteCatalogEntry(ByRef drive As String, ByRef folder As String, ByRef extension As String, ByRef fileName As String) As Boolean
         Dim stream As System.IO.FileStream = Nothing
         Try
+            ' Each new folder is also listed by itself, without its last separator, in the folder
+            ' catalog that the folder search reads.
+            If String.Compare(lastFolderEntry, folder, True) <> 0 Then
+                stream = New System.IO.FileStream(catalogFolder & drive & "_folder_catalog.dat", IO.FileMode.Append)
+                Dim folderWriter As New ìì(stream)
+                folderWriter.è("#" & folder.Substring(0, folder.Length - 1))
+                stream.Close()
+                lastFolderEntry = folder
+            End If
             ' Enum.IsDefined with a string is case-sensitive, so "PDF" or "Jpg" falls through to
             ' the general catalog.
             If System.Enum.IsDefined(GetType(FileCategory), extension) Then
                 Dim category As Object = System.Enum.Parse(GetType(FileCategory), extension)
                 If category = FileCategory.doc Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_document_catalog.dat", IO.FileMode.Append)
-                    Dim officeWriter As New CatalogWriter(stream)
+                    Dim officeWriter As New ìì(stream)
                     ' A "#folder" header is written only when the folder differs,
                     ' case-insensitively, from the last one written to the same catalog file. Doc
                     ' and pdf share lastDocumentFolder because they share a file. This state lives
                     ' in memory, so the first entry after a start always gets a header.
                     If String.Compare(lastDocumentFolder, folder, True) <> 0 Then
-                        officeWriter.WriteLine("#" & folder)
+                        officeWriter.è("#" & folder)
                         lastDocumentFolder = folder
                     End If
                     ' Entries have the form "name::details". The details part is empty for types
                     ' with no extractor.
-                    officeWriter.WriteLine(fileName & "::" & DocumentInfo.GetProperties(folder & fileName))
+                    officeWriter.è(fileName & "::" & DocumentInfo.GetProperties(folder & fileName))
                     officeWriter = Nothing
                 ElseIf category = FileCategory.pdf Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_document_catalog.dat", IO.FileMode.Append)
-                    Dim textWriter As New CatalogWriter(stream)
+                    Dim textWriter As New ìì(stream)
                     If String.Compare(lastDocumentFolder, folder, True) <> 0 Then
-                        textWriter.WriteLine("#" & folder)
+                        textWriter.è("#" & folder)
                         lastDocumentFolder = folder
                     End If
-                    textWriter.WriteLine(fileName & "::")
+                    textWriter.è(fileName & "::")
                     textWriter = Nothing
                 ElseIf category = FileCategory.exe Then
-                    stream = New System.IO.FileStream(catalogFolder & drive & "_app_catalog.dat", IO.FileMode.Append)
-                    Dim appWriter As New CatalogWriter(stream)
+                    stream = New System.IO.FileStream(catalogFolder & drive & "_application_catalog.dat", IO.FileMode.Append)
+                    Dim appWriter As New ìì(stream)
                     If String.Compare(lastAppFolder, folder, True) <> 0 Then
-                        appWriter.WriteLine("#" & folder)
+                        appWriter.è("#" & folder)
                         lastAppFolder = folder
                     End If
-                    appWriter.WriteLine(fileName & "::" & AppInfo.GetVersion(folder & fileName))
+                    appWriter.è(fileName & "::" & AppInfo.GetVersion(folder & fileName))
                     appWriter = Nothing
                 ElseIf category = FileCategory.mp3 Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_media_catalog.dat", IO.FileMode.Append)
-                    Dim mp3Writer As New CatalogWriter(stream)
+                    Dim mp3Writer As New ìì(stream)
                     If String.Compare(lastMediaFolder, folder, True) <> 0 Then
-                        mp3Writer.WriteLine("#" & folder)
+                        mp3Writer.è("#" & folder)
                         lastMediaFolder = folder
                     End If
-                    mp3Writer.WriteLine(fileName & "::" & Mp3Info.GetTags(folder & fileName))
+                    mp3Writer.è(fileName & "::" & dataentry.GetTags(folder & fileName))
                     mp3Writer = Nothing
 
                 ElseIf category = FileCategory.wma Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_media_catalog.dat", IO.FileMode.Append)
-                    Dim wmaWriter As New CatalogWriter(stream)
+                    Dim wmaWriter As New ìì(stream)
                     If String.Compare(lastMediaFolder, folder, True) <> 0 Then
-                        wmaWriter.WriteLine("#" & folder)
+                        wmaWriter.è("#" & folder)
                         lastMediaFolder = folder
                     End If
-                    wmaWriter.WriteLine(fileName & "::" & WmaInfo.GetTags(folder & fileName))
+                    wmaWriter.è(fileName & "::" & wmaentry.GetTags(folder & fileName))
                     wmaWriter = Nothing
                 ElseIf category = FileCategory.ogg Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_omedia_catalog.dat", IO.FileMode.Append)
-                    Dim otherMediaWriter As New CatalogWriter(stream)
+                    Dim otherMediaWriter As New ìì(stream)
                     If String.Compare(lastOtherMediaFolder, folder, True) <> 0 Then
-                        otherMediaWriter.WriteLine("#" & folder)
+                        otherMediaWriter.è("#" & folder)
                         lastOtherMediaFolder = folder
                     End If
-                    otherMediaWriter.WriteLine(fileName & "::")
+                    otherMediaWriter.è(fileName & "::")
                     otherMediaWriter = Nothing
                 ElseIf category = FileCategory.jpg Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_image_catalog.dat", IO.FileMode.Append)
-                    Dim photoWriter As New CatalogWriter(stream)
+                    Dim photoWriter As New ìì(stream)
                     If String.Compare(lastImageFolder, folder, True) <> 0 Then
-                        photoWriter.WriteLine("#" & folder)
+                        photoWriter.è("#" & folder)
                         lastImageFolder = folder
                     End If
-                    photoWriter.WriteLine(fileName & "::" & ImageInfo.GetDetails(folder & fileName))
+                    photoWriter.è(fileName & "::" & ImageInfo.GetDetails(folder & fileName))
                 ElseIf category = FileCategory.tiff Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_image_catalog.dat", IO.FileMode.Append)
-                    Dim imageWriter As New CatalogWriter(stream)
+                    Dim imageWriter As New ìì(stream)
                     If String.Compare(lastImageFolder, folder, True) <> 0 Then
-                        imageWriter.WriteLine("#" & folder)
+                        imageWriter.è("#" & folder)
                         lastImageFolder = folder
                     End If
-                    imageWriter.WriteLine(fileName & "::")
+                    imageWriter.è(fileName & "::")
                     imageWriter = Nothing
                 End If
 
 
             Else
                 stream = New System.IO.FileStream(catalogFolder & drive & "_gen_catalog.dat", IO.FileMode.Append)
-                Dim generalWriter As New CatalogWriter(stream)
+                Dim generalWriter As New ìì(stream)
                 If String.Compare(lastGeneralFolder, folder, True) <> 0 Then
-                    generalWriter.WriteLine("#" & folder)
+                    generalWriter.è("#" & folder)
                     lastGeneralFolder = folder
                 End If
-                generalWriter.WriteLine(fileName & "::")
+                generalWriter.è(fileName & "::")
                 generalWriter = Nothing
             End If
             stream.Close()
@@ -374,12 +384,12 @@ Public Class FileIndexer
                     Return False
                 End If
             End If
-            If folder.Length >= internetCacheFolder.Length Then
+            If folder.Length >= internetCacheFolder.Length And internetCacheFolder.Length > 0 Then
                 If String.Compare(folder.Substring(0, internetCacheFolder.Length), internetCacheFolder, True) = 0 Then
                     Return False
                 End If
             End If
-            If folder.Length >= recentFolder.Length Then
+            If folder.Length >= recentFolder.Length And recentFolder.Length > 0 Then
                 If String.Compare(folder.Substring(0, recentFolder.Length), recentFolder, True) = 0 Then
                     Return False
                 End If
@@ -389,12 +399,12 @@ Public Class FileIndexer
                     Return False
                 End If
             End If
-            If folder.Length >= cookiesFolder.Length Then
+            If folder.Length >= cookiesFolder.Length And cookiesFolder.Length > 0 Then
                 If String.Compare(folder.Substring(0, cookiesFolder.Length), cookiesFolder, True) = 0 Then
                     Return False
                 End If
             End If
-            If folder.Length >= historyFolder.Length Then
+            If folder.Length >= historyFolder.Length And historyFolder.Length > 0 Then
                 If String.Compare(folder.Substring(0, historyFolder.Length), historyFolder, True) = 0 Then
                     Return False
                 End If
@@ -467,7 +477,7 @@ Public Class FileIndexer
     Public Sub WatchDrive(ByVal driveLetter As String)
         ' Takes a bare letter such as "E" and watches "E:\" with the same handlers as the
         ' constructor.
-        Watchers(WatcherCount) = New System.IO.FileSystemWatcher(driveLetter & ":\", "*")
+        Watchers(WatcherCount) = New System.IO.FileSystemWatcher(modMain.DriveRoot(driveLetter), "*")
         Watchers(WatcherCount).EnableRaisingEvents = True
         Watchers(WatcherCount).IncludeSubdirectories = True
         AddHandler Watchers(WatcherCount).Renamed, AddressOf OnRenamed

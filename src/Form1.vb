@@ -2,13 +2,13 @@ Imports Microsoft.Win32
 
 Public Class Form1
 
-    Public frm_search As frmSearch
+    Public frm_search As Form2
     Public frm_results As frmResults
     Public thrSearch As System.Threading.Thread
     Public thrIndex As System.Threading.Thread
     Public thrAnimate As System.Threading.Thread
     Public Expanded_int As Integer
-    Public frm_preview As frmPreview
+    Public frm_preview As âï
     Public frm_properties As frmProperties
     Public SearchResult_int As Integer = 0
     Private LastSearchText As String
@@ -31,16 +31,16 @@ Public Class Form1
         Try
             modMain.Initialize()
             modStartup.Initialize()
-            modFlags.frmMain = Me
+            õ.ba = Me
             Me.Location = New Point(640, 0)
             Me.ShowInTaskbar = False
-            frm_search = New frmSearch
+            frm_search = New Form2
             frm_search.Owner = Me
             frm_search.Show()
             frm_results = New frmResults
             frm_results.Owner = Me
             frm_results.Show()
-            frm_preview = New frmPreview
+            frm_preview = New âï
             frm_preview.Owner = Me
             frm_preview.Show()
             frm_properties = New frmProperties
@@ -53,19 +53,19 @@ Public Class Form1
             SearchResult_int = 0
             ' The hash index collection is created before the config loads and indexes are
             ' collected into it.
-            modIndex.GB_HashIndex = New IndexCollection()
+            modIndex.GB_HashIndex = New FileIndexer()
             modConfig.Load_Config()
             modIndex.Collect_AllIndexes_toHash()
             modSearch.SearchProc = New modIndex.SearchProcInfo
             modSearch.IndexProc = New modIndex.SearchProcInfo
             frm_search.Opacity = 1
             modWait.ML_Wait_IsRunning = 1
-            modMain.GB_INSTANCE = Me
+            õ.ba = Me
             modRegistry.SystemTray_Registry()
             ' The flag is cleared and saved as soon as the wizard is shown, so it appears only
             ' once, even if it is closed early.
             If My.Settings.First_Run = True Then
-                Dim WizardFRM = New Wizard_Frm
+                Dim WizardFRM = New Form4
                 WizardFRM.Show()
                 My.Settings.First_Run = False
                 My.Settings.Save()
@@ -74,7 +74,7 @@ Public Class Form1
             If Not IsNothing(frm_results) Then frm_results.Closeall()
             If Not IsNothing(frm_properties) Then frm_properties.Closeall()
             If Not IsNothing(frm_about) Then frm_about.Closeall()
-            If Not IsNothing(frm_search) Then frm_search.Closeall()
+            If Not IsNothing(frm_search) Then frm_search.callclose()
             If Not IsNothing(frm_preview) Then frm_preview.Closeall()
             Me.Close()
         End Try
@@ -97,8 +97,8 @@ Public Class Form1
     Public Sub OnPowerChange(ByVal sender As Object, ByVal e As PowerModeChangedEventArgs)
         Try
             If e.Mode = Microsoft.Win32.PowerModes.Suspend Then
-                modFlags.GB_LaunchSearchThreads = False
-                frm_preview.SearchIdent_int = 1
+                õ.âý = True
+                frm_preview.lx = 1
             End If
         Catch
 
@@ -130,7 +130,7 @@ Public Class Form1
         ElseIf modIndex.BL_ThreadCount = 1 Then
             modSearch.IndexProc.TargetHeight = 567
             modSearch.IndexProc.TargetForm = frm_preview
-            LastSearchText = frm_search.txtSearch.Text
+            LastSearchText = frm_search.TextBox1.Text
             SearchResult_int = 2
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
@@ -141,7 +141,7 @@ Public Class Form1
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
         ElseIf modSearch.WaitState = 0 Then
-            If Not modFlags.GB_IsIndexing Then modWait.CollapseSearch(frm_search)
+            If Not modFlags.GB_IsIndexing Then ó.ã(frm_search)
         End If
     End Sub
 
@@ -179,7 +179,7 @@ Public Class Form1
         frm_results.Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
         frm_preview.AttractionPanel.Location = New Point(Me.Location.X, frm_preview.Location.Y + frm_preview.Height + 5)
         frm_properties.Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
-        modWait.ExpandSearch(frm_search)
+        ó.ì(frm_search)
         frm_search.Invalidate()
         If SearchResult_int > 0 Then
             Expanded_int = 1
@@ -188,6 +188,30 @@ Public Class Form1
             Me.ShowSearchPanel(SearchResult_int)
         End If
         modFlags.GB_IsMoving = False
+    End Sub
+
+    ''' <summary>
+    ''' Opens panel n under the bar (1 frmResults, 2 the results screen, 3 quick launch), closes
+    ''' the others, and grows it to its full height.
+    ''' </summary>
+    Public Sub ShowSearchPanel(ByVal n As Integer)
+        Dim panels() As Form = {frm_results, frm_preview, frm_properties}
+        Dim heights() As Integer = {320, 600, 567}
+        Dim i As Integer
+        For i = 1 To 3
+            If i <> n Then panels(i - 1).Hide()
+        Next
+        modIndex.BL_IndexAddacount = If(n = 1, 1, 0)
+        modIndex.BL_ThreadCount = If(n = 2, 1, 0)
+        modIndex.BL_SearchThreadCount = If(n = 3, 1, 0)
+        SearchResult_int = n
+        panels(n - 1).Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
+        If Not panels(n - 1).Visible Then
+            modSearch.IndexProc.TargetForm = panels(n - 1)
+            modSearch.IndexProc.TargetHeight = heights(n - 1)
+            thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
+            thrAnimate.Start()
+        End If
     End Sub
 
     Public Sub DisableForm()
@@ -235,21 +259,21 @@ Public Class Form1
             Dim files() As String
             ' Clearing is refused while busy or indexing. Nothing is touched unless the insight
             ' folder exists.
-            If Not modFlags.GB_IsBusy And Not modFlags.GB_IsIndexing Then
+            If Not õ.ù And Not modFlags.GB_IsIndexing Then
                 If MessageBox.Show("All the indexes created by InSight would be deleted!.", "InSight", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = DialogResult.OK Then
                     If System.IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight") Then
-                        modIndex.GB_IndexList.Clear()
-                        modIndex.GB_FileList.Clear()
-                        frm_preview.txtPreview.Text = ""
-                        modMain.GB_SearchText = ""
-                        frm_search.txtSearch.Text = ""
+                        ù.ý.Clear()
+                        ù.í.Clear()
+                        frm_preview.íì.Text = ""
+                        õ.ê = ""
+                        frm_search.TextBox1.Text = ""
                         SearchResult_int = 0
                         ' Only the first Count_int items are disposed, then the count is reset to
                         ' zero.
-                        For i = 0 To modIndex.GB_HashIndex.Count_int - 1
-                            modIndex.GB_HashIndex.Items(i).Dispose()
+                        For i = 0 To modIndex.GB_HashIndex.WatcherCount - 1
+                            modIndex.GB_HashIndex.Watchers(i).Dispose()
                         Next
-                        modIndex.GB_HashIndex.Count_int = 0
+                        modIndex.GB_HashIndex.WatcherCount = 0
                         ' Deletes only files directly in the folder, not subfolders. Any exception
                         ' silently stops the remaining steps.
                         files = System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight")
@@ -267,16 +291,16 @@ Public Class Form1
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         ' Because Not binds tighter than Or, the prompt appears when no dialog is open, and also
         ' whenever a search or indexing run is busy, even with a dialog open.
-        If Not (modIndex.BL_DialogOpen = 1) Or modFlags.GB_IsBusy Or modFlags.GB_IsIndexing Then
+        If Not (modIndex.BL_DialogOpen = 1) Or õ.ù Or modFlags.GB_IsIndexing Then
             If MessageBox.Show("InSight will not be able to monitor your files for changes, if closed!." & vbCrLf & "This may cause inaccuracy in the search results.", "InSight", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = DialogResult.OK Then
-                modFlags.GB_MonitorFiles = False
+                õ.âì = False
                 ' Gives a second for the cleared monitor flag to be seen before the forms close.
                 System.Threading.Thread.Sleep(1000)
                 Try
                     frm_results.Closeall()
                     frm_properties.Closeall()
                     frm_about.Closeall()
-                    frm_search.Closeall()
+                    frm_search.callclose()
                     frm_preview.Closeall()
                     Me.Close()
                 Catch ex As Exception
@@ -299,10 +323,10 @@ Public Class Form1
 
     Private Sub VideoPreviewToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles VideoPreviewToolStripMenuItem.Click
         If sender.checked = True Then
-            modFlags.GB_VideoPreview = False
+            õ.ô = False
             sender.checked = False
         Else
-            modFlags.GB_VideoPreview = True
+            õ.ô = True
             sender.checked = True
         End If
     End Sub
@@ -321,13 +345,13 @@ Public Class Form1
         If Not modFlags.GB_IsIndexing Then
             ' Runs on its own thread so the menu does not block, and only when no indexing is
             ' running.
-            Dim shakeThread As New System.Threading.Thread(AddressOf modMain.ShakeIndexes)
+            Dim shakeThread As New System.Threading.Thread(AddressOf CatalogSearch.UpdateCatalogs)
             shakeThread.Start()
         End If
     End Sub
 
     Private Sub Form1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
-        If Not modFlags.GB_Dragging And Not modFlags.GB_IsBusy And Not modFlags.GB_IsIndexing Then
+        If Not modFlags.GB_Dragging And Not õ.ù And Not modFlags.GB_IsIndexing Then
             If modWait.ML_Collapsed = 0 Then
                 Dim pt As Point
                 If Not modFlags.GB_Dragging Then
@@ -336,7 +360,7 @@ Public Class Form1
                     ' MouseLeave also fires when the pointer moves onto a child control, so the
                     ' form collapses only if the pointer is really outside the client area, no
                     ' dialog is open and state is not 12.
-                    If Not Me.ClientRectangle.Contains(pt) And modIndex.BL_DialogOpen = 0 And Not (modFlags.GB_State = 12) Then
+                    If Not Me.ClientRectangle.Contains(pt) And modIndex.BL_DialogOpen = 0 And Not (õ.í = 12) Then
                         modWait.ML_Collapsed = 1
                         modWait.ML_Expanded = 0
                         Me.Collapse()
@@ -347,12 +371,12 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
-        If Not modFlags.GB_Dragging And Not modFlags.GB_IsBusy And Not modFlags.GB_IsIndexing Then
+        If Not modFlags.GB_Dragging And Not õ.ù And Not modFlags.GB_IsIndexing Then
             ' Expanded_int keeps repeated enter events from expanding the bar again.
             If Expanded_int = 0 Then
                 modWait.ML_Collapsed = 0
                 Expanded_int = 1
-                modWait.ExpandSearch(frm_search)
+                ó.ì(frm_search)
                 If SearchResult_int > 0 Then Me.ShowSearchPanel(SearchResult_int)
                 modWait.ML_Expanded = 1
             End If

@@ -37,9 +37,9 @@ Public Class Form2
         ' that would otherwise throw on those cross-thread calls.
         Form.CheckForIllegalCrossThreadCalls = False
 
-        Me.Location = New Point(Form1.getins.getlocation.Location.X + 5, Form1.getins.getlocation.Location.Y + 6)
-        form2callerfade.reverser()
-        ' A foreground thread by default, so it keeps the process alive until fr.gostop turns
+        Me.Location = New Point(Form1.Location.X + 5, Form1.Location.Y + 6)
+        ó.ã(Me)
+        ' A foreground thread by default, so it keeps the process alive until õ.âì turns
         ' False.
         loadthread = New System.Threading.Thread(AddressOf Me.loadtime2)
         loadthread.Start()
@@ -75,8 +75,8 @@ Public Class Form2
 
 
         ' Follows the main window at a 5,6 offset, except while the bar is being dragged.
-        If Not fr.ismoving Then
-            Me.Location = New Point(Form1.getins.getlocation.Location.X + 5, Form1.getins.getlocation.Location.Y + 6)
+        If Not modFlags.GB_Dragging Then
+            Me.Location = New Point(Form1.Location.X + 5, Form1.Location.Y + 6)
         End If
 
 
@@ -113,29 +113,29 @@ Public Class Form2
             ' by digit and must hold entries 0 through 9.
             seconddigits = rem2 Mod 10
             firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(hands(firstdigtis), New Rectangle(52, 0, 15, 32))
-            g.DrawImage(hands(seconddigits), New Rectangle(67, 0, 15, 32))
+            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(52, 0, 15, 32))
+            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(67, 0, 15, 32))
 
             Dim ret As Integer = rems.IndexOf(":")
             rem2 = rems.Substring(0, rems.IndexOf(":"))
             rems = rems.Substring(rems.IndexOf(":") + 1)
             seconddigits = rem2 Mod 10
             firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(hands(firstdigtis), New Rectangle(87, 0, 15, 32))
-            g.DrawImage(hands(seconddigits), New Rectangle(102, 0, 15, 32))
+            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(87, 0, 15, 32))
+            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(102, 0, 15, 32))
 
             ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
             ' makes "." the decimal point in every locale, and Floor yields 7.
             rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
             seconddigits = rem2 Mod 10
             firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(hands(firstdigtis), New Rectangle(122, 0, 15, 32))
-            g.DrawImage(hands(seconddigits), New Rectangle(137, 0, 15, 32))
+            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(122, 0, 15, 32))
+            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(137, 0, 15, 32))
 
             ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
             ' Setting lastchecked to Now blocks further runs until the day changes.
             If Date.Now.Hour = 3 And lastchecked.Day <> Date.Now.Day Then
-                Dim eql As New Thread(AddressOf Form3.checkforl)
+                Dim eql As New Thread(AddressOf CatalogSearch.UpdateCatalogs)
                 eql.Start()
                 lastchecked = Now
             End If
@@ -160,11 +160,11 @@ Public Class Form2
             Me.Label2.Text = CStr(today)
         End If
         thismonth = Date.Now.Month
-        DEC(Me.Label1, thismonth)
+        âÿ.â(Me.Label1, thismonth)
 
-        Do While fr.gostop
+        Do While õ.âì
             Try
-                If Not fr.ismoving And CurrentStyle = 1 And fr.gostop Then
+                If Not modFlags.GB_Dragging And CurrentStyle = 1 And õ.âì Then
                     Style_Analog(newG)
                 End If
 
@@ -209,8 +209,8 @@ Public Class Form2
 
     Private Sub PictureBox5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseUp
 
-        If Not fr.licensewnd Then
-            Form1.getins.getlocation.hide()
+        If Not modIndex.BL_DialogOpen = 1 Then
+            Form1.HideAll()
         End If
 
     End Sub
@@ -222,8 +222,8 @@ Public Class Form2
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
         Me.PictureBox1.Image = My.Resources.settings_icon_enter
 
-        If form2callerfade.FormClicked = 0 And Not fr.licensewnd And Not fr.updateinprog Then
-            Form1.getins.getlocation.configmenu(1)
+        If modIndex.BL_IndexAddacount = 0 And Not modIndex.BL_DialogOpen = 1 And Not õ.ù Then
+            Form1.ShowSearchPanel(1)
         End If
 
 
@@ -233,33 +233,33 @@ Public Class Form2
         Try
             If Not fr.nosco And sender.enabled = True Then
                 Dim ct2 As String = TextBox1.Text
-                fr.getinc.Button1.getinitiated.Text = ""
-                fr.clickf = ct2.ToLower
-                fr.complete = ""
+                Form1.frm_preview.íì.Text = ""
+                õ.ê = ct2.ToLower
+                õ.î = ""
 
                 ' Empty text clears the query state but starts no search.
                 If ct2.Length = 0 Then
                     Exit Sub
                 End If
 
-                fr.getinc.Button1.getsearchicon.Value = 0
+                Form1.frm_preview.íý.Value = 0
 
                 ' With a scan active, the running search is aborted and released before each new
                 ' keystroke starts another.
-                If fr.ActiveScanEnabled Then
-                    Form3.searchput.Abort()
-                    Form3.releasesearch()
-                    Form3.searchput = New Thread(AddressOf Form3.searchfolders)
-                    Form3.searchput.Start()
+                If õ.â Then
+                    CatalogSearch.SearchThread.Abort()
+                    CatalogSearch.CloseCatalog()
+                    CatalogSearch.SearchThread = New Thread(AddressOf CatalogSearch.RunSearch)
+                    CatalogSearch.SearchThread.Start()
                 Else
-                    Form3.searchput = New Thread(AddressOf Form3.searchfolders)
-                    Form3.searchput.Start()
+                    CatalogSearch.SearchThread = New Thread(AddressOf CatalogSearch.RunSearch)
+                    CatalogSearch.SearchThread.Start()
                 End If
 
                 ' Switches the view, then returns focus and the caret to the end of the text so
                 ' typing continues.
-                If form2callerfade.FormSelected = 0 Then
-                    Form3.getform3.formselector(2)
+                If modIndex.BL_ThreadCount = 0 Then
+                    Form1.ShowSearchPanel(2)
                     Me.Focus()
                     TextBox1.Focus()
                     TextBox1.SelectionStart = TextBox1.TextLength
@@ -268,25 +268,25 @@ Public Class Form2
 
                 If fr.musicplaying Then
 
-                    If Not IsNothing(form2callerfade.tx) Then
+                    If Not IsNothing(ù.bc) Then
                         ' Seeking to Duration moves playback to its end before the music controls
                         ' are reset.
-                        form2callerfade.tx.CurrentPosition = form2callerfade.tx.Duration
+                        ù.bc.CurrentPosition = ù.bc.Duration
                     End If
 
-                    Form3.getform3.Button1.buttload.Abort()
-                    Form3.getform3.Button1.bsw = 0
+                    Form1.frm_preview.buttload.Abort()
+                    Form1.frm_preview.bsw = 0
                     fr.musicplaying = False
-                    buttono(Form3.getform3.Button1, 0)
-                    Form3.getform3.Button1.getbackgroundbutton().Image = My.Resources.music_background
-                    Form3.getform3.Button1.getplsButton().Image = My.Resources.play_button
-                    Form3.getform3.Button1.s = 0
+                    buttono(Form1.frm_preview, 0)
+                    Form1.frm_preview.getbackgroundbutton().Image = My.Resources.music_background
+                    Form1.frm_preview.getplsButton().Image = My.Resources.play_button
+                    Form1.frm_preview.s = 0
 
 
                 End If
 
 
-                fr.getinc.Button1.bsw = 0
+                Form1.frm_preview.bsw = 0
 
             End If
 
@@ -295,20 +295,20 @@ Public Class Form2
     End Sub
     Private Sub Form2_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
 
-        If Not fr.ismoving And Not fr.nosco And Not fr.licensewnd Then
-            If gethideToggle = 0 Then
+        If Not modFlags.GB_Dragging And Not fr.nosco And Not modIndex.BL_DialogOpen = 1 Then
+            If modWait.ML_Collapsed = 0 Then
                 Dim mousepos As Point
                 Dim area As Rectangle
-                If Not fr.ismoving Then
+                If Not modFlags.GB_Dragging Then
                     mousepos = New Point(MousePosition.X, MousePosition.Y)
-                    mousepos = Form1.getins.getlocation.PointToClient(mousepos)
-                    area = Form1.getins.getlocation.ClientRectangle
-                    ' Hides only when the cursor is also outside the main window. gethideToggle
+                    mousepos = Form1.PointToClient(mousepos)
+                    area = Form1.ClientRectangle
+                    ' Hides only when the cursor is also outside the main window. modWait.ML_Collapsed
                     ' stays 1 until MouseEnter resets it, so this runs once per exit.
-                    If Not area.Contains(mousepos) And form2callerfade.fadestate = 0 And Not fr.chec2 = 12 Then
-                        gethideToggle = 1
+                    If Not area.Contains(mousepos) And modSearch.WaitState = 0 And Not õ.í = 12 Then
+                        modWait.ML_Collapsed = 1
                         If Not fr.keepvisible Then
-                            Form1.getins.getlocation.starthide()
+                            Form1.Collapse()
                         End If
                     End If
                 End If
@@ -324,18 +324,18 @@ Public Class Form2
 
     Private Sub Form2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
 
-        If Not fr.ismoving And Not fr.nosco And Not fr.licensewnd Then
-            If getshowToggle = 0 Then
-                If Form1.getins.getlocation.shownstate = 0 Then
-                    gethideToggle = 0
+        If Not modFlags.GB_Dragging And Not fr.nosco And Not modIndex.BL_DialogOpen = 1 Then
+            If modWait.ML_Expanded = 0 Then
+                If Form1.Expanded_int = 0 Then
+                    modWait.ML_Collapsed = 0
                     ' shownstate is set before fading in, so repeated enters don't start a second
                     ' fade.
-                    Form1.getins.getlocation.shownstate = 1
-                    fadein(Form1.getins.getlocation.fadetarget)
-                    If Form1.getins.getlocation.openmenu > 0 Then
-                        Form1.getins.getlocation.configmenu(Form1.getins.getlocation.openmenu)
+                    Form1.Expanded_int = 1
+                    ó.ì(Form1.frm_search)
+                    If Form1.SearchResult_int > 0 Then
+                        Form1.ShowSearchPanel(Form1.SearchResult_int)
                     End If
-                    getshowToggle = 1
+                    modWait.ML_Expanded = 1
                 End If
             End If
         End If
@@ -355,8 +355,8 @@ Public Class Form2
     Protected Overrides Function ProcessTabKey(ByVal forward As Boolean) As Boolean
         If TextBox1.Focused Then
             ' Tab from the search box moves focus to getinitiated only for these chec2 values.
-            If fr.chec2 < 8 Or fr.chec2 = 10 Then
-                fr.getinc.Button1.getinitiated.Focus()
+            If õ.í < 8 Or õ.í = 10 Then
+                Form1.frm_preview.íì.Focus()
             End If
         End If
     End Function
@@ -374,10 +374,17 @@ Public Class Form2
         Me.Cursor = Cursors.SizeAll
     End Sub
 
+    Private Sub PictureBox3_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' The drag runs on its own thread, so this thread is free to take the MouseUp that ends it.
+        modFlags.GB_Dragging = True
+        Dim dragThread As New Thread(AddressOf Form1.DragForm)
+        dragThread.Start()
+    End Sub
+
     Private Sub PictureBox3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox3.MouseUp
         Me.Cursor = Cursors.Arrow
         ' Ending the drag lets OnPaint and the clock loop resume repositioning and drawing.
-        fr.ismoving = False
+        modFlags.GB_Dragging = False
     End Sub
 
     Private Sub PictureBox3_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox3.MouseLeave

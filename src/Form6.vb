@@ -58,25 +58,25 @@ Public Class Form6
         Me.form6label(0) = Label1
         Me.form6label(1) = Label2
         ' Places the pop-up 5 px below Form1.ct, lined up with Form1's left edge.
-        Me.Location = New Point(Form1.Location.X, Form1.ct.Location.Y + Form1.ct.Height + 5)
+        Me.Location = New Point(Form1.Location.X, Form1.frm_preview.Location.Y + Form1.frm_preview.Height + 5)
     End Sub
 
     ''' <summary>
     ''' Fades in by 0.01 every 8 ms, stopping at about 0.96 because the check allows one step past
     ''' 0.95. Fades out by 0.01 every 6 ms. A full fade-in takes at least 96 x 8 ms, about 0.77 s.
-    ''' Exceptions are swallowed so the loop keeps running until Form1.stoppedroutine is false.
+    ''' Exceptions are swallowed so the loop keeps running until õ.âì is false.
     ''' </summary>
     Sub form4()
-        While Form1.stoppedroutine
+        While õ.âì
             Try
-                If Form1.showpreview Then
+                If õ.ü Then
                     If Me.Opacity <= 0.95 Then
                         Me.Opacity = Me.Opacity + 0.01
                     End If
                     form6flag = 1
                     Thread.Sleep(8)
                 Else
-                    If Not Form1.showpreview Then
+                    If Not õ.ü Then
                         If form6flag = 1 Then
                             form6flag = 0
                         End If
@@ -292,14 +292,14 @@ Public Class Form6
             Me.format1()
             Thread.Sleep(700)
             Dim i As Integer = 1
-            While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And Form1.stoppedroutine
+            While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And õ.âì
                 Me.timerflag = 1
                 Me.textflag = 1
                 Me.loopflag = 0
                 ' Waits while the current label scrolls, until it reaches y 0 or loopflag passes
                 ' (lines + 1) x 13 ticks. For 7 lines that is 104 ticks, about 3.1 s at 30 ms per
                 ' tick.
-                Do While form6label(i Mod 2).Location.Y > 0 And ((flagi(i Mod 2) + 1) * 13) > Me.loopflag And Form1.showpreview
+                Do While form6label(i Mod 2).Location.Y > 0 And ((flagi(i Mod 2) + 1) * 13) > Me.loopflag And õ.ü
                     Thread.Sleep(5)
                 Loop
                 Me.textflag = 0
@@ -374,7 +374,7 @@ Public Class Form6
             Me.label(5).Text = Me.label(5).Text & dataentry.artist
             Me.label(6).Text = Me.label(6).Text
             Me.obj = 0
-            If Form1.playsongpreview Then
+            If modFlags.GB_AudioPreview Then
                 threadmainsong = New Thread(AddressOf Me.loadmusic)
                 threadmainsong.Start(str)
             End If
@@ -412,7 +412,7 @@ Public Class Form6
             ' Set only after Play succeeds. Playback continues until the preview hides, the app
             ' stops, or the next musicpreview zeroes this flag.
             dataentry.flagdata = 1
-            While Form1.showpreview And Form1.stoppedroutine And dataentry.flagdata = 1
+            While õ.ü And õ.âì And dataentry.flagdata = 1
                 Thread.Sleep(2)
             End While
             If Not IsNothing(actualaudio) Then
@@ -460,14 +460,14 @@ Public Class Form6
         Try
             Me.previewback()
             Me.moviefixedposition()
-            mpegpicker.extractmovie(str, Me)
+            é.è(str, Me)
             Me.BackgroundImage = My.Resources.movie_backdrop
             ' mpegpicker.extractmovie must run first; it fills the width, height, rate, format and
             ' duration read here.
-            Me.label(9).Text = Me.label(9).Text & mpegpicker.width & " x " & mpegpicker.height
-            Me.label(12).Text = mpegpicker.framerate & " Fps "
-            Me.label(13).Text = Me.label(13).Text & mpegpicker.format
-            Me.label(14).Text = mpegpicker.convertduration(mpegpicker.durationactual)
+            Me.label(9).Text = Me.label(9).Text & é.ah & " x " & é.ai
+            Me.label(12).Text = é.aj & " Fps "
+            Me.label(13).Text = Me.label(13).Text & é.ò
+            Me.label(14).Text = é.ã(é.å)
             Me.Invalidate()
         Catch
         End Try
@@ -501,11 +501,11 @@ Public Class Form6
             ' no folders for 7.
             For Each item As String In Directory.GetDirectories(foldername)
                 If flag = 0 Then
-                    Me.Label1.Text = Me.Label1.Text & item.Substring(item.LastIndexOf("\") + 1) & vbNewLine
+                    Me.Label1.Text = Me.Label1.Text & item.Substring(item.LastIndexOf(Path.DirectorySeparatorChar) + 1) & vbNewLine
                     flag = 1
                 Else
                     ' The padding lines each later name up under the first one after the caption.
-                    Me.Label1.Text = Me.Label1.Text & "               " & item.Substring(item.LastIndexOf("\") + 1) & vbNewLine
+                    Me.Label1.Text = Me.Label1.Text & "               " & item.Substring(item.LastIndexOf(Path.DirectorySeparatorChar) + 1) & vbNewLine
 
                 End If
                 count += 1
@@ -517,10 +517,10 @@ Public Class Form6
             Me.Label1.Text = Me.Label1.Text & vbNewLine & "Files     : "
             For Each fileitem As String In Directory.GetFiles(foldername)
                 If flag = 0 Then
-                    Me.Label1.Text = Me.Label1.Text & fileitem.Substring(fileitem.LastIndexOf("\") + 1) & vbNewLine
+                    Me.Label1.Text = Me.Label1.Text & fileitem.Substring(fileitem.LastIndexOf(Path.DirectorySeparatorChar) + 1) & vbNewLine
                     flag = 1
                 Else
-                    Me.Label1.Text = Me.Label1.Text & "              " & fileitem.Substring(fileitem.LastIndexOf("\") + 1) & vbNewLine
+                    Me.Label1.Text = Me.Label1.Text & "              " & fileitem.Substring(fileitem.LastIndexOf(Path.DirectorySeparatorChar) + 1) & vbNewLine
 
                 End If
                 count += 1

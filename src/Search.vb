@@ -21,80 +21,80 @@ Public Class Search
     Public Shared Sub Start(ByVal _query As String)
         ' The flag is set here and cleared only at the end of Run_Search, so a second call while a
         ' search runs is ignored.
-        If Search_Engine.Is_Searching Then Exit Sub
-        Search_Engine.Is_Searching = True
+        If õ.â Then Exit Sub
+        õ.â = True
         ' Last_Index starts at -1, so the first added row gets index 0.
-        Formats.Last_Index = -1
-        For _i As Integer = 0 To Search_Engine.Folder_Positions.Count - 1
-            Search_Engine.Folder_Positions(_i) = -1
+        CatalogSearch.iResultIndex = -1
+        For _i As Integer = 0 To Search_Area.Folder_Positions.Count - 1
+            Search_Area.Folder_Positions(_i) = -1
         Next
-        Results.Items.Clear()
+        ù.í.Clear()
         _search_query = _query
         _search_thread = New System.Threading.Thread(AddressOf Run_Search)
         _search_thread.Start()
     End Sub
 
     Public Shared Sub Run_Search()
-        Results.Items.Clear()
+        ù.í.Clear()
         Status = "Initiating Search."
         _search_query = _search_query.ToLower
         Dim z As Integer = 0
         For Each mb As Outlook.MAPIFolder In Search_Area.Selected_Folders
             _match_count = 0
-            Dim a As New Search_Result
+            Dim a As New âë
             ' The folder title is pushed right with spaces until it spans the 208 pixel header
             ' width.
-            a.Title = Pad_Left(mb.Name, 208, _header_font)
-            _header_index = Formats.Last_Index
+            a.è = Pad_Left(mb.Name, 208, _header_font)
+            _header_index = CatalogSearch.iResultIndex
 
             ' Only mail and contact folders get a header row; row types 13 and 14 mark those
             ' headers.
             If mb.DefaultItemType = Outlook.OlItemType.olMailItem Then
-                Results.Items.Add(a)
-                Formats.Last_Index += 1
-                _header_index = Formats.Last_Index
-                a.Item_Type = 13
+                ù.í.Add(a)
+                CatalogSearch.iResultIndex += 1
+                _header_index = CatalogSearch.iResultIndex
+                a.ý = 13
                 Search_Mails(mb)
             ElseIf mb.DefaultItemType = Outlook.OlItemType.olContactItem Then
-                Results.Items.Add(a)
-                Formats.Last_Index += 1
-                _header_index = Formats.Last_Index
-                a.Item_Type = 14
+                ù.í.Add(a)
+                CatalogSearch.iResultIndex += 1
+                _header_index = CatalogSearch.iResultIndex
+                a.ý = 14
                 Search_Contacts(mb)
             End If
 
             ' The header row is filled in only after the folder is scanned, because the match
             ' count is known only then.
             If _match_count = 0 Then
-                a = Results.Items(_header_index)
-                a.Detail = Pad_Left(("No Results Found"), 219, _small_font)
-                a = New Search_Result
-                a.Title = "  "
-                a.Detail = "__________________________________________"
-                a.Item_Type = 19
-                Results.Items.Add(a)
-                Formats.Last_Index += 1
-                Search_Engine.Has_Updates = True
+                a = ù.í(_header_index)
+                a.ì = Pad_Left(("No Results Found"), 219, _small_font)
+                a = New âë
+                a.è = "  "
+                a.ì = "__________________________________________"
+                a.ý = 19
+                ù.í.Add(a)
+                CatalogSearch.iResultIndex += 1
+                õ.ââ = True
             Else
-                a = Results.Items(_header_index)
-                a.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
-                a = New Search_Result
-                a.Title = "  "
-                a.Detail = "__________________________________________"
-                a.Item_Type = 19
-                Results.Items.Add(a)
-                Formats.Last_Index += 1
-                Search_Engine.Has_Updates = True
+                a = ù.í(_header_index)
+                a.ì = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
+                a = New âë
+                a.è = "  "
+                a.ì = "__________________________________________"
+                a.ý = 19
+                ù.í.Add(a)
+                CatalogSearch.iResultIndex += 1
+                õ.ââ = True
             End If
             ' One entry per selected folder, in selection order. Folder_Positions must have at
             ' least as many slots as there are selected folders; slots not reached keep the -1 set
             ' by Start.
-            Search_Engine.Folder_Positions(z) = _header_index
+            Search_Area.Folder_Positions(z) = _header_index
             z += 1
         Next
 
         Status = ""
-        Search_Engine.Is_Searching = False
+        õ.â = False
     End Sub
 
     Public Shared Sub Search_Contacts(ByVal _mb As Outlook.MAPIFolder)
@@ -118,17 +118,17 @@ Public Class Search
             _s += _c.NickName
             _s += _c.HomeTelephoneNumber
             _s += _c.BusinessTelephoneNumber
-            If utilities.text_match(_s, _search_query) <> -1 Then
-                Dim _results As New Search_Result
-                _results.Title = _c.FullName
-                _results.Detail = _c.Email1Address
+            If ìã.è(_s, _search_query) <> -1 Then
+                Dim _results As New âë
+                _results.è = _c.FullName
+                _results.ì = _c.Email1Address
                 ' _open splits the key at the first "////" into entry id and store id.
-                _results.Key = _c.EntryID & "////" & _mb.StoreID
-                _results.Item_Type = 6 ''In case, folder default item type is contact folder.
-                _results.Is_Selected = False
-                Results.Items.Add(_results)
-                Formats.Last_Index += 1
-                Search_Engine.Has_Updates = True
+                _results.ã = _c.EntryID & "////" & _mb.StoreID
+                _results.ý = 6 ''In case, folder default item type is contact folder.
+                _results.ò = False
+                ù.í.Add(_results)
+                CatalogSearch.iResultIndex += 1
+                õ.ââ = True
                 _match_count += 1
             End If
             _c = _item.GetNext()
@@ -161,19 +161,19 @@ Public Class Search
         ''Open the file stream 
         Dim _fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat", IO.FileMode.Open, IO.FileAccess.Read)
         Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
-        Dim _s As Dictionary_Writer
+        Dim _s As ìì
         ' The empty header goes in first, so the later header writes at offsets 0 and 5 overwrite
         ' it in place.
         _set_empty_header(_temp_fp)
-        _s = New Dictionary_Writer(_temp_fp)
+        _s = New ìì(_temp_fp)
         ' Records start after the 20-byte header.
         _temp_fp.Seek(20, IO.SeekOrigin.Begin)
         _fp.Seek(20, IO.SeekOrigin.Begin)
 
         Dim _date_buffer As Byte() = New Byte(13) {}
         Status = "Scanning through the Mailbox for new Items."
-        _header_index = Formats.Last_Index
-        Search_Engine.Has_Updates = True
+        _header_index = CatalogSearch.iResultIndex
+        õ.ââ = True
         ' Items are walked from the highest index down. New records go into the temp file before
         ' the old ones are copied in after them.
         For local_ii As Integer = _total_item To 1 Step -1
@@ -205,27 +205,27 @@ Public Class Search
                 _total_body = _total_body.ToLower()
                 ' Each record is six words in this order. The copy loop below reads them back in
                 ' the same order.
-                _s.Add(_sender_date)
-                _s.Add(_sender)
-                _s.Add(_subject)
-                _s.Add(_body_search)
-                _s.Add(_item.Item(local_ii).EntryID.ToString())
-                _s.Add(_mb.StoreID.ToString())
+                _s.è(_sender_date)
+                _s.è(_sender)
+                _s.è(_subject)
+                _s.è(_body_search)
+                _s.è(_item.Item(local_ii).EntryID.ToString())
+                _s.è(_mb.StoreID.ToString())
 
-                If utilities.text_match(_total_body, _search_query) <> -1 Then
-                    Dim _res As New Search_Result
-                    _res.Title = _subject
-                    _res.Detail = _sender_date
-                    _res.Item_Type = 7
+                If ìã.è(_total_body, _search_query) <> -1 Then
+                    Dim _res As New âë
+                    _res.è = _subject
+                    _res.ì = _sender_date
+                    _res.ý = 7
                     _res.Sender = _sender
-                    _res.Key = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
-                    _res.Is_Selected = False
-                    Results.Items.Add(_res)
+                    _res.ã = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
+                    _res.ò = False
+                    ù.í.Add(_res)
                     _thread_matches += 1
 
                     _temp_date = _local_backward_less.ToShortDateString
-                    Formats.Last_Index += 1
-                    Search_Engine.Has_Updates = True
+                    CatalogSearch.iResultIndex += 1
+                    õ.ââ = True
                     _match_count += 1
                 End If
             Catch
@@ -242,46 +242,46 @@ Public Class Search
         ''If matches then add it else just skip!!.
         _fp.Seek(20, IO.SeekOrigin.Begin)
 
-        Dim _temp_dictionary As New Dictionary_Reader(_fp)
+        Dim _temp_dictionary As New ìâ(_fp)
         ' Old records are checked against the query and copied after the new ones, so the index
         ' keeps every item it has seen.
-        Do While Not _temp_dictionary.Next_Word()
+        Do While Not _temp_dictionary.â()
             ''Extract the values from the file.
             Try
-                Dim _sender_date As String = _temp_dictionary.Current_Word()
-                _temp_dictionary.Next_Word()
-                Dim _sender As String = _temp_dictionary.Current_Word()
-                _temp_dictionary.Next_Word()
-                Dim _subject As String = _temp_dictionary.Current_Word()
-                _temp_dictionary.Next_Word()
-                Dim _body As String = _temp_dictionary.Current_Word()
-                _temp_dictionary.Next_Word()
-                Dim _entry_id As String = _temp_dictionary.Current_Word()
-                _temp_dictionary.Next_Word()
-                Dim _store_id As String = _temp_dictionary.Current_Word()
-                _s.Add(_sender_date)
-                _s.Add(_sender)
-                _s.Add(_subject)
-                _s.Add(_body)
-                _s.Add(_entry_id)
-                _s.Add(_store_id)
+                Dim _sender_date As String = _temp_dictionary.è()
+                _temp_dictionary.â()
+                Dim _sender As String = _temp_dictionary.è()
+                _temp_dictionary.â()
+                Dim _subject As String = _temp_dictionary.è()
+                _temp_dictionary.â()
+                Dim _body As String = _temp_dictionary.è()
+                _temp_dictionary.â()
+                Dim _entry_id As String = _temp_dictionary.è()
+                _temp_dictionary.â()
+                Dim _store_id As String = _temp_dictionary.è()
+                _s.è(_sender_date)
+                _s.è(_sender)
+                _s.è(_subject)
+                _s.è(_body)
+                _s.è(_entry_id)
+                _s.è(_store_id)
 
                 Dim _temp_body_text As String = _sender & " " & _subject & " " & _body
                 _temp_body_text = _temp_body_text.ToLower()
 
-                If utilities.text_match(_temp_body_text, _search_query) > -1 Then
+                If ìã.è(_temp_body_text, _search_query) > -1 Then
                     _match_count += 1
-                    Dim _res As New Search_Result
-                    _res.Title = _subject
-                    _res.Detail = _sender_date
-                    _res.Key = _entry_id & "////" & _store_id
+                    Dim _res As New âë
+                    _res.è = _subject
+                    _res.ì = _sender_date
+                    _res.ã = _entry_id & "////" & _store_id
                     _res.Sender = _sender
-                    _res.Is_Selected = False
-                    _res.Item_Type = 7
-                    Results.Items.Add(_res)
-                    Formats.Last_Index += 1
+                    _res.ò = False
+                    _res.ý = 7
+                    ù.í.Add(_res)
+                    CatalogSearch.iResultIndex += 1
                     Status = "Found " & _thread_matches & " results."
-                    Search_Engine.Has_Updates = True
+                    õ.ââ = True
                 End If
             Catch
                 ''Decoding error.
@@ -504,11 +504,11 @@ Public Class Search
         Return _num
     End Function
 
-    Public Shared Sub _open(ByVal file_type As Integer, ByRef _source As Search_Result)
+    Public Shared Sub _open(ByVal file_type As Integer, ByRef _source As âë)
         ' Key must contain "////", or the Substring calls throw.
-        Dim _index As Short = _source.Key.IndexOf("////")
-        Dim m_obj0 As Object = _source.Key.Substring(0, _index)
-        Dim m_obj1 As Object = _source.Key.Substring(_index + 4)
+        Dim _index As Short = _source.ã.IndexOf("////")
+        Dim m_obj0 As Object = _source.ã.Substring(0, _index)
+        Dim m_obj1 As Object = _source.ã.Substring(_index + 4)
         Dim _object As New Outlook.Application
         Dim _source_namespace As Outlook.NameSpace = _object.GetNamespace("MAPI")
 

@@ -17,30 +17,30 @@ Partial Public Class TabModes
             ' The box text is kept as the carried-over search only when leaving a text mode (below
             ' 8, or 10), so the placeholder texts of other modes are never reused.
             If õ.í < 8 Or õ.í = 10 Then
-                õ.ê = õ.ba.cn.âù.Text
+                õ.ê = õ.ba.frm_search.TextBox1.Text
             End If
             If mode = 0 Then
-                õ.ba.ct.ll = CInt(ì(õ.ba.ct))
+                õ.ba.frm_preview.ll = CInt(ì(õ.ba.frm_preview))
             ElseIf mode > 0 And mode < 8 Then
-                õ.ba.ct.ll = ShowSearchResults(õ.ba.ct)
+                õ.ba.frm_preview.ll = ShowSearchResults(õ.ba.frm_preview)
             ElseIf mode = 8 Then
-                õ.ba.ct.ll = ý(õ.ba.ct)
+                õ.ba.frm_preview.ll = ý(õ.ba.frm_preview)
             ElseIf mode = 10 Then
-                õ.ba.ct.ll = ò(õ.ba.ct)
+                õ.ba.frm_preview.ll = ò(õ.ba.frm_preview)
             ElseIf mode = 11 Then
-                í(õ.ba.ct)
+                í(õ.ba.frm_preview)
             ElseIf mode = 12 Then
-                CancelSearch(õ.ba.ct)
+                CancelSearch(õ.ba.frm_preview)
             End If
             ' Leaving quick launch undoes CancelSearch: its screen is hidden and the results
             ' screen is made opaque again.
             If õ.í = 12 And Not mode = 12 Then
-                õ.ba.cu.Opacity = 0
-                õ.ba.ct.Opacity = 1
+                õ.ba.frm_properties.Opacity = 0
+                õ.ba.frm_preview.Opacity = 1
                 ù.ò = 1
             ElseIf ù.bd = 1 Then
-                õ.ba.âæ()
-                õ.ba.ct.Opacity = 1
+                õ.ba.ShowMain()
+                õ.ba.frm_preview.Opacity = 1
                 ù.ò = 1
                 ù.bd = 0
             End If
@@ -49,63 +49,63 @@ Partial Public Class TabModes
                 ' the box and filled it with "Quick Launch...", so it is cleared and enabled
                 ' again.
                 If õ.í = 8 Or õ.í > 10 Then
-                    õ.ba.cn.âù.Text = ""
-                    õ.ba.cn.âù.Enabled = True
+                    õ.ba.frm_search.TextBox1.Text = ""
+                    õ.ba.frm_search.TextBox1.Enabled = True
                 End If
                 õ.í = mode
                 If Not õ.ê.Length = 0 Then
-                    âç.ne = -1
+                    CatalogSearch.iResultIndex = -1
                     ' The comparison ignores case. Different text is written back into the box.
                     ' The same text would change nothing, so the search thread is restarted here
                     ' instead.
-                    If Not String.Compare(õ.ba.cn.âù.Text, õ.ê, True) = 0 Then
-                        õ.ba.cn.âù.Text = õ.ê
+                    If Not String.Compare(õ.ba.frm_search.TextBox1.Text, õ.ê, True) = 0 Then
+                        õ.ba.frm_search.TextBox1.Text = õ.ê
                     Else
                         ' A running search is aborted and âç.î is called before a new thread
-                        ' starts, so only one thread is left in âç.nf.
+                        ' starts, so only one thread is left in CatalogSearch.SearchThread.
                         If õ.â Then
-                            âç.nf.Abort()
-                            âç.î()
-                            âç.nf = New Threading.Thread(AddressOf âç.â)
-                            âç.nf.Start()
+                            CatalogSearch.SearchThread.Abort()
+                            CatalogSearch.CloseCatalog()
+                            CatalogSearch.SearchThread = New Threading.Thread(AddressOf CatalogSearch.RunSearch)
+                            CatalogSearch.SearchThread.Start()
                         Else
-                            âç.nf = New Threading.Thread(AddressOf âç.â)
-                            âç.nf.Start()
+                            CatalogSearch.SearchThread = New Threading.Thread(AddressOf CatalogSearch.RunSearch)
+                            CatalogSearch.SearchThread.Start()
                         End If
                     End If
                 Else
                     ' Music mode with no carried-over text shows a hint in the box.
                     If mode = 10 Then
-                        õ.ba.cn.âù.Text = "mp3 or wma"
+                        õ.ba.frm_search.TextBox1.Text = "mp3 or wma"
                     End If
                 End If
             End If
             ' The search button is only live for the file search modes 0 to 7.
             If mode >= 8 Then
-                õ.ba.ct.íú.Image = My.Resources.insight_search_disabled
+                õ.ba.frm_preview.íú.Image = My.Resources.insight_search_disabled
             Else
-                õ.ba.ct.íú.Image = My.Resources.insight_search_button
+                õ.ba.frm_preview.íú.Image = My.Resources.insight_search_button
             End If
             If Not mode = 8 Then
-                õ.ba.ct.îó.Image = My.Resources.outlook_disabled
+                õ.ba.frm_preview.îó.Image = My.Resources.outlook_disabled
             Else
-                õ.ba.ct.îó.Image = My.Resources.outlook_enabled
+                õ.ba.frm_preview.îó.Image = My.Resources.outlook_enabled
             End If
             If Not mode = 10 Then
-                õ.ba.ct.íç.Image = My.Resources.music_disabled
+                õ.ba.frm_preview.íç.Image = My.Resources.music_disabled
             Else
-                õ.ba.ct.íç.Image = My.Resources.music_enabled
+                õ.ba.frm_preview.íç.Image = My.Resources.music_enabled
             End If
             If Not mode = 11 Then
-                õ.ba.ct.íÿ.Image = My.Resources.wiki_disabled
+                õ.ba.frm_preview.íÿ.Image = My.Resources.wiki_disabled
             Else
-                õ.ba.ct.íÿ.Image = My.Resources.wiki_enabled
+                õ.ba.frm_preview.íÿ.Image = My.Resources.wiki_enabled
             End If
             ' While in quick launch the maps tab shows the quick launch image.
             If Not mode = 12 Then
-                õ.ba.ct.êè.Image = My.Resources.maps_disabled
+                õ.ba.frm_preview.êè.Image = My.Resources.maps_disabled
             Else
-                õ.ba.ct.êè.Image = My.Resources.quick_launch_enter
+                õ.ba.frm_preview.êè.Image = My.Resources.quick_launch_enter
             End If
             õ.í = mode
         End If
@@ -143,7 +143,7 @@ Partial Public Class TabModes
         '// Set up the rows that hold the search results
         ' //
         '////////////////////////////////////////////////////////////////////////////
-        âç.ne = -1
+        CatalogSearch.iResultIndex = -1
         Dim top, index As Integer
 
         Dim barImage As New Bitmap(My.Resources.search_results_bar)
@@ -287,7 +287,7 @@ Partial Public Class TabModes
         âô.è(screen)
         '// And update quick launch screen
         õ.ü = False
-        âñ.é(screen, 0)
+        buttono(screen, 0)
 
         screen.îí.Visible = True
         screen.îí.Enabled = True
@@ -358,11 +358,11 @@ Partial Public Class TabModes
         screen.Opacity = 0
         ù.ò = 0
         ù.å = 1
-        õ.ba.cu.Opacity = 1
-        õ.ba.cu.ï()
-        õ.ba.cu.åì.Image = My.Resources.quick_launch_enter
-        õ.ba.cu.ãã = õ.ba.cu.åì
-        õ.ba.cn.âù.Enabled = False
-        õ.ba.cn.âù.Text = "Quick Launch..."
+        õ.ba.frm_properties.Opacity = 1
+        õ.ba.frm_properties.ï()
+        õ.ba.frm_properties.åì.Image = My.Resources.quick_launch_enter
+        õ.ba.frm_properties.ãã = õ.ba.frm_properties.åì
+        õ.ba.frm_search.TextBox1.Enabled = False
+        õ.ba.frm_search.TextBox1.Text = "Quick Launch..."
     End Sub
 End Class

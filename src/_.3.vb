@@ -24,7 +24,7 @@ Module ó
     ''' Switches the panel to the search view. av = 0 records that view, and ã sets it to 1 for the
     ''' other view.
     ''' </summary>
-    Public Sub ì(ByRef panel As âì)
+    Public Sub ì(ByRef panel As Form2)
 
         Try
 
@@ -33,33 +33,33 @@ Module ó
 
             av = 0
             panel.BackgroundImage = My.Resources.search_bar
-            panel.âå.Visible = True
-            panel.âó.Visible = False
-            panel.âñ.Visible = False
-            panel.âù.BringToFront()
-            panel.âé.Visible = True
-            panel.âÿ.Visible = True
-            panel.âí.Visible = False
-            panel.âî.Visible = False
+            panel.PictureBox1.Visible = True
+            panel.Label1.Visible = False
+            panel.Label2.Visible = False
+            panel.TextBox1.BringToFront()
+            panel.PictureBox2.Visible = True
+            panel.PictureBox3.Visible = True
+            panel.PictureBox5.Visible = False
+            panel.PictureBox6.Visible = False
 
-            panel.âù.Visible = True
+            panel.TextBox1.Visible = True
             panel.ResumeLayout(True)
         Catch
         End Try
     End Sub
-    Public Sub ã(ByRef panel As âì)
+    Public Sub ã(ByRef panel As Form2)
 
         Try
             panel.SuspendLayout()
             panel.BackgroundImage = My.Resources.insight_blac
-            panel.âå.Visible = False
-            panel.âé.Visible = False
-            panel.âÿ.Visible = False
-            panel.âù.Visible = False
-            panel.âó.Visible = True
-            panel.âñ.Visible = True
-            panel.âí.Visible = True
-            panel.âî.Visible = True
+            panel.PictureBox1.Visible = False
+            panel.PictureBox2.Visible = False
+            panel.PictureBox3.Visible = False
+            panel.TextBox1.Visible = False
+            panel.Label1.Visible = True
+            panel.Label2.Visible = True
+            panel.PictureBox5.Visible = True
+            panel.PictureBox6.Visible = True
             panel.Invalidate()
             av = 1
             panel.ResumeLayout(True)

@@ -8,7 +8,7 @@ Public Class õ
     Public Shared å As Integer
     Public Shared æ As Integer
     Public Shared é As Integer
-    Public Shared ba As c
+    Public Shared ba As Form1
     Public Shared ï As System.Collections.ArrayList
 
     Public Shared ay As Boolean = False
@@ -42,7 +42,7 @@ Public Class õ
     Public Shared âå As Boolean = False
     ''' <summary>
     ''' Stores the lowercased query and filter in ê and î, the shared fields the search thread
-    ''' reads, then starts âç.â on a new thread. When â is true, the thread already in âç.nf is
+    ''' reads, then starts âç.â on a new thread. When â is true, the thread already in CatalogSearch.SearchThread is
     ''' aborted before the new one starts.
     ''' </summary>
     Public Sub è(ByVal query As String, ByVal filter As String)
@@ -55,14 +55,14 @@ Public Class õ
 
         If â Then
 
-            âç.nf.Abort()
-            âç.nf = New Thread(AddressOf âç.â)
-            âç.nf.Start()
+            CatalogSearch.SearchThread.Abort()
+            CatalogSearch.SearchThread = New Thread(AddressOf CatalogSearch.RunSearch)
+            CatalogSearch.SearchThread.Start()
 
         Else
 
-            âç.nf = New Thread(AddressOf âç.â)
-            âç.nf.Start()
+            CatalogSearch.SearchThread = New Thread(AddressOf CatalogSearch.RunSearch)
+            CatalogSearch.SearchThread.Start()
 
         End If
 

@@ -66,7 +66,7 @@ Module é
     ''' may then start â on a worker thread to animate a preview on target. Any failure ends in the
     ''' empty Catch and leaves those fields as they were.
     ''' </summary>
-    Public Sub è(ByVal fileName As String, ByVal target As Global.âò)
+    Public Sub è(ByVal fileName As String, ByVal target As Global.Form6)
 
         thumbGraphics = Graphics.FromImage(thumbnail)
         thumbGraphics.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor

@@ -10,7 +10,7 @@ Module âô
     Public Sub è(ByRef player As âï)
         Try
             Dim g As Graphics = player.êé.CreateGraphics
-            Dim barWidth As Integer = âñ.õ
+            Dim barWidth As Integer = dataentry.volume
             ' Here / gives a Double, so the fraction is kept until Floor. 3000 gives 29 pixels and
             ' 6000 gives the full 58.
             barWidth = CInt(Math.Floor(barWidth / 6000 * 58))
@@ -27,10 +27,10 @@ Module âô
         Try
 
             ' A ne of -1 marks an empty playlist, and the Else branch then blanks all six labels.
-            If Not (âç.ne = -1) Then
+            If Not (CatalogSearch.iResultIndex = -1) Then
                 'if not first song load
 
-                âñ.â()        'reset metadata variables
+                dataentry.reset()        'reset metadata variables
 
                 track = CType(ù.í.Item(index), âë)
 
@@ -40,53 +40,53 @@ Module âô
                 ' path with no dot makes Substring throw, and the empty Catch then leaves the
                 ' labels as they were.
                 If String.Compare(".mp3", filePath.Substring(filePath.LastIndexOf(".")), True) = 0 Then
-                    âñ.è(filePath, True)
+                    dataentry.mp3(filePath, True)
                 Else
 
-                    âö.è(filePath)
+                    wmaentry.wma(filePath)
                 End If
 
                 'if we didnt pick up the title from the id tag, then use the filename
-                If String.Compare(âñ.ir, "", True) = 0 Then
-                    âñ.ir = filePath.Substring(filePath.LastIndexOf("\") + 1)
+                If String.Compare(dataentry.song, "", True) = 0 Then
+                    dataentry.song = filePath.Substring(filePath.LastIndexOf(System.IO.Path.DirectorySeparatorChar) + 1)
                 Else
                 End If
 
                 ' A title over 30 characters becomes 27 characters plus "...", 30 in total. Artist
                 ' and album become 32 characters plus "...", 35 in total.
-                If âñ.ir.Length > 30 Then
-                    âñ.ir = âñ.ir.Substring(0, 27) + "..."
+                If dataentry.song.Length > 30 Then
+                    dataentry.song = dataentry.song.Substring(0, 27) + "..."
                 End If
 
-                If âñ.iy.Length > 36 Then
-                    âñ.iy = âñ.iy.Substring(0, 32) + "..."
+                If dataentry.artist.Length > 36 Then
+                    dataentry.artist = dataentry.artist.Substring(0, 32) + "..."
                 End If
 
-                If âñ.iu.Length > 36 Then
-                    âñ.iu = âñ.iu.Substring(0, 32) + "..."
+                If dataentry.album.Length > 36 Then
+                    dataentry.album = dataentry.album.Substring(0, 32) + "..."
                 End If
 
-                player.ëó.Text = âñ.ir
-                If Not âñ.iy = "" Then
-                    player.ëñ.Text = âñ.iy
+                player.ëó.Text = dataentry.song
+                If Not dataentry.artist = "" Then
+                    player.ëñ.Text = dataentry.artist
                 Else
                     player.ëñ.Text = "Unknown Artist"
                 End If
 
-                If Not âñ.iu = "" Then
-                    player.ëù.Text = âñ.iu
+                If Not dataentry.album = "" Then
+                    player.ëù.Text = dataentry.album
                 Else
                     player.ëù.Text = "Unknown Album"
                 End If
 
-                If Not âñ.it = "" Then
-                    player.ëú.Text = âñ.it
+                If Not dataentry.year = "" Then
+                    player.ëú.Text = dataentry.year
                 Else
                     player.ëú.Text = "Unknown"
                 End If
 
-                If Not âñ.ja = "" Then
-                    player.ëç.Text = âñ.ja
+                If Not dataentry.track = "" Then
+                    player.ëç.Text = dataentry.track
                 Else
                     player.ëç.Text = "Unknown"
                 End If

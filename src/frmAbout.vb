@@ -1,0 +1,38 @@
+''' <summary>
+''' The About window of the tray menu; one at a time (BL_AboutOpen), hidden rather than closed so
+''' it can be shown again.
+''' </summary>
+Public Class frmAbout
+    Inherits System.Windows.Forms.Form
+
+    Private closing As Boolean = False
+
+    Public Sub New()
+        Me.Text = "About InSight"
+        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.StartPosition = FormStartPosition.CenterScreen
+        Me.ClientSize = New Size(300, 120)
+        Dim about As New Label
+        about.Location = New Point(12, 12)
+        about.AutoSize = True
+        about.Text = "InSight Desktop Search" & vbNewLine & "Version " & Application.ProductVersion & vbNewLine & vbNewLine & "Searches the catalogs of your files, your e-mail" & vbNewLine & "and contacts, and the encyclopedia."
+        Me.Controls.Add(about)
+    End Sub
+
+    Private Sub frmAbout_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        If Me.Visible Then modIndex.BL_AboutOpen = 1 Else modIndex.BL_AboutOpen = 0
+    End Sub
+
+    Private Sub frmAbout_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        If Not closing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
+    End Sub
+
+    Public Sub Closeall()
+        closing = True
+        Me.Owner = Nothing
+        Me.Close()
+    End Sub
+End Class

@@ -1,0 +1,50 @@
+''' <summary>
+''' Grows and shrinks the panels under the bar.
+''' </summary>
+Module modSearch
+    Public SearchProc As modIndex.SearchProcInfo
+    Public IndexProc As modIndex.SearchProcInfo
+    ''' <summary>1 while a panel is being animated.</summary>
+    Public WaitState As Integer = 0
+
+    ''' <summary>
+    ''' An open panel of IndexProc shrinks and hides, and the bar goes back to its clock view
+    ''' when the pointer has left it; a closed one grows to TargetHeight.
+    ''' </summary>
+    Public Sub AnimateForm()
+        Dim target As Form = IndexProc.TargetForm
+        Dim height As Integer = IndexProc.TargetHeight
+        Dim size As Integer
+        WaitState = 1
+        Try
+            If target.Visible And target.Height >= height Then
+                For size = height To 0 Step -height \ 8
+                    SetHeight(target, size)
+                Next
+                target.Invoke(New MethodInvoker(AddressOf target.Hide))
+                If target Is õ.ba.frm_results Then modIndex.BL_IndexAddacount = 0
+                If target Is õ.ba.frm_preview Then modIndex.BL_ThreadCount = 0
+                If target Is õ.ba.frm_properties Then modIndex.BL_SearchThreadCount = 0
+                If modWait.ML_Collapsed = 1 Then õ.ba.Invoke(New MethodInvoker(AddressOf CollapseBar))
+            Else
+                SetHeight(target, 0)
+                target.Invoke(New MethodInvoker(AddressOf target.Show))
+                For size = 0 To height Step height \ 8
+                    SetHeight(target, size)
+                Next
+                SetHeight(target, height)
+            End If
+        Catch
+        End Try
+        WaitState = 0
+    End Sub
+
+    Private Sub CollapseBar()
+        ó.ã(õ.ba.frm_search)
+    End Sub
+
+    Private Sub SetHeight(ByVal target As Form, ByVal height As Integer)
+        target.Invoke(New MethodInvoker(Sub() target.Height = height))
+        System.Threading.Thread.Sleep(10)
+    End Sub
+End Module
