@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The encyclopedia screen of the results screen (mode 11): a search box and button, and the
-''' labels and thumbnail that misc fills in. Its coordinates are those of the results screen.
+''' labels and thumbnail that misc fills in. It fills the results screen below the mode tabs.
 ''' Result(0) is the title, Result(1) the line under it, Result(2) the text beside the thumbnail
 ''' (or the list of meanings, or the "no match" text), Result(4) the text below the thumbnail and
 ''' Result(3) the credit line under the text.
@@ -16,7 +16,7 @@ Public Class Aera
     Private WithEvents searchpicture As New ScreenPicture
 
     Public Sub New()
-        Me.Size = New Size(264, 600)
+        Me.Size = New Size(264, 564)
         Me.BackColor = Color.Black
 
         searchbox.Location = New Point(6, 29)

@@ -207,6 +207,9 @@ Public Class Form1
         SearchResult_int = n
         panels(n - 1).Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
         If Not panels(n - 1).Visible Then
+            ' Shown here, at no height, so that the caller can give the focus back to the bar.
+            panels(n - 1).Height = 0
+            panels(n - 1).Show()
             modSearch.IndexProc.TargetForm = panels(n - 1)
             modSearch.IndexProc.TargetHeight = heights(n - 1)
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)

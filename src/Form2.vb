@@ -80,7 +80,7 @@ Public Class Form2
         End If
 
 
-        If CurrentStyle = 1 Then
+        If ó.av = 1 Then
             Dim newG As Graphics = Me.CreateGraphics()
             Style_Analog(newG)
         End If
@@ -164,7 +164,7 @@ Public Class Form2
 
         Do While õ.âì
             Try
-                If Not modFlags.GB_Dragging And CurrentStyle = 1 And õ.âì Then
+                If Not modFlags.GB_Dragging And ó.av = 1 And õ.âì Then
                     Style_Analog(newG)
                 End If
 

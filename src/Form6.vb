@@ -393,9 +393,9 @@ Public Class Form6
                 Me.PictureBox1.Image = dataentry.image
                 Return True
             End If
-            If System.IO.File.Exists(files.Directory.FullName & "\" & "folder.jpg") Then
+            If System.IO.File.Exists(files.Directory.FullName & Path.DirectorySeparatorChar & "folder.jpg") Then
                 Me.PictureBox1.Visible = True
-                Me.PictureBox1.Image = Bitmap.FromFile(files.Directory.FullName & "\" & "folder.jpg")
+                Me.PictureBox1.Image = Bitmap.FromFile(files.Directory.FullName & Path.DirectorySeparatorChar & "folder.jpg")
                 Return True
             End If
         Catch ex As Exception

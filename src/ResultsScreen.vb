@@ -118,7 +118,7 @@ Public Class âï
         íý.Location = New Point(247, 90)
         íý.Size = New Size(17, 480)
         íý.Minimum = 0
-        îî.Location = New Point(150, 578)
+        îî.Location = New Point(210, 580)
         îî.AutoSize = True
         îî.ForeColor = Color.Gray
         For Each lbl As Label In New Label() {íå, ëî}
@@ -127,7 +127,7 @@ Public Class âï
             lbl.BackColor = Color.Transparent
             lbl.Cursor = Cursors.Hand
         Next
-        ëî.Location = New Point(24, 560)
+        ëî.Location = New Point(110, 580)
         íó.SizeMode = PictureBoxSizeMode.StretchImage
         íó.Cursor = Cursors.Hand
         êé.Location = New Point(180, 180)
@@ -195,7 +195,7 @@ Public Class âï
     ''' </summary>
     Public Shared Sub âõ(ByVal iIndex As Integer, ByVal location As Point)
         If IsNothing(ma(iIndex)) Then Exit Sub
-        ma(iIndex).Invoke(New MethodInvoker(Sub()
+        õ.ba.frm_preview.Invoke(New MethodInvoker(Sub()
                                                 ma(iIndex).Location = location
                                                 ma(iIndex).Image = TabModes.TabImages(iIndex)
                                                 ma(iIndex).Visible = True
@@ -247,7 +247,9 @@ Public Class âï
                 lf(i).Text = row.è
                 lg(i).Text = row.ì
                 li(i).Visible = Not (row.ý = 19 Or row.ý = 13 Or row.ý = 14)
-                If row.ò Then li(i).BackColor = Color.SteelBlue Else li(i).BackColor = Color.Transparent
+                ' A checked row shows the check; an unchecked one an empty box.
+                li(i).BackColor = If(row.ò, Color.Transparent, Color.DimGray)
+                li(i).BackgroundImage = If(row.ò, My.Resources.check, Nothing)
             End If
         Next
         îî.Text = (CatalogSearch.iResultIndex + 1) & " rows"
@@ -292,7 +294,8 @@ Public Class âï
     ''' </summary>
     Private Sub Row_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         Dim row As âë = RowAt(sender)
-        If IsNothing(row) OrElse row.ý = 19 Or row.ý = 13 Or row.ý = 14 Or row.ý = 6 Or row.ý = 7 Then Exit Sub
+        If IsNothing(row) Then Exit Sub
+        If row.ý = 19 Or row.ý = 13 Or row.ý = 14 Or row.ý = 6 Or row.ý = 7 Then Exit Sub
         Dim path As String = row.â & row.è
         Dim extension As String = System.IO.Path.GetExtension(row.è).TrimStart(".").ToLower
         If row.ý = 5 Then
@@ -441,6 +444,13 @@ Public Class âï
         AttractionPanel.Form6close()
         Me.Close()
     End Sub
+
+    ''' <summary>Opening the panel leaves the focus in the bar's search box.</summary>
+    Protected Overrides ReadOnly Property ShowWithoutActivation() As Boolean
+        Get
+            Return True
+        End Get
+    End Property
 
     Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
         Get

@@ -29,6 +29,10 @@ Partial Public Class TabModes
         MailFolderLabel.Visible = True
         MailFolderLabel.Enabled = True
         MailFolderLabel.BringToFront()
+        ' The screen starts empty: the rows of the last file search are not mails.
+        ù.í.Clear()
+        õ.ââ = True
+        screen.StartRows()
         Return rows
     End Function
 

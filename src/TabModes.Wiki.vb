@@ -1,13 +1,20 @@
 Partial Public Class TabModes
 
     ''' <summary>
-    ''' Encyclopedia mode: the screen shows only the encyclopedia screen, created on first use.
+    ''' Encyclopedia mode: the screen shows the encyclopedia screen, created on first use, below
+    ''' the five mode tabs, which stay live so the user can leave. The rows are hidden, so their
+    ''' refresh thread is stopped.
     ''' </summary>
     Private Shared Sub í(ByRef screen As âï)
         HideAllControls(screen)
+        StopSearchThread(screen)
+        For Each tab As PictureBox In New PictureBox() {screen.íú, screen.îó, screen.íç, screen.íÿ, screen.êè}
+            tab.Visible = True
+            tab.Enabled = True
+        Next
         If IsNothing(misc.firefox) Then
             misc.firefox = New Aera
-            misc.firefox.Location = New Point(0, 0)
+            misc.firefox.Location = New Point(0, 36)
             screen.Controls.Add(misc.firefox)
         End If
         misc.firefox.Visible = True

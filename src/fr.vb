@@ -6,8 +6,6 @@ Module fr
     Public keepvisible As Boolean = False
     ''' <summary>True while the music player plays a song.</summary>
     Public musicplaying As Boolean = False
-    ''' <summary>The clock's style; style 1 draws the digits.</summary>
-    Public CurrentStyle As Integer = 1
 
     ''' <summary>
     ''' Shows the player's elapsed time, mm:ss in the digits lk, in its time box êì.
