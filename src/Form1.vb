@@ -217,6 +217,19 @@ Public Class Form1
         End If
     End Sub
 
+    ''' <summary>
+    ''' True while the pointer is on the bar or on the panel open under it, which the pointer
+    ''' reaches from the bar.
+    ''' </summary>
+    Public Function PointerOnBar() As Boolean
+        Dim pt As Point = System.Windows.Forms.Control.MousePosition
+        If Me.Bounds.Contains(pt) Then Return True
+        For Each panel As Form In New Form() {frm_results, frm_preview, frm_properties}
+            If panel.Visible AndAlso panel.Bounds.Contains(pt) Then Return True
+        Next
+        Return False
+    End Function
+
     Public Sub DisableForm()
         Me.Enabled = False
     End Sub
@@ -353,7 +366,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Form1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
+    Friend Sub Form1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         If Not modFlags.GB_Dragging And Not õ.ù And Not modFlags.GB_IsIndexing Then
             If modWait.ML_Collapsed = 0 Then
                 Dim pt As Point
@@ -363,7 +376,7 @@ Public Class Form1
                     ' MouseLeave also fires when the pointer moves onto a child control, so the
                     ' form collapses only if the pointer is really outside the client area, no
                     ' dialog is open and state is not 12.
-                    If Not Me.ClientRectangle.Contains(pt) And modIndex.BL_DialogOpen = 0 And Not (õ.í = 12) Then
+                    If Not PointerOnBar() And modIndex.BL_DialogOpen = 0 And Not (õ.í = 12) Then
                         modWait.ML_Collapsed = 1
                         modWait.ML_Expanded = 0
                         Me.Collapse()

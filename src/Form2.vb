@@ -305,7 +305,7 @@ Public Class Form2
                     area = Form1.ClientRectangle
                     ' Hides only when the cursor is also outside the main window. modWait.ML_Collapsed
                     ' stays 1 until MouseEnter resets it, so this runs once per exit.
-                    If Not area.Contains(mousepos) And modSearch.WaitState = 0 And Not õ.í = 12 Then
+                    If Not Form1.PointerOnBar() And modSearch.WaitState = 0 And Not õ.í = 12 Then
                         modWait.ML_Collapsed = 1
                         If Not fr.keepvisible Then
                             Form1.Collapse()

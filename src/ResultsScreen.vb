@@ -150,6 +150,11 @@ Public Class âï
         ëí.Size = New Size(264, 600)
         ëí.Image = My.Resources.search_results_bar
         Me.Controls.AddRange(New Control() {íì, íý, îî, íå, ëî, íó, êé, êì, íí, íî, íñ, íù, êù, ëó, ëñ, ëù, ëú, ëç, ëÿ, musicBackground, îí, ëí})
+        ' Leaving the screen, from itself or from any of its controls, is leaving the bar.
+        AddHandler Me.MouseLeave, AddressOf Screen_MouseLeave
+        For Each ctl As Control In Me.Controls
+            AddHandler ctl.MouseLeave, AddressOf Screen_MouseLeave
+        Next
         TabModes.HideAllControls(Me)
         âô.ì(Me)
         âô.ã(Me)
@@ -157,7 +162,8 @@ Public Class âï
     End Sub
 
     Private Sub âï_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' The pop-up places itself under this screen, so it is made once the bar holds it.
+        ' The pop-up places itself under this screen, so it is made once the screen is in its place.
+        Me.Location = New Point(Form1.Location.X + 5, Form1.Location.Y + 41)
         AttractionPanel = New Form6
         TabModes.UpdateTabBitmaps(Me)
         TabModes.SwitchMode(0)
@@ -297,6 +303,8 @@ Public Class âï
         If IsNothing(row) Then Exit Sub
         If row.ý = 19 Or row.ý = 13 Or row.ý = 14 Or row.ý = 6 Or row.ý = 7 Then Exit Sub
         Dim path As String = row.â & row.è
+        ' Set first: the music preview's player runs while it is set.
+        õ.ü = True
         Dim extension As String = System.IO.Path.GetExtension(row.è).TrimStart(".").ToLower
         If row.ý = 5 Then
             AttractionPanel.folderpreviewshow(row.â)
@@ -311,14 +319,18 @@ Public Class âï
         ElseIf Array.IndexOf(New String() {"txt", "xml", "html", "htm", "rtf", "ini", "log", "csv"}, extension) >= 0 Then
             AttractionPanel.textpreview(path)
         Else
+            õ.ü = False
             Exit Sub
         End If
         AttractionPanel.Location = New Point(Me.Location.X - 5, Me.Location.Y + Me.Height + 5)
-        õ.ü = True
     End Sub
 
     Private Sub Row_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
         õ.ü = False
+    End Sub
+
+    Private Sub Screen_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+        If Not õ.ba.PointerOnBar() Then õ.ba.Form1_MouseLeave(sender, e)
     End Sub
 
     Private Sub Bar_Click(ByVal sender As Object, ByVal e As EventArgs)
