@@ -195,6 +195,11 @@ Public Class Form1
     ''' the others, and grows it to its full height.
     ''' </summary>
     Public Sub ShowSearchPanel(ByVal n As Integer)
+        ' DragForm runs on its own thread; the panels are shown on the bar's.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Integer)(AddressOf ShowSearchPanel), n)
+            Exit Sub
+        End If
         Dim panels() As Form = {frm_results, frm_preview, frm_properties}
         Dim heights() As Integer = {320, 600, 567}
         Dim i As Integer
