@@ -237,14 +237,21 @@ Public Class âï
     ''' </summary>
     Public Sub ShowRows()
         Dim first As Integer = 0
-        Dim count As Integer = ù.í.Count
+        ' The search thread refills ù.í meanwhile, so the rows come from a copy of it.
+        Dim rows() As Object
+        Try
+            rows = ù.í.ToArray()
+        Catch
+            Exit Sub
+        End Try
+        Dim count As Integer = rows.Length
         If íý.Visible Then
             íý.Maximum = Math.Max(0, count - 1)
             first = íý.Value
         End If
         For i As Integer = 0 To ll - 1
             Dim row As âë = Nothing
-            If first + i < count Then row = CType(ù.í(first + i), âë)
+            If first + i < count Then row = CType(rows(first + i), âë)
             If IsNothing(row) Then
                 lf(i).Text = ""
                 lg(i).Text = ""
