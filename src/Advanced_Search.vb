@@ -7,6 +7,8 @@ Public Class Advanced_Search
     Private Folders As New ArrayList
 
     Private Sub Advanced_Search_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The pointer leaves the bar and its screen to reach this window; they stay open meanwhile.
+        modIndex.BL_DialogOpen = 1
         Dim session As Microsoft.Office.Interop.Outlook.NameSpace = New Microsoft.Office.Interop.Outlook.Application().GetNamespace("MAPI")
         For Each store As Microsoft.Office.Interop.Outlook.MAPIFolder In session.Folders
             For Each folder As Microsoft.Office.Interop.Outlook.MAPIFolder In store.Folders
@@ -24,5 +26,9 @@ Public Class Advanced_Search
             Search_Area.Folder_Positions.Add(-1)
         Next
         Me.Close()
+    End Sub
+
+    Private Sub Advanced_Search_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        modIndex.BL_DialogOpen = 0
     End Sub
 End Class

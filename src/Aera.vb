@@ -16,7 +16,7 @@ Public Class Aera
     Private WithEvents searchpicture As New ScreenPicture
 
     Public Sub New()
-        Me.Size = New Size(264, 564)
+        Me.Size = New Size(264, 600)
         Me.BackColor = Color.Black
 
         searchbox.Location = New Point(6, 29)

@@ -201,7 +201,7 @@ Public Class Form1
             Exit Sub
         End If
         Dim panels() As Form = {frm_results, frm_preview, frm_properties}
-        Dim heights() As Integer = {320, 600, 567}
+        Dim heights() As Integer = {320, 636, 567}
         Dim i As Integer
         For i = 1 To 3
             If i <> n Then panels(i - 1).Hide()

@@ -16,8 +16,8 @@ Public Class âï
     ''' <summary>Number of rows the current mode shows.</summary>
     Public ll As Integer = 0
     Public WithEvents íý As New VScrollBar
-    ''' <summary>The box at the top; typing in the bar clears it.</summary>
-    Public íì As New TextBox
+    ''' <summary>The filter box at the top; typing in the bar clears it, Tab from the bar reaches it.</summary>
+    Public WithEvents íì As New TextBox
     Public WithEvents íú As New PictureBox
     Public WithEvents îó As New PictureBox
     Public WithEvents íç As New PictureBox
@@ -71,11 +71,11 @@ Public Class âï
         Me.ShowInTaskbar = False
         Me.BackColor = Color.Black
         Me.StartPosition = FormStartPosition.Manual
-        Me.ClientSize = New Size(264, 600)
+        Me.ClientSize = New Size(264, 636)
         Dim i As Integer
         Dim tabs() As PictureBox = {íú, îó, íç, íÿ, êè}
         For i = 0 To 4
-            tabs(i).Location = New Point(4 + 34 * i, 2)
+            tabs(i).Location = New Point(4 + 34 * i, 602)
             tabs(i).Size = New Size(32, 32)
             tabs(i).SizeMode = PictureBoxSizeMode.StretchImage
             tabs(i).Cursor = Cursors.Hand
@@ -143,11 +143,11 @@ Public Class âï
             lbl.ForeColor = Color.White
             lbl.BackColor = Color.Transparent
         Next
-        îí.Location = New Point(0, 0)
+        îí.Location = New Point(0, 600)
         îí.Size = New Size(264, 36)
         îí.BackColor = Color.Black
         ëí.Location = New Point(0, 0)
-        ëí.Size = New Size(264, 600)
+        ëí.Size = New Size(264, 636)
         ëí.Image = My.Resources.search_results_bar
         Me.Controls.AddRange(New Control() {íì, íý, îî, íå, ëî, íó, êé, êì, íí, íî, íñ, íù, êù, ëó, ëñ, ëù, ëú, ëç, ëÿ, musicBackground, îí, ëí})
         ' Leaving the screen, from itself or from any of its controls, is leaving the bar.
@@ -259,7 +259,7 @@ Public Class âï
             Else
                 lf(i).Text = row.è
                 lg(i).Text = row.ì
-                li(i).Visible = Not (row.ý = 19 Or row.ý = 13 Or row.ý = 14)
+                li(i).Visible = õ.í <> 10 And Not (row.ý = 19 Or row.ý = 13 Or row.ý = 14)
                 ' A checked row shows the check; an unchecked one an empty box.
                 li(i).BackColor = If(row.ò, Color.Transparent, Color.DimGray)
                 li(i).BackgroundImage = If(row.ò, My.Resources.check, Nothing)
@@ -336,7 +336,7 @@ Public Class âï
         õ.ü = False
     End Sub
 
-    Private Sub Screen_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+    Friend Sub Screen_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
         If Not õ.ba.PointerOnBar() Then õ.ba.Form1_MouseLeave(sender, e)
     End Sub
 
@@ -366,6 +366,17 @@ Public Class âï
     End Sub
     Private Sub êè_Click(ByVal sender As Object, ByVal e As EventArgs) Handles êè.Click
         TabModes.SwitchMode(12)
+    End Sub
+
+    ''' <summary>
+    ''' The filter of the search ("@d" a drive, "@text" a folder, "-text" a name left out, "a or b")
+    ''' runs the search again with the bar's query.
+    ''' </summary>
+    Private Sub íì_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles íì.TextChanged
+        If íì.Focused And (õ.í < 8 Or õ.í = 10) Then
+            Dim search As New õ
+            search.è(õ.ba.frm_search.TextBox1.Text, íì.Text)
+        End If
     End Sub
 
     Private Sub íý_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles íý.ValueChanged

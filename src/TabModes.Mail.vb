@@ -25,6 +25,7 @@ Partial Public Class TabModes
             AddHandler MailFolderLabel.MouseLeave, AddressOf Search_GUI.mouse_exit
             AddHandler screen.íì.KeyDown, AddressOf MailQuery_KeyDown
             screen.Controls.Add(MailFolderLabel)
+            AddHandler MailFolderLabel.MouseLeave, AddressOf screen.Screen_MouseLeave
         End If
         MailFolderLabel.Visible = True
         MailFolderLabel.Enabled = True

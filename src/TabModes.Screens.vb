@@ -34,6 +34,11 @@ Partial Public Class TabModes
         Dim index As Integer
         HideAllControls(screen)
         EnterMusicMode(screen)
+        For Each trackLabel As Label In screen.lj
+            trackLabel.Visible = True
+            trackLabel.BringToFront()
+        Next
+        screen.ëÿ.Visible = False
         screen.getbackgroundbutton().Visible = True
         screen.getbackgroundbutton().SendToBack()
         For index = 0 To 14

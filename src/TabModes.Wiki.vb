@@ -1,7 +1,7 @@
 Partial Public Class TabModes
 
     ''' <summary>
-    ''' Encyclopedia mode: the screen shows the encyclopedia screen, created on first use, below
+    ''' Encyclopedia mode: the screen shows the encyclopedia screen, created on first use, above
     ''' the five mode tabs, which stay live so the user can leave. The rows are hidden, so their
     ''' refresh thread is stopped.
     ''' </summary>
@@ -14,7 +14,7 @@ Partial Public Class TabModes
         Next
         If IsNothing(misc.firefox) Then
             misc.firefox = New Aera
-            misc.firefox.Location = New Point(0, 36)
+            misc.firefox.Location = New Point(0, 0)
             screen.Controls.Add(misc.firefox)
         End If
         misc.firefox.Visible = True

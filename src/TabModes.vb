@@ -171,7 +171,7 @@ Partial Public Class TabModes
             screen.li(index).Visible = True
             screen.lf(index).Text = ""
             screen.lg(index).Text = ""
-            screen.lg(index).ForeColor = System.Drawing.Color.FromArgb(0, 120, 120, 120)
+            screen.lg(index).ForeColor = System.Drawing.Color.FromArgb(120, 120, 120)
             screen.lf(index).ForeColor = System.Drawing.Color.Snow
             screen.lf(index).Font = TitleFont
             screen.lg(index).Font = DescriptionFont

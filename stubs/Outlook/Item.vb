@@ -126,8 +126,11 @@ Friend Module ItemFile
         box.Text = text.ToString()
         Dim window As New System.Windows.Forms.Form
         window.Text = title
+        ' A tool window: Mono draws its title bar itself, so the title shows without a window manager.
+        window.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
         window.ClientSize = New System.Drawing.Size(420, 300)
         window.Controls.Add(box)
         window.Show()
+        box.Select(0, 0)
     End Sub
 End Module
