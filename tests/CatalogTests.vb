@@ -14,7 +14,7 @@ Public Class CatalogTests
         modConfig.Load_Config()
         modMain.Initialize()
         ù.ý("/") = 0
-        dir = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/t" & System.IO.Path.GetRandomFileName()).FullName & "/"
+        dir = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/t" & Guid.NewGuid().ToString("N")).FullName & "/"
         indexer = New FileIndexer()
         indexer.StopIndexing()
         õ.î = ""

@@ -1,0 +1,137 @@
+''' <summary>
+''' The bar as the program starts it: the default Form1, loaded, with its search bar and panels.
+''' </summary>
+Public Class BarFixture
+    Implements IDisposable
+    Public ReadOnly Bar As Form1
+
+    Public Sub New()
+        Dim forms As Object = GetType(Form1).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Bar = CType(forms.GetType.GetProperty("Form1").GetValue(forms), Form1)
+        Bar.Show()
+        BarTests.Pump(Function() Not Bar.frm_preview.Visible)
+        ' The program's own indexer would write the other tests' files into the catalogs meanwhile.
+        modIndex.GB_HashIndex.StopIndexing()
+        For i As Integer = 0 To modIndex.GB_HashIndex.WatcherCount - 1
+            modIndex.GB_HashIndex.Watchers(i).Dispose()
+        Next
+    End Sub
+
+    ''' <summary>As Exit does: the running flag is cleared, so every worker loop ends.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        õ.âì = False
+    End Sub
+End Class
+
+Public Class BarTests
+    Implements IClassFixture(Of BarFixture)
+    Private ReadOnly bar As Form1
+
+    Public Sub New(ByVal fixture As BarFixture)
+        bar = fixture.Bar
+    End Sub
+
+    ''' <summary>Runs the bar's messages until the condition holds, five seconds at most.</summary>
+    Public Shared Sub Pump(ByVal condition As Func(Of Boolean))
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do Until condition() Or watch.ElapsedMilliseconds > 5000
+            Application.DoEvents()
+            System.Threading.Thread.Sleep(10)
+        Loop
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsTheClockViewAndNoPanel()
+        Assert.Same(bar, õ.ba)
+        Assert.Equal(New Point(640, 0), bar.Location)
+        Assert.NotNull(âÿ.nv(9))
+        Assert.Equal(1, ó.av)
+        Assert.False(bar.frm_search.TextBox1.Visible)
+        Assert.Equal(Date.Now.Day.ToString("00"), bar.frm_search.Label2.Text)
+        Assert.False(bar.frm_results.Visible Or bar.frm_preview.Visible Or bar.frm_properties.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PanelsOpenOneAtATimeAndCollapseRemembersTheOpenOne()
+        ó.ì(bar.frm_search)
+        bar.ShowSearchPanel(1)
+        Pump(Function() bar.frm_results.Height = 320)
+        Assert.Equal(1, modIndex.BL_IndexAddacount)
+        ' Typing opens the results screen in place of the settings.
+        bar.frm_search.TextBox1.Text = "zz"
+        Pump(Function() Not CatalogSearch.SearchThread.IsAlive)
+        Pump(Function() bar.frm_preview.Height = 636)
+        Assert.False(bar.frm_results.Visible)
+        Assert.Equal({0, 1}, {modIndex.BL_IndexAddacount, modIndex.BL_ThreadCount})
+        Assert.Equal(New Point(645, 41), bar.frm_preview.Location)
+        modWait.ML_Collapsed = 1
+        bar.Collapse()
+        Pump(Function() Not bar.frm_preview.Visible)
+        Assert.Equal(2, bar.SearchResult_int)
+        Assert.Equal(0, modIndex.BL_ThreadCount)
+        Pump(Function() ó.av = 1)
+        Assert.Equal(1, ó.av)
+        modWait.ML_Collapsed = 0
+    End Sub
+
+    <Fact>
+    Public Sub HideIconHidesTheBarAndOpenShowsIt()
+        bar.HideAll()
+        Assert.False(bar.Visible Or bar.frm_search.Visible)
+        bar.ShowMain()
+        Assert.True(bar.Visible And bar.frm_search.Visible)
+        ' With a dialog open the bar stays.
+        modIndex.BL_DialogOpen = 1
+        bar.HideAll()
+        modIndex.BL_DialogOpen = 0
+        Assert.True(bar.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewMenuItemsTurnTheirFlagsOffAndOn()
+        For Each pair In {Tuple.Create("EnableAudioToolStripMenuItem_Click", "EnableAudioToolStripMenuItem"), Tuple.Create("VideoPreviewToolStripMenuItem_Click", "VideoPreviewToolStripMenuItem")}
+            Dim item As ToolStripMenuItem = CType(GetType(Form1).GetField("_" & pair.Item2, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(bar), ToolStripMenuItem)
+            Dim click As Reflection.MethodInfo = GetType(Form1).GetMethod(pair.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            click.Invoke(bar, {item, EventArgs.Empty})
+            Assert.False(item.Checked)
+            Assert.False(If(pair.Item1.StartsWith("Enable"), modFlags.GB_AudioPreview, õ.ô))
+            click.Invoke(bar, {item, EventArgs.Empty})
+            Assert.True(item.Checked And modFlags.GB_AudioPreview And õ.ô)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ShakeIndexesDropsFilesThatAreGone()
+        System.IO.Directory.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight", True)
+        modConfig.Load_Config()
+        Dim dir As String = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/s" & Guid.NewGuid().ToString("N")).FullName & "/"
+        ' Its worker pauses for the update, which waits for that.
+        Dim indexer As New FileIndexer
+        System.IO.File.WriteAllText(dir & "shakekept.txt", "x")
+        System.IO.File.WriteAllText(dir & "shakegone.txt", "x")
+        indexer.ProcessFile(dir & "shakekept.txt")
+        indexer.ProcessFile(dir & "shakegone.txt")
+        System.IO.File.Delete(dir & "shakegone.txt")
+        ù.ý("/") = 0
+        CatalogSearch.UpdateCatalogs()
+        indexer.StopIndexing()
+        õ.í = 4
+        õ.ê = "shake"
+        õ.î = ""
+        CatalogSearch.RunSearch()
+        Assert.Equal({"shakekept.txt"}, (From row As âë In ù.í Select row.è).ToArray())
+        Assert.False(õ.ù)
+    End Sub
+
+    <Fact>
+    Public Sub SuspendStopsNewSearches()
+        bar.OnPowerChange(Nothing, New Microsoft.Win32.PowerModeChangedEventArgs(Microsoft.Win32.PowerModes.Suspend))
+        õ.í = 0
+        õ.ê = "a"
+        CatalogSearch.RunSearch()
+        õ.âý = False
+        Assert.Empty(ù.í)
+        Assert.Equal(1, bar.frm_preview.lx)
+    End Sub
+End Class
