@@ -8,6 +8,7 @@ Public Class BarFixture
     Public Sub New()
         Dim forms As Object = GetType(Form1).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Bar = CType(forms.GetType.GetProperty("Form1").GetValue(forms), Form1)
+        System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
         Bar.Show()
         BarTests.Pump(Function() Not Bar.frm_preview.Visible)
         ' The program's own indexer would write the other tests' files into the catalogs meanwhile.

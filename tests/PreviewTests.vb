@@ -9,7 +9,8 @@ Public Class PreviewTests
         If IsNothing(popup) Then
             ' Form6 places itself under the results screen of the default Form1.
             Dim forms As Object = GetType(Form1).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-            CType(forms.GetType.GetProperty("Form1").GetValue(forms), Form1).frm_preview = New âï
+            Dim bar As Form1 = CType(forms.GetType.GetProperty("Form1").GetValue(forms), Form1)
+            If IsNothing(bar.frm_preview) Then bar.frm_preview = New âï
             popup = New Form6
         End If
         Return popup
