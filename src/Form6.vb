@@ -57,7 +57,7 @@ Public Class Form6
         Me.Visible = True
         Me.form6label(0) = Label1
         Me.form6label(1) = Label2
-        ' Places the pop-up 5 px below Form1.ct, lined up with Form1's left edge.
+        ' Places the pop-up 5 px below the results screen, lined up with Form1's left edge.
         Me.Location = New Point(Form1.Location.X, Form1.frm_preview.Location.Y + Form1.frm_preview.Height + 5)
     End Sub
 
