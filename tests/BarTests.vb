@@ -16,6 +16,8 @@ Public Class BarFixture
         For i As Integer = 0 To modIndex.GB_HashIndex.WatcherCount - 1
             modIndex.GB_HashIndex.Watchers(i).Dispose()
         Next
+        ' Its sweep of the home folder ends with it.
+        modFlags.GB_IsIndexing = False
     End Sub
 
     ''' <summary>As Exit does: the running flag is cleared, so every worker loop ends.</summary>
@@ -134,5 +136,57 @@ Public Class BarTests
         õ.âý = False
         Assert.Empty(ù.í)
         Assert.Equal(1, bar.frm_preview.lx)
+    End Sub
+    ''' <summary>Answers OK to the message box the bar is about to show.</summary>
+    Private Shared Sub AnswerOk()
+        Dim answer As New System.Threading.Thread(Sub()
+                                                      System.Threading.Thread.Sleep(500)
+                                                      For Each form As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                                          If form.Modal Then form.Invoke(New MethodInvoker(Sub() form.DialogResult = DialogResult.OK))
+                                                      Next
+                                                  End Sub)
+        answer.IsBackground = True
+        answer.Start()
+    End Sub
+
+    <Fact>
+    Public Sub ClearIndexesDeletesTheCatalogsAndEmptiesTheLists()
+        System.IO.File.WriteAllText(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight/_gen_catalog.dat", "x")
+        ù.í.Add(New âë)
+        AnswerOk()
+        GetType(Form1).GetMethod("ClearIndexesToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {Nothing, EventArgs.Empty})
+        Assert.Empty(System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight"))
+        Assert.Empty(ù.í)
+        Assert.Equal(0, ù.ý.Count)
+        Assert.Equal(0, modIndex.GB_HashIndex.WatcherCount)
+    End Sub
+
+    <Fact>
+    Public Sub MusicPlaysAndTypingStopsIt()
+        ' An mp3 of 128 kbit/s frames, ten seconds long.
+        Dim song As String = System.IO.Path.GetTempFileName() & ".mp3"
+        Dim data(159999) As Byte
+        data(0) = &HFF : data(1) = &HFB : data(2) = &H90 : data(3) = &H64
+        System.IO.File.WriteAllBytes(song, data)
+        Dim track As New âë
+        track.â = System.IO.Path.GetDirectoryName(song) & "/"
+        track.è = System.IO.Path.GetFileName(song)
+        ù.í.Clear()
+        ù.í.Add(track)
+        Dim screen As âï = bar.frm_preview
+        screen.s = 0
+        GetType(âï).GetMethod("íó_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(screen, {Nothing, EventArgs.Empty})
+        Pump(Function() Not IsNothing(ù.bc) AndAlso ù.bc.CurrentPosition >= 1)
+        Assert.True(fr.musicplaying And ù.bc.Playing)
+        Assert.Equal(1, screen.bsw)
+        bar.frm_search.TextBox1.Text = "stop"
+        Pump(Function() Not fr.musicplaying And Not CatalogSearch.SearchThread.IsAlive)
+        Assert.False(ù.bc.Playing)
+        Assert.Equal(0, screen.bsw)
+        ' The playlist is written as the paths of its tracks.
+        ù.í.Clear()
+        ù.í.Add(track)
+        screen.WritePlaylist(song & ".m3u")
+        Assert.Equal({song}, System.IO.File.ReadAllLines(song & ".m3u"))
     End Sub
 End Class
