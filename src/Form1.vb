@@ -263,7 +263,9 @@ Public Class Form1
     End Sub
 
     Private Sub AboutInSightToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AboutInSightToolStripMenuItem.Click
-        If modIndex.BL_AboutOpen = 0 Then frm_about.Show()
+        ' The tray icon is the bar's one NotifyIcon field.
+        Dim trayIcon As Object = GetType(Form1).GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).First(Function(f) f.FieldType Is GetType(NotifyIcon)).GetValue(Me)
+        If modIndex.BL_AboutOpen = 0 Then frm_about.ShowAbout(sender.Text, trayIcon.Text)
     End Sub
 
     Private Sub HomepageToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HomepageToolStripMenuItem.Click

@@ -6,17 +6,25 @@ Public Class frmAbout
     Inherits System.Windows.Forms.Form
 
     Private closing As Boolean = False
+    Private about As New Label
 
     Public Sub New()
-        Me.Text = "About InSight"
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.StartPosition = FormStartPosition.CenterScreen
         Me.ClientSize = New Size(300, 120)
-        Dim about As New Label
         about.Location = New Point(12, 12)
         about.AutoSize = True
-        about.Text = "InSight Desktop Search" & vbNewLine & "Version " & Application.ProductVersion & vbNewLine & vbNewLine & "Searches the catalogs of your files, your e-mail" & vbNewLine & "and contacts, and the encyclopedia."
         Me.Controls.Add(about)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the window under the title of the menu item that opens it, with the program's name
+    ''' as its tray icon gives it.
+    ''' </summary>
+    Public Sub ShowAbout(ByVal title As String, ByVal program As String)
+        Me.Text = title
+        about.Text = program & vbNewLine & "Version " & Application.ProductVersion & vbNewLine & vbNewLine & "Searches the catalogs of your files, your e-mail" & vbNewLine & "and contacts, and the encyclopedia."
+        Me.Show()
     End Sub
 
     Private Sub frmAbout_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged

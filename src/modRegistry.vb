@@ -6,7 +6,7 @@ Module modRegistry
     Public Sub SystemTray_Registry()
         Try
             Dim runKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
-            runKey.SetValue("InSight", """" & Application.ExecutablePath & """")
+            runKey.SetValue(Application.ProductName, """" & Application.ExecutablePath & """")
             runKey.Close()
         Catch
         End Try
