@@ -218,7 +218,7 @@ Public Class Form1
             modSearch.IndexProc.TargetForm = panels(n - 1)
             modSearch.IndexProc.TargetHeight = heights(n - 1)
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
-            thrAnimate.Start()
+            thrAnimate.Start(True)
         End If
     End Sub
 
@@ -263,10 +263,15 @@ Public Class Form1
     End Sub
 
     Private Sub AboutInSightToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AboutInSightToolStripMenuItem.Click
-        ' The tray icon is the bar's one NotifyIcon field.
-        Dim trayIcon As Object = GetType(Form1).GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).First(Function(f) f.FieldType Is GetType(NotifyIcon)).GetValue(Me)
-        If modIndex.BL_AboutOpen = 0 Then frm_about.ShowAbout(sender.Text, trayIcon.Text)
+        If modIndex.BL_AboutOpen = 0 Then frm_about.ShowAbout(sender.Text, TrayIcon().Text)
     End Sub
+
+    ''' <summary>
+    ''' The tray icon, the bar's one NotifyIcon.
+    ''' </summary>
+    Private Function TrayIcon() As NotifyIcon
+        Return GetType(Form1).GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).First(Function(f) f.FieldType Is GetType(NotifyIcon)).GetValue(Me)
+    End Function
 
     Private Sub HomepageToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HomepageToolStripMenuItem.Click
         Try
@@ -325,6 +330,8 @@ Public Class Form1
                     frm_about.Closeall()
                     frm_search.callclose()
                     frm_preview.Closeall()
+                    ' Its clean-up would otherwise run after the display is gone.
+                    TrayIcon().Dispose()
                     Me.Close()
                 Catch ex As Exception
                 End Try

@@ -307,6 +307,7 @@ Public Class Form2
                     ' stays 1 until MouseEnter resets it, so this runs once per exit.
                     If Not Form1.PointerOnBar() And modSearch.WaitState = 0 And Not õ.í = 12 Then
                         modWait.ML_Collapsed = 1
+                        modWait.ML_Expanded = 0
                         If Not fr.keepvisible Then
                             Form1.Collapse()
                         End If

@@ -5,7 +5,7 @@
 Public Class frmResults
     Inherits System.Windows.Forms.Form
 
-    Private catalogList As New ListBox
+    Private WithEvents catalogList As New ListBox
 
     Public Sub New()
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
@@ -33,6 +33,13 @@ Public Class frmResults
         For Each fileName As String In System.IO.Directory.GetFiles(folder, "*.dat")
             catalogList.Items.Add(System.IO.Path.GetFileName(fileName) & "   " & (New System.IO.FileInfo(fileName).Length \ 1024) & " KB")
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The pointer leaving the panel, not into the bar, collapses the bar as leaving the bar does.
+    ''' </summary>
+    Private Sub frmResults_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave, catalogList.MouseLeave
+        õ.ba.Form1_MouseLeave(sender, e)
     End Sub
 
     ''' <summary>

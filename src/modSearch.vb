@@ -8,17 +8,18 @@ Module modSearch
     Public WaitState As Integer = 0
 
     ''' <summary>
-    ''' An open panel of IndexProc shrinks and hides, and the bar goes back to its clock view
-    ''' when the pointer has left it; a closed one grows to TargetHeight.
+    ''' The panel of IndexProc grows to TargetHeight when grow is True (ShowSearchPanel);
+    ''' otherwise (Collapse) it shrinks from where it stands and hides, also while it is still
+    ''' growing, and the bar goes back to its clock view when the pointer has left it.
     ''' </summary>
-    Public Sub AnimateForm()
+    Public Sub AnimateForm(ByVal grow As Object)
         Dim target As Form = IndexProc.TargetForm
         Dim height As Integer = IndexProc.TargetHeight
         Dim size As Integer
         WaitState = 1
         Try
-            If target.Visible And target.Height >= height Then
-                For size = height To 0 Step -height \ 8
+            If Not grow Then
+                For size = target.Height To 0 Step -height \ 8
                     SetHeight(target, size)
                 Next
                 target.Invoke(New MethodInvoker(AddressOf target.Hide))

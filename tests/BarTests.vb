@@ -189,4 +189,31 @@ Public Class BarTests
         screen.WritePlaylist(song & ".m3u")
         Assert.Equal({song}, System.IO.File.ReadAllLines(song & ".m3u"))
     End Sub
+
+    <Fact>
+    Public Sub SearchBarExpandsAgainAfterThePointerLeftIt()
+        Cursor.Position = New Point(0, 700)
+        modWait.ML_Expanded = 0
+        bar.Expanded_int = 0
+        Dim search As Form2 = bar.frm_search
+        For Each handler As String In {"Form2_MouseEnter", "Form2_MouseLeave", "Form2_MouseEnter"}
+            GetType(Form2).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(search, {search, EventArgs.Empty})
+            Assert.Equal(If(handler.EndsWith("Enter"), 1, 0), bar.Expanded_int)
+        Next
+        Pump(Function() modSearch.WaitState = 0)
+    End Sub
+
+    <Fact>
+    Public Sub LeavingPanelOneWhileItGrowsClosesItAndCollapsesTheBar()
+        Cursor.Position = New Point(0, 700)
+        modWait.ML_Collapsed = 0
+        bar.Expanded_int = 1
+        ó.ì(bar.frm_search)
+        bar.ShowSearchPanel(1)
+        GetType(frmResults).GetMethod("frmResults_MouseLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_results, {bar.frm_results, EventArgs.Empty})
+        Pump(Function() Not bar.frm_results.Visible And modSearch.WaitState = 0)
+        Assert.False(bar.frm_results.Visible)
+        Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, ó.av})
+        modWait.ML_Collapsed = 0
+    End Sub
 End Class
