@@ -661,13 +661,14 @@ Friend Module CatalogSearch
 
     ''' <summary>
     ''' Splits "name::extra" at the position ìã.è returns for "::", e.g. "a.exe::b" gives "a.exe"
-    ''' and "b". When it returns -1, sName and sExtra keep the values they came in with.
+    ''' and "b". When it returns -1, sName and sExtra keep the values they came in with. ìã.è is
+    ''' handed a copy, as it lowers the text it is given, so the name keeps its case.
     ''' </summary>
     Public Sub SplitEntry(ByRef sEntry As String, ByRef sName As String, ByRef sExtra As String)
         Dim x As Short
         Dim y As String = "::"
 
-        x = ìã.è(sEntry, y)
+        x = ìã.è((sEntry), y)
 
         If Not x = -1 Then
             sName = sEntry.Substring(0, x)
@@ -758,7 +759,8 @@ Friend Module CatalogSearch
                     If tToken.è.Length = 2 Then
                         If String.Compare(sDir(0), tToken.è(1), True) = 0 Then Return 1
                     Else
-                        If Not (ìã.è(sDir, tToken.è.Substring(1)) = -1) Then Return 1
+                        ' A copy, so that the caller's directory keeps its case.
+                        If Not (ìã.è((sDir), tToken.è.Substring(1)) = -1) Then Return 1
                     End If
                 ElseIf (tToken.è(0) = "-") = True And (tToken.è.Length > 1) Then
                     If tToken.è.Length = 2 Then

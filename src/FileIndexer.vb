@@ -85,7 +85,8 @@ Public Class FileIndexer
     Private lastMediaFolder As String = ""
     Private lastOtherMediaFolder As String = ""
     Private lastImageFolder As String = ""
-    Private lastFolderEntry As String = ""
+    ''' <summary>The entries of the folder catalogs, so that each folder is listed once.</summary>
+    Private listedFolders As New Hashtable(StringComparer.OrdinalIgnoreCase)
 
     Private catalogFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\"
     Private localAppDataFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData)
@@ -105,6 +106,14 @@ Public Class FileIndexer
                 ' Only drives whose general catalog already exists are watched. "D:\" minus its
                 ' last two characters gives "D", so the file checked is "D_gen_catalog.dat".
                 If System.IO.File.Exists(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\" + CStr(entry.Key) & "_gen_catalog.dat") And drive.IsReady Then
+                    If System.IO.File.Exists(catalogFolder & CStr(entry.Key) & "_folder_catalog.dat") Then
+                        Dim folderStream As New System.IO.FileStream(catalogFolder & CStr(entry.Key) & "_folder_catalog.dat", IO.FileMode.Open)
+                        Dim folderReader As New ìâ(folderStream)
+                        Do While Not folderReader.â()
+                            listedFolders(folderReader.è()) = 0
+                        Loop
+                        folderStream.Close()
+                    End If
                     Watchers(WatcherCount) = New System.IO.FileSystemWatcher(modMain.DriveRoot(CStr(entry.Key)), "*")
                     Watchers(WatcherCount).EnableRaisingEvents = True
                     Watchers(WatcherCount).IncludeSubdirectories = True
@@ -252,14 +261,15 @@ Public Class FileIndexer
     Public Function WriteCatalogEntry(ByRef drive As String, ByRef folder As String, ByRef extension As String, ByRef fileName As String) As Boolean
         Dim stream As System.IO.FileStream = Nothing
         Try
-            ' Each new folder is also listed by itself, without its last separator, in the folder
-            ' catalog that the folder search reads.
-            If String.Compare(lastFolderEntry, folder, True) <> 0 Then
+            ' Each new folder is also listed once by itself, without its last separator, in the
+            ' folder catalog that the folder search reads.
+            Dim folderEntry As String = "#" & folder.Substring(0, folder.Length - 1)
+            If Not listedFolders.Contains(folderEntry) Then
                 stream = New System.IO.FileStream(catalogFolder & drive & "_folder_catalog.dat", IO.FileMode.Append)
                 Dim folderWriter As New ìì(stream)
-                folderWriter.è("#" & folder.Substring(0, folder.Length - 1))
+                folderWriter.è(folderEntry)
                 stream.Close()
-                lastFolderEntry = folder
+                listedFolders(folderEntry) = 0
             End If
             ' Enum.IsDefined with a string is case-sensitive, so "PDF" or "Jpg" falls through to
             ' the general catalog.

@@ -193,28 +193,33 @@ Public Class Form6
     Public Sub applicationpreview(ByVal str As String)
         Me.previewback()
         Me.previewapplication()
-        Dim files As New FileInfo(str)
-        Me.PictureBox1.Image = Icon.ExtractAssociatedIcon(str).ToBitmap
-        Dim bytes As Single
-        Dim size, prev As String
-        prev = files.Name & vbNewLine & "Extension:- " & files.Extension
-        Me.form6label(0).Text = prev
-        bytes = files.Length
-        size = ""
-        ' Example: 3,145,728 bytes is 3 MB. 512,000 bytes is 0.488 MB, which is under 1, so it is
-        ' shown as 500 KB.
-        bytes = (((bytes)) / 1024) / 1024
-        If bytes >= 1 Then
-            size = bytes & " MB"
-        Else
-            bytes = bytes * 1024
-            size = bytes & " KB"
-        End If
-        prev = ""
-        ' CreationTime is local time, while the last access time is shown in UTC.
-        prev = files.CreationTime & vbNewLine & "Size:- " & size & vbNewLine & _
-        "Last Accessed:- " & files.LastAccessTimeUtc & vbNewLine & "Location:- " & files.Directory.ToString
-        Me.form6label(1).Text = prev
+        Try
+            Dim files As New FileInfo(str)
+            Me.PictureBox1.Image = Icon.ExtractAssociatedIcon(str).ToBitmap
+            Dim bytes As Single
+            Dim size, prev As String
+            prev = files.Name & vbNewLine & "Extension:- " & files.Extension
+            Me.form6label(0).Text = prev
+            bytes = files.Length
+            size = ""
+            ' Example: 3,145,728 bytes is 3 MB. 512,000 bytes is 0.488 MB, which is under 1, so it is
+            ' shown as 500 KB.
+            bytes = (((bytes)) / 1024) / 1024
+            If bytes >= 1 Then
+                size = bytes & " MB"
+            Else
+                bytes = bytes * 1024
+                size = bytes & " KB"
+            End If
+            prev = ""
+            ' CreationTime is local time, while the last access time is shown in UTC.
+            prev = files.CreationTime & vbNewLine & "Size:- " & size & vbNewLine & _
+            "Last Accessed:- " & files.LastAccessTimeUtc & vbNewLine & "Location:- " & files.Directory.ToString
+            Me.form6label(1).Text = prev
+        Catch
+            ' A program deleted since it was indexed has no icon to show.
+            Me.form6label(0).Text = "Error accessing the file."
+        End Try
 
     End Sub
     Public Sub textpreview(ByVal str As String)

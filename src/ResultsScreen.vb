@@ -415,12 +415,17 @@ Public Class âï
             If row.ò Then
                 Try
                     If row.ý = 5 Then
-                        System.IO.Directory.Delete(row.â)
+                        System.IO.Directory.Delete(row.â, True)
                     Else
                         System.IO.File.Delete(row.â & row.è)
                     End If
-                    ù.í.Remove(row)
-                    CatalogSearch.iResultIndex -= 1
+                    ' The overview lays its rows out by position: there a spacer takes the row's place.
+                    If õ.í = 0 Then
+                        ù.í(ù.í.IndexOf(row)) = New âë With {.ý = 19}
+                    Else
+                        ù.í.Remove(row)
+                        CatalogSearch.iResultIndex -= 1
+                    End If
                 Catch
                 End Try
             End If

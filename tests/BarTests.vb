@@ -216,4 +216,19 @@ Public Class BarTests
         Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, ó.av})
         modWait.ML_Collapsed = 0
     End Sub
+
+    <Fact>
+    Public Sub DeleteSelectedDeletesFilesAndFoldersAndKeepsTheOverviewInPlace()
+        Dim dir As String = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/d" & Guid.NewGuid().ToString("N") & "/full").Parent.FullName & "/"
+        System.IO.File.WriteAllText(dir & "full/inner.txt", "x")
+        System.IO.File.WriteAllText(dir & "a.txt", "x")
+        Dim image As New âë With {.è = "b.png", .â = dir, .ý = 4}
+        ù.í.Clear()
+        ù.í.AddRange({New âë With {.è = "a.txt", .â = dir, .ý = 4, .ò = True}, New âë With {.ý = 19}, image, New âë With {.è = "full", .â = dir & "full", .ý = 5, .ò = True}})
+        õ.í = 0
+        GetType(âï).GetMethod("ëî_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_preview, {Nothing, EventArgs.Empty})
+        Assert.False(System.IO.File.Exists(dir & "a.txt") Or System.IO.Directory.Exists(dir & "full"))
+        Assert.Equal(4, ù.í.Count)
+        Assert.Same(image, ù.í(2))
+    End Sub
 End Class

@@ -134,4 +134,24 @@ Public Class CatalogTests
         Assert.True(reader.â())
         stream.Close()
     End Sub
+
+    <Fact>
+    Public Sub NamesAndFoldersKeepTheirCase()
+        Index("Docs/Summary_Omega.txt")
+        ' The overview lists only files that exist: by the name and folder as written.
+        Assert.Contains("Summary_Omega.txt", Search(0, "summary", "@docs"))
+        Assert.Contains(dir & "Docs/", From row As âë In ù.í Select row.â)
+    End Sub
+
+    <Fact>
+    Public Sub FolderCatalogListsEachFolderOnce()
+        Index("zqdir/a.txt", "b.zzz", "zqdir/c.txt")
+        ' Also for the indexer of the program's next start.
+        Dim restarted As New FileIndexer()
+        restarted.StopIndexing()
+        restarted.Watchers(0).Dispose()
+        System.IO.File.WriteAllText(dir & "zqdir/d.txt", "x")
+        restarted.ProcessFile(dir & "zqdir/d.txt")
+        Assert.Equal({"zqdir"}, Search(7, "zqdir"))
+    End Sub
 End Class

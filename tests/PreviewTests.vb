@@ -93,11 +93,14 @@ Public Class PreviewTests
     End Sub
 
     <Fact>
-    Public Sub ApplicationPreviewShowsNameExtensionAndSize()
+    Public Sub ApplicationPreviewShowsNameExtensionAndSizeOrAnError()
         Preview.applicationpreview(Put("tool.exe", New Byte(1023) {}))
         Assert.Equal("tool.exe" & vbCrLf & "Extension:- .exe", Preview.Label1.Text)
         Assert.Contains("Size:- 1 KB", Preview.Label2.Text)
         Assert.NotNull(Preview.PictureBox1.Image)
+        ' A program deleted since it was indexed.
+        Preview.applicationpreview(At("deleted.exe"))
+        Assert.Equal("Error accessing the file.", Preview.Label1.Text)
     End Sub
 
     <Fact>
