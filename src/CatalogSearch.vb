@@ -838,13 +838,17 @@ Friend Module CatalogSearch
         If õ.ù = False And õ.âý = False Then
             õ.ù = True
 
-            OldStatus = õ.ba.frm_search.TextBox1.Text
-            OldEnable = õ.ba.frm_search.TextBox1.Enabled
+            ' Runs on its own thread; its changes to the bar are handed to the bar's thread, which
+            ' Windows does by itself and Mono does not.
+            õ.ba.Invoke(New MethodInvoker(Sub()
+                                              OldStatus = õ.ba.frm_search.TextBox1.Text
+                                              OldEnable = õ.ba.frm_search.TextBox1.Enabled
 
-            õ.ba.ShowMain()
-            ó.ì(õ.ba.frm_search)
-            õ.ba.frm_search.TextBox1.Enabled = False
-            õ.ba.frm_search.TextBox1.Text = " Updating :  0%"
+                                              õ.ba.ShowMain()
+                                              ó.ì(õ.ba.frm_search)
+                                              õ.ba.frm_search.TextBox1.Enabled = False
+                                              õ.ba.frm_search.TextBox1.Text = " Updating :  0%"
+                                          End Sub))
 
             ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
             ' the end, so the next update waits again.
@@ -866,7 +870,9 @@ Friend Module CatalogSearch
                     FilesProcessed = FilesProcessed + 1
                     If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
 
-                    õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                    õ.ba.Invoke(New MethodInvoker(Sub()
+                                                      õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                                                  End Sub))
                     iTries = 0
                     While iTries < 250
                         Try
@@ -919,11 +925,11 @@ Friend Module CatalogSearch
 
             õ.ù = False
             õ.âò = False
-            õ.ba.frm_search.TextBox1.Text = OldStatus
-            õ.ba.frm_search.TextBox1.Enabled = OldEnable
-
-
-            ó.ã(õ.ba.frm_search)
+            õ.ba.Invoke(New MethodInvoker(Sub()
+                                              õ.ba.frm_search.TextBox1.Text = OldStatus
+                                              õ.ba.frm_search.TextBox1.Enabled = OldEnable
+                                              ó.ã(õ.ba.frm_search)
+                                          End Sub))
         End If
     End Sub
 

@@ -10,7 +10,9 @@ Module modSearch
     ''' <summary>
     ''' The panel of IndexProc grows to TargetHeight when grow is True (ShowSearchPanel);
     ''' otherwise (Collapse) it shrinks from where it stands and hides, also while it is still
-    ''' growing, and the bar goes back to its clock view when the pointer has left it.
+    ''' growing, and the bar goes back to its clock view when the pointer has left it. A growing
+    ''' panel stops as soon as a later animation has started (Form1.thrAnimate is then that one),
+    ''' also one whose thread ran first.
     ''' </summary>
     Public Sub AnimateForm(ByVal grow As Object)
         Dim target As Form = IndexProc.TargetForm
@@ -28,12 +30,13 @@ Module modSearch
                 If target Is õ.ba.frm_properties Then modIndex.BL_SearchThreadCount = 0
                 If modWait.ML_Collapsed = 1 Then õ.ba.Invoke(New MethodInvoker(AddressOf CollapseBar))
             Else
-                SetHeight(target, 0)
-                target.Invoke(New MethodInvoker(AddressOf target.Show))
+                Dim opening As System.Threading.Thread = System.Threading.Thread.CurrentThread
+                SetHeight(target, 0, opening)
+                target.Invoke(New MethodInvoker(Sub() If opening Is õ.ba.thrAnimate Then target.Show()))
                 For size = 0 To height Step height \ 8
-                    SetHeight(target, size)
+                    SetHeight(target, size, opening)
                 Next
-                SetHeight(target, height)
+                SetHeight(target, height, opening)
             End If
         Catch
         End Try
@@ -44,8 +47,8 @@ Module modSearch
         ó.ã(õ.ba.frm_search)
     End Sub
 
-    Private Sub SetHeight(ByVal target As Form, ByVal height As Integer)
-        target.Invoke(New MethodInvoker(Sub() target.Height = height))
+    Private Sub SetHeight(ByVal target As Form, ByVal height As Integer, Optional ByVal opening As System.Threading.Thread = Nothing)
+        target.Invoke(New MethodInvoker(Sub() If opening Is Nothing OrElse opening Is õ.ba.thrAnimate Then target.Height = height))
         System.Threading.Thread.Sleep(10)
     End Sub
 End Module

@@ -117,7 +117,14 @@ Public Class BarTests
         indexer.ProcessFile(dir & "shakegone.txt")
         System.IO.File.Delete(dir & "shakegone.txt")
         ù.ý("/") = 0
-        CatalogSearch.UpdateCatalogs()
+        ' The tray menu runs it on a thread of its own, which hands each change of the box to the bar's.
+        Dim fromOtherThread As New List(Of Boolean)
+        Dim record As EventHandler = Sub() fromOtherThread.Add(bar.frm_search.TextBox1.InvokeRequired)
+        AddHandler bar.frm_search.TextBox1.TextChanged, record
+        GetType(Form1).GetMethod("ToolStripMenuItem1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {Nothing, EventArgs.Empty})
+        Pump(Function() fromOtherThread.Count > 1 And bar.frm_search.TextBox1.Enabled)
+        RemoveHandler bar.frm_search.TextBox1.TextChanged, record
+        Assert.Equal({False}, fromOtherThread.Distinct())
         indexer.StopIndexing()
         õ.í = 4
         õ.ê = "shake"

@@ -51,7 +51,8 @@ Public Class WikiTests
     End Sub
 
     ''' <summary>
-    ''' Types term into a new screen, starts the look-up as its button does and waits for its end.
+    ''' Types term into a new screen, starts the look-up as its button does and waits for the end
+    ''' of its thread and of its button animation.
     ''' The proxy answers a request for WxH.png with a PNG of that size and any other with the page
     ''' of title and body lines; with title Nothing none listens.
     ''' </summary>
@@ -67,6 +68,10 @@ Public Class WikiTests
         misc.searchthread1()
         ' It ends with the credit line shown, the "no match" text, or the error message.
         Wait(Function() (misc.firefox.Result(3).Visible Or misc.firefox.Result(2).Text.StartsWith("You searched") Or misc.firefox.errormessage.Visible) And Not constant.isreading)
+        ' Its thread and its button animation, which the next look-up would otherwise meet, end.
+        For Each thread As String In {"searchthreadcontent", "graphicsthread"}
+            CType(GetType(misc).GetField(thread, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), System.Threading.Thread).Join()
+        Next
         listener.Stop()
     End Sub
 
