@@ -12,7 +12,7 @@ Module modSearch
     ''' otherwise (Collapse) it shrinks from where it stands and hides, also while it is still
     ''' growing, and the bar goes back to its clock view when the pointer has left it. A growing
     ''' panel stops as soon as a later animation has started (Form1.thrAnimate is then that one),
-    ''' also one whose thread ran first.
+    ''' also one whose thread ran first, and then leaves the panel to it.
     ''' </summary>
     Public Sub AnimateForm(ByVal grow As Object)
         Dim target As Form = IndexProc.TargetForm
@@ -31,12 +31,13 @@ Module modSearch
                 If modWait.ML_Collapsed = 1 Then õ.ba.Invoke(New MethodInvoker(AddressOf CollapseBar))
             Else
                 Dim opening As System.Threading.Thread = System.Threading.Thread.CurrentThread
-                SetHeight(target, 0, opening)
-                target.Invoke(New MethodInvoker(Sub() If opening Is õ.ba.thrAnimate Then target.Show()))
-                For size = 0 To height Step height \ 8
-                    SetHeight(target, size, opening)
-                Next
-                SetHeight(target, height, opening)
+                If opening Is õ.ba.thrAnimate AndAlso SetHeight(target, 0, opening) Then
+                    target.Invoke(New MethodInvoker(Sub() If opening Is õ.ba.thrAnimate Then target.Show()))
+                    For size = 0 To height Step height \ 8
+                        If Not SetHeight(target, size, opening) Then Exit Try
+                    Next
+                    SetHeight(target, height, opening)
+                End If
             End If
         Catch
         End Try
@@ -47,8 +48,17 @@ Module modSearch
         ó.ã(õ.ba.frm_search)
     End Sub
 
-    Private Sub SetHeight(ByVal target As Form, ByVal height As Integer, Optional ByVal opening As System.Threading.Thread = Nothing)
-        target.Invoke(New MethodInvoker(Sub() If opening Is Nothing OrElse opening Is õ.ba.thrAnimate Then target.Height = height))
+    ''' <summary>
+    ''' Sets the height on the panel's thread; for an opening only while it is the latest
+    ''' animation, and False once it is not.
+    ''' </summary>
+    Private Function SetHeight(ByVal target As Form, ByVal height As Integer, Optional ByVal opening As System.Threading.Thread = Nothing) As Boolean
+        Dim current As Boolean
+        target.Invoke(New MethodInvoker(Sub()
+                                            current = opening Is Nothing OrElse opening Is õ.ba.thrAnimate
+                                            If current Then target.Height = height
+                                        End Sub))
         System.Threading.Thread.Sleep(10)
-    End Sub
+        Return current
+    End Function
 End Module

@@ -13,11 +13,13 @@ Public Class BarFixture
         BarTests.Pump(Function() Not Bar.frm_preview.Visible)
         ' The program's own indexer would write the other tests' files into the catalogs meanwhile.
         modIndex.GB_HashIndex.StopIndexing()
+        ' Its sweep of the home folder ends with it: the drive joins the drive table now, not while
+        ' another test reads that table.
+        modIndex.GB_HashIndex.PendingCount = modIndex.GB_HashIndex.ProcessedCount
+        BarTests.Pump(Function() Not modFlags.GB_IsIndexing)
         For i As Integer = 0 To modIndex.GB_HashIndex.WatcherCount - 1
             modIndex.GB_HashIndex.Watchers(i).Dispose()
         Next
-        ' Its sweep of the home folder ends with it.
-        modFlags.GB_IsIndexing = False
     End Sub
 
     ''' <summary>As Exit does: the running flag is cleared, so every worker loop ends.</summary>
@@ -217,8 +219,9 @@ Public Class BarTests
         bar.Expanded_int = 1
         ó.ì(bar.frm_search)
         bar.ShowSearchPanel(1)
+        Dim opening As System.Threading.Thread = bar.thrAnimate
         GetType(frmResults).GetMethod("frmResults_MouseLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_results, {bar.frm_results, EventArgs.Empty})
-        Pump(Function() Not bar.frm_results.Visible And modSearch.WaitState = 0)
+        Pump(Function() Not bar.frm_results.Visible And modSearch.WaitState = 0 And Not opening.IsAlive)
         Assert.False(bar.frm_results.Visible)
         Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, ó.av})
         modWait.ML_Collapsed = 0
