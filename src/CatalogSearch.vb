@@ -262,7 +262,7 @@ Friend Module CatalogSearch
                     Continue For
                 Catch e As Exception
                     iTries = iTries + 1
-                    Continue For
+                    If iTries = 250 Then Continue For
                 End Try
             End While
 
@@ -371,7 +371,7 @@ Friend Module CatalogSearch
                     Continue For
                 Catch e As Exception
                     iTries = iTries + 1
-                    Continue For
+                    If iTries = 250 Then Continue For
                 End Try
             End While
 
@@ -534,7 +534,7 @@ Friend Module CatalogSearch
                         Continue For
                     Catch e As Exception
                         iTries = iTries + 1
-                        Continue For
+                        If iTries = 250 Then Continue For
                     End Try
                 End While
 
@@ -850,86 +850,94 @@ Friend Module CatalogSearch
                                               õ.ba.frm_search.TextBox1.Text = " Updating :  0%"
                                           End Sub))
 
-            ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
-            ' the end, so the next update waits again.
-            While õ.âò = False
-                Thread.Sleep(0)
-            End While
+            Try
+                ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
+                ' the end, so the next update waits again.
+                While õ.âò = False
+                    Thread.Sleep(0)
+                End While
 
-            sbTmp = New Text.StringBuilder
-            sCurrDir = ""
-            ' Progress counts each drive key for each of the seven catalogs, skipped drives
-            ' included. With 3 keys the total is 21, and after 7 steps the text shows Floor(7 / 21
-            ' * 100) = 33%.
-            FilesTotal = (ù.ý.Count * 7)
-            FilesProcessed = 0
+                sbTmp = New Text.StringBuilder
+                sCurrDir = ""
+                ' Progress counts each drive key for each of the seven catalogs, skipped drives
+                ' included. With 3 keys the total is 21, and after 7 steps the text shows Floor(7 / 21
+                ' * 100) = 33%.
+                FilesTotal = (ù.ý.Count * 7)
+                FilesProcessed = 0
 
-            For iIndex = 0 To 6
+                For iIndex = 0 To 6
 
-                For Each pItem In ù.ý
-                    FilesProcessed = FilesProcessed + 1
-                    If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
+                    For Each pItem In ù.ý
+                        FilesProcessed = FilesProcessed + 1
+                        If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
 
-                    õ.ba.Invoke(New MethodInvoker(Sub()
-                                                      õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
-                                                  End Sub))
-                    iTries = 0
-                    While iTries < 250
-                        Try
-                            CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(iIndex), FileMode.Open)
-                            Exit While
-                        Catch e As System.IO.FileNotFoundException
-                            iTries = 250
-                            Continue For
-                        Catch e As Exception
-                            iTries = iTries + 1
-                            Continue For
-                        End Try
-                    End While
+                        õ.ba.Invoke(New MethodInvoker(Sub()
+                                                          õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                                                      End Sub))
+                        iTries = 0
+                        While iTries < 250
+                            Try
+                                CatalogStream = New FileStream(sCatalogPath & pItem.Key & sCatalogFiles(iIndex), FileMode.Open)
+                                Exit While
+                            Catch e As System.IO.FileNotFoundException
+                                iTries = 250
+                                Continue For
+                            Catch e As Exception
+                                iTries = iTries + 1
+                                If iTries = 250 Then Continue For
+                            End Try
+                        End While
 
-                    FolderList = New ìâ(CatalogStream)
-                    ' temp.dat is reused for every catalog; FileMode.Create truncates it each
-                    ' time.
-                    MstrStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
-                    MstrList = New ìì(MstrStream)
-                    While Not FolderList.â()
-                        sbTmp.Length = 0
-                        sbTmp.Append(FolderList.è())
+                        FolderList = New ìâ(CatalogStream)
+                        ' temp.dat is reused for every catalog; FileMode.Create truncates it each
+                        ' time.
+                        MstrStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
+                        MstrList = New ìì(MstrStream)
+                        While Not FolderList.â()
+                            sbTmp.Length = 0
+                            sbTmp.Append(FolderList.è())
 
-                        If sbTmp(0) = "#" Then
-                            sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
-                            MstrList.è(sbTmp.ToString)
-                        Else
-                            SplitEntry(sbTmp.ToString, x, y)
-                            If File.Exists(sCurrDir & x) Then
+                            If sbTmp(0) = "#" Then
+                                sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                                 MstrList.è(sbTmp.ToString)
+                            Else
+                                SplitEntry(sbTmp.ToString, x, y)
+                                If File.Exists(sCurrDir & x) Then
+                                    MstrList.è(sbTmp.ToString)
+                                End If
                             End If
-                        End If
-                    End While
+                        End While
 
-                    MstrList = Nothing
-                    FolderList = Nothing
-                    ' Both streams must be closed before the delete and move below, as neither
-                    ' file can be replaced while open.
-                    CatalogStream.Close()
-                    MstrStream.Close()
+                        MstrList = Nothing
+                        FolderList = Nothing
+                        ' Both streams must be closed before the delete and move below, as neither
+                        ' file can be replaced while open.
+                        CatalogStream.Close()
+                        MstrStream.Close()
 
-                    ' MoveTo throws when the destination exists, so the old catalog is deleted
-                    ' first.
-                    File.Delete(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
-                    MstrIndex = New FileInfo(sCatalogPath & "temp.dat")
-                    MstrIndex.MoveTo(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                        ' MoveTo throws when the destination exists, so the old catalog is deleted
+                        ' first.
+                        File.Delete(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                        MstrIndex = New FileInfo(sCatalogPath & "temp.dat")
+                        MstrIndex.MoveTo(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                    Next
+
                 Next
 
-            Next
-
-            õ.ù = False
-            õ.âò = False
-            õ.ba.Invoke(New MethodInvoker(Sub()
-                                              õ.ba.frm_search.TextBox1.Text = OldStatus
-                                              õ.ba.frm_search.TextBox1.Enabled = OldEnable
-                                              ó.ã(õ.ba.frm_search)
-                                          End Sub))
+            Catch ex As Exception
+                ' The update ends at a catalog that cannot be read or rewritten; the ones before
+                ' it stay rewritten.
+            Finally
+                If IsNothing(CatalogStream) = False Then CatalogStream.Close()
+                If IsNothing(MstrStream) = False Then MstrStream.Close()
+                õ.ù = False
+                õ.âò = False
+                õ.ba.Invoke(New MethodInvoker(Sub()
+                                                  õ.ba.frm_search.TextBox1.Text = OldStatus
+                                                  õ.ba.frm_search.TextBox1.Enabled = OldEnable
+                                                  ó.ã(õ.ba.frm_search)
+                                              End Sub))
+            End Try
         End If
     End Sub
 

@@ -188,12 +188,13 @@ Public Class FileIndexer
                         ProcessFile(filePath)
                     Next
                     QueueFolder(folderPath)
-                    ' Advancing only after success means an exception leaves the folder at the
-                    ' tail, and it is retried on the next pass.
-                    CreatedFolderTail += 1
-                    CreatedFolderTail = CreatedFolderTail Mod 3999
                 Catch
 
+                Finally
+                    ' Also after an exception, which leaves the folder with what was queued of it,
+                    ' so it is not queued again on every pass.
+                    CreatedFolderTail += 1
+                    CreatedFolderTail = CreatedFolderTail Mod 3999
                 End Try
             Else
                 CreatedFolderTail += 1
@@ -245,13 +246,11 @@ Public Class FileIndexer
             Dim extension As String = fileName.Substring(dotIndex + 1)
             Try
                 If IsIndexable(drive, folder, extension) = True Then
-                    If WriteCatalogEntry(drive, folder, extension, fileName) = True Then
-                        Return True
-                    End If
+                    Return WriteCatalogEntry(drive, folder, extension, fileName)
                 End If
             Catch
-                ' Returns False only when an exception escapes here, which keeps the file at the
-                ' head of the queue.
+                ' Returns False when the entry could not be written or an exception escapes
+                ' here, which keeps the file at the head of the queue.
                 Return False
             End Try
         End If
@@ -370,8 +369,8 @@ Public Class FileIndexer
         Catch ex As Exception
             If IsNothing(stream) <> True Then
                 stream.Close()
-                Return False
             End If
+            Return False
         End Try
         Return True
     End Function
@@ -427,8 +426,11 @@ Public Class FileIndexer
         ' instead.
         If System.IO.File.Exists(e.FullPath) Then
             Dim createdPath As String = New String(e.FullPath)
-            PendingFiles.Add(createdPath)
-            PendingCount += 1
+            ' Each watcher raises its events on a thread of its own.
+            SyncLock PendingFiles
+                PendingFiles.Add(createdPath)
+                PendingCount += 1
+            End SyncLock
         ElseIf System.IO.Directory.Exists(e.FullPath) Then
             CreatedFolders(CreatedFolderHead) = e.FullPath
             ' Starts one slot behind the current delete head, so a delete recorded just before
@@ -444,8 +446,10 @@ Public Class FileIndexer
     Public Sub OnRenamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs)
         ' Queued whether the new name is a file or a folder. ProcessFile then treats the last path
         ' segment as a file name.
-        PendingFiles.Add(New String(e.FullPath))
-        PendingCount += 1
+        SyncLock PendingFiles
+            PendingFiles.Add(New String(e.FullPath))
+            PendingCount += 1
+        End SyncLock
     End Sub
     Public Sub OnDeleted(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs)
         DeletedPaths(DeletedHead) = e.FullPath
@@ -478,8 +482,10 @@ Public Class FileIndexer
             End Try
             Dim filePath As String
             For Each filePath In System.IO.Directory.GetFiles(subFolder)
-                PendingFiles.Add(New String(filePath))
-                PendingCount += 1
+                SyncLock PendingFiles
+                    PendingFiles.Add(New String(filePath))
+                    PendingCount += 1
+                End SyncLock
 
             Next
         Next

@@ -71,6 +71,7 @@ Public Class Form1
                 My.Settings.Save()
             End If
         Catch ex As System.Exception
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             If Not IsNothing(frm_results) Then frm_results.Closeall()
             If Not IsNothing(frm_properties) Then frm_properties.Closeall()
             If Not IsNothing(frm_about) Then frm_about.Closeall()
@@ -303,7 +304,7 @@ Public Class Form1
                         Next
                         modIndex.GB_HashIndex.WatcherCount = 0
                         ' Deletes only files directly in the folder, not subfolders. Any exception
-                        ' silently stops the remaining steps.
+                        ' stops the remaining steps and is shown.
                         files = System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight")
                         For Each fileName In files
                             System.IO.File.Delete(fileName)
@@ -313,6 +314,7 @@ Public Class Form1
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 

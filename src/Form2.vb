@@ -83,6 +83,7 @@ Public Class Form2
         If ó.av = 1 Then
             Dim newG As Graphics = Me.CreateGraphics()
             Style_Analog(newG)
+            newG.Dispose()
         End If
 
     End Sub
@@ -90,57 +91,60 @@ Public Class Form2
 
     Public Sub Style_Analog(ByVal g As System.Drawing.Graphics)
 
-        ' Any parse or draw exception is swallowed, leaving the previous digits on screen.
-        Try
+        ' Any parse or draw exception is swallowed, leaving the previous digits on screen. Paint
+        ' and the clock's loop draw on two threads, one after the other.
+        SyncLock Me
+            Try
 
 
-            rem2 = 0
-            ' TimeOfDay.ToString gives "hh:mm:ss.fffffff" with no day part. The text before the
-            ' first colon is the 24-hour hour, converted to Integer by assignment.
-            rems = Date.Now.TimeOfDay.ToString()
-            rem2 = rems.Substring(0, rems.IndexOf(":"))
-            rems = rems.Substring(rems.IndexOf(":") + 1)
+                rem2 = 0
+                ' TimeOfDay.ToString gives "hh:mm:ss.fffffff" with no day part. The text before the
+                ' first colon is the 24-hour hour, converted to Integer by assignment.
+                rems = Date.Now.TimeOfDay.ToString()
+                rem2 = rems.Substring(0, rems.IndexOf(":"))
+                rems = rems.Substring(rems.IndexOf(":") + 1)
 
 
-            ' The hour stays 24-hour here, so 14:05 draws "14" with the pm image.
-            If rem2 >= 12 Then
-                g.DrawImage(My.Resources.pm, New Rectangle(154, 0, 27, 32))
-            Else
-                g.DrawImage(My.Resources.am, New Rectangle(154, 0, 27, 32))
-            End If
+                ' The hour stays 24-hour here, so 14:05 draws "14" with the pm image.
+                If rem2 >= 12 Then
+                    g.DrawImage(My.Resources.pm, New Rectangle(154, 0, 27, 32))
+                Else
+                    g.DrawImage(My.Resources.am, New Rectangle(154, 0, 27, 32))
+                End If
 
-            ' Splits a two-digit value into tens and units, so 14 gives 1 and 4. hands is indexed
-            ' by digit and must hold entries 0 through 9.
-            seconddigits = rem2 Mod 10
-            firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(52, 0, 15, 32))
-            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(67, 0, 15, 32))
+                ' Splits a two-digit value into tens and units, so 14 gives 1 and 4. hands is indexed
+                ' by digit and must hold entries 0 through 9.
+                seconddigits = rem2 Mod 10
+                firstdigtis = CInt((rem2 - seconddigits) / 10)
+                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(52, 0, 15, 32))
+                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(67, 0, 15, 32))
 
-            Dim ret As Integer = rems.IndexOf(":")
-            rem2 = rems.Substring(0, rems.IndexOf(":"))
-            rems = rems.Substring(rems.IndexOf(":") + 1)
-            seconddigits = rem2 Mod 10
-            firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(87, 0, 15, 32))
-            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(102, 0, 15, 32))
+                Dim ret As Integer = rems.IndexOf(":")
+                rem2 = rems.Substring(0, rems.IndexOf(":"))
+                rems = rems.Substring(rems.IndexOf(":") + 1)
+                seconddigits = rem2 Mod 10
+                firstdigtis = CInt((rem2 - seconddigits) / 10)
+                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(87, 0, 15, 32))
+                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(102, 0, 15, 32))
 
-            ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
-            ' makes "." the decimal point in every locale, and Floor yields 7.
-            rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
-            seconddigits = rem2 Mod 10
-            firstdigtis = CInt((rem2 - seconddigits) / 10)
-            g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(122, 0, 15, 32))
-            g.DrawImage(âÿ.nv(seconddigits), New Rectangle(137, 0, 15, 32))
+                ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
+                ' makes "." the decimal point in every locale, and Floor yields 7.
+                rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
+                seconddigits = rem2 Mod 10
+                firstdigtis = CInt((rem2 - seconddigits) / 10)
+                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(122, 0, 15, 32))
+                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(137, 0, 15, 32))
 
-            ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
-            ' Setting lastchecked to Now blocks further runs until the day changes.
-            If Date.Now.Hour = 3 And lastchecked.Day <> Date.Now.Day Then
-                Dim eql As New Thread(AddressOf CatalogSearch.UpdateCatalogs)
-                eql.Start()
-                lastchecked = Now
-            End If
-        Catch
-        End Try
+                ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
+                ' Setting lastchecked to Now blocks further runs until the day changes.
+                If Date.Now.Hour = 3 And lastchecked.Day <> Date.Now.Day Then
+                    Dim eql As New Thread(AddressOf CatalogSearch.UpdateCatalogs)
+                    eql.Start()
+                    lastchecked = Now
+                End If
+            Catch
+            End Try
+        End SyncLock
 
     End Sub
     Public Sub loadtime2()

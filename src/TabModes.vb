@@ -191,6 +191,7 @@ Partial Public Class TabModes
             Dim cutArea As New Rectangle(screen.lf(index).Location.X, screen.lf(index).Location.Y, 210, 20)
             Dim pasteRec As New Rectangle(0, 0, 210, 20)
             gr.DrawImage(barImage, pasteRec, cutArea, GraphicsUnit.Pixel)
+            gr.Dispose()
             screen.lf(index).Image = bm
 
             bm = New Bitmap(218, 12)
@@ -198,11 +199,13 @@ Partial Public Class TabModes
             cutArea = New Rectangle(screen.lg(index).Location.X, screen.lg(index).Location.Y, 218, 12)
             pasteRec = New Rectangle(0, 0, 218, 12)
             gr.DrawImage(barImage, pasteRec, cutArea, GraphicsUnit.Pixel)
+            gr.Dispose()
             screen.lg(index).Image = bm
 
             top += 32
             index += 1
         Loop
+        barImage.Dispose()
         ' One page of the scroll bar equals the number of rows built, here 15.
         screen.íý.LargeChange = index
 

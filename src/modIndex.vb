@@ -36,8 +36,10 @@ Module modIndex
         modFlags.GB_IsIndexing = True
         For Each key In newKeys
             For Each filePath As String In System.IO.Directory.GetFiles(modMain.DriveRoot(key))
-                GB_HashIndex.PendingFiles.Add(filePath)
-                GB_HashIndex.PendingCount += 1
+                SyncLock GB_HashIndex.PendingFiles
+                    GB_HashIndex.PendingFiles.Add(filePath)
+                    GB_HashIndex.PendingCount += 1
+                End SyncLock
             Next
             GB_HashIndex.QueueFolder(modMain.DriveRoot(key))
         Next

@@ -12,7 +12,7 @@ Public Class ìã
     Private Shared Encoder As New System.Text.UTF32Encoding
 
     'Returns the character index of the pattern in the text, or -1 when it is not found.
-    Public Shared Function è(ByRef text As String, ByRef pattern As String) As Short
+    Public Shared Function è(ByRef text As String, ByRef pattern As String) As Integer
         Dim textBytes As Byte()
         Dim position As Integer
         Dim patternBytes As Byte()
@@ -29,6 +29,7 @@ Public Class ìã
         text = text.ToLower()
         textBytes = Encoder.GetBytes(text)
         patternBytes = Encoder.GetBytes(pattern)
+        If patternBytes.Length = 0 Then Return 0
 
         ' Only the first byte of each four-byte character goes into the table.
         For j = 0 To patternBytes.Length - 1 Step 4
@@ -62,7 +63,7 @@ Public Class ìã
                 If found = 1 Then
                     ' The byte index divided by 4 is the character index, so byte 12 is character
                     ' 3.
-                    Return CShort(position >> 2)
+                    Return position >> 2
                 End If
                 position += 4
             End If

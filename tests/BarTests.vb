@@ -137,6 +137,21 @@ Public Class BarTests
     End Sub
 
     <Fact>
+    Public Sub ShakeIndexesThatFailsLeavesTheSearchesWorking()
+        Dim catalogs As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight/"
+        System.IO.File.WriteAllText(catalogs & "_gen_catalog.dat", "")
+        ' Its temporary file cannot be made.
+        System.IO.Directory.CreateDirectory(catalogs & "temp.dat")
+        ù.ý("/") = 0
+        Dim indexer As New FileIndexer
+        CatalogSearch.UpdateCatalogs()
+        indexer.StopIndexing()
+        System.IO.Directory.Delete(catalogs & "temp.dat")
+        Assert.False(õ.ù)
+        Assert.True(bar.frm_search.TextBox1.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub SuspendStopsNewSearches()
         bar.OnPowerChange(Nothing, New Microsoft.Win32.PowerModeChangedEventArgs(Microsoft.Win32.PowerModes.Suspend))
         õ.í = 0

@@ -118,6 +118,42 @@ Public Class CatalogTests
     End Sub
 
     <Fact>
+    Public Sub EventsOfWatchersOnSeveralThreadsAreAllQueued()
+        System.IO.File.WriteAllText(dir & "event.txt", "x")
+        Dim before As Integer = indexer.PendingCount
+        Dim raise As System.Threading.ThreadStart = Sub()
+                                                        For n As Integer = 1 To 2000
+                                                            indexer.OnCreated(Nothing, New System.IO.FileSystemEventArgs(System.IO.WatcherChangeTypes.Created, dir, "event.txt"))
+                                                        Next
+                                                    End Sub
+        Dim threads() As System.Threading.Thread = Enumerable.Range(0, 4).Select(Function(i) New System.Threading.Thread(raise)).ToArray()
+        Array.ForEach(threads, Sub(t) t.Start())
+        Array.ForEach(threads, Sub(t) t.Join())
+        Assert.Equal(before + 8000, indexer.PendingCount)
+        Assert.Equal(indexer.PendingCount, indexer.PendingFiles.Count)
+        Assert.DoesNotContain(Nothing, indexer.PendingFiles.Cast(Of Object).Skip(indexer.ProcessedCount))
+    End Sub
+
+    <Fact>
+    Public Sub FileStaysQueuedWhileItsCatalogCannotBeWritten()
+        System.IO.File.WriteAllText(dir & "queued.txt", "x")
+        indexer.OnCreated(Nothing, New System.IO.FileSystemEventArgs(System.IO.WatcherChangeTypes.Created, dir, "queued.txt"))
+        ' The catalog folder is gone for a while when the indexer comes to the file.
+        Dim catalogs As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight"
+        System.IO.Directory.Move(catalogs, catalogs & ".away")
+        indexer.ProcessNextFile()
+        System.IO.Directory.Move(catalogs & ".away", catalogs)
+        Assert.Equal(indexer.ProcessedCount + 1, indexer.PendingCount)
+        indexer.ProcessNextFile()
+        Assert.Equal({"queued.txt"}, Search(4, "queued"))
+    End Sub
+
+    <Fact>
+    Public Sub PatternIsFoundFarIntoALongText()
+        Assert.Equal(40000, ìã.è(New String("x"c, 40000) & "Found", "found"))
+    End Sub
+
+    <Fact>
     Public Sub CatalogReaderGivesBackWhatTheWriterWrote()
         Dim path As String = System.IO.Path.GetTempFileName()
         Dim stream As New System.IO.FileStream(path, System.IO.FileMode.Create)
