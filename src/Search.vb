@@ -41,6 +41,7 @@ Public Class Search
         Dim z As Integer = 0
         For Each mb As Outlook.MAPIFolder In Search_Area.Selected_Folders
             _match_count = 0
+            _thread_matches = 0
             Dim a As New âë
             ' The folder title is pushed right with spaces until it spans the 208 pixel header
             ' width.
@@ -61,6 +62,10 @@ Public Class Search
                 _header_index = CatalogSearch.iResultIndex
                 a.ý = 14
                 Search_Contacts(mb)
+            Else
+                ' Any other folder, such as a calendar, is not searched and gets no rows.
+                z += 1
+                Continue For
             End If
 
             ' The header row is filled in only after the folder is scanned, because the match
@@ -87,8 +92,8 @@ Public Class Search
                 õ.ââ = True
             End If
             ' One entry per selected folder, in selection order. Folder_Positions must have at
-            ' least as many slots as there are selected folders; slots not reached keep the -1 set
-            ' by Start.
+            ' least as many slots as there are selected folders; slots not reached, and those of
+            ' folders that are not searched, keep the -1 set by Start.
             Search_Area.Folder_Positions(z) = _header_index
             z += 1
         Next
@@ -99,10 +104,15 @@ Public Class Search
 
     Public Shared Sub Search_Contacts(ByVal _mb As Outlook.MAPIFolder)
         Dim _item As Outlook.Items = _mb.Items
-        Dim _c As Outlook.ContactItem = _item.GetFirst()
+        Dim _c As Object = _item.GetFirst()
 
         ' GetFirst and GetNext walk the folder until Nothing is returned.
         Do While Not _c Is Nothing
+            ' Only contacts are searched; a distribution list in the folder is passed over.
+            If Not TypeOf _c Is Outlook.ContactItem Then
+                _c = _item.GetNext()
+                Continue Do
+            End If
             ' Fields are joined without separators, so a query can match across the end of one
             ' field and the start of the next.
             Dim _s As String = " "
@@ -110,7 +120,7 @@ Public Class Search
             _s += _c.CompanyName
             _s += _c.JobTitle
             _s += _c.Email1Address
-            _s += _c.Email2AddressType
+            _s += _c.Email2Address
             _s += _c.Email3Address
             _s += _c.WebPage
             _s += _c.HomeAddress
@@ -147,164 +157,175 @@ Public Class Search
             Exit Sub
         End If
 
+        ' Folders of two stores can share a name, so the index is named after the folder and its
+        ' entry id. An index named after the folder alone, as kept before, goes to the first folder
+        ' of that name that is searched.
+        Dim _mailbox_name As String = _mb.Name & "_" & _mb.EntryID
+        Dim _old_index As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat"
+        If IO.File.Exists(_old_index) And Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat") Then
+            IO.File.Move(_old_index, Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
+        End If
         ''insight\mailbox_....dat existerar inte => skapa en tom fil....
-        If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat") Then
-            Dim _fs As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat", IO.FileMode.Create, IO.FileAccess.Write)
+        If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat") Then
+            Dim _fs As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat", IO.FileMode.Create, IO.FileAccess.Write)
             _set_empty_header(_fs)
             _fs.Close()
         End If
 
-        _sd_less = _get_item_count(_mb.Name)
+        _sd_less = _get_item_count(_mailbox_name)
         ' Holds the stored received time as 14 digits, yyyymmddhhmmss, one digit per byte.
         Dim _last_item_in_mb As Byte() = New Byte(13) {}
-        _get_last_item(_last_item_in_mb, _mb.Name)
+        _get_last_item(_last_item_in_mb, _mailbox_name)
         ''Open the file stream 
-        Dim _fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat", IO.FileMode.Open, IO.FileAccess.Read)
-        Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
-        Dim _s As ìì
-        ' The empty header goes in first, so the later header writes at offsets 0 and 5 overwrite
-        ' it in place.
-        _set_empty_header(_temp_fp)
-        _s = New ìì(_temp_fp)
-        ' Records start after the 20-byte header.
-        _temp_fp.Seek(20, IO.SeekOrigin.Begin)
-        _fp.Seek(20, IO.SeekOrigin.Begin)
+        Dim _fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat", IO.FileMode.Open, IO.FileAccess.Read)
+        Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
+        Try
+            Dim _s As ìì
+            ' The empty header goes in first, so the later header writes at offsets 0 and 5 overwrite
+            ' it in place.
+            _set_empty_header(_temp_fp)
+            _s = New ìì(_temp_fp)
+            ' Records start after the 20-byte header.
+            _temp_fp.Seek(20, IO.SeekOrigin.Begin)
+            _fp.Seek(20, IO.SeekOrigin.Begin)
 
-        Dim _date_buffer As Byte() = New Byte(13) {}
-        Status = "Scanning through the Mailbox for new Items."
-        _header_index = CatalogSearch.iResultIndex
-        õ.ââ = True
-        ' Items are walked from the highest index down. New records go into the temp file before
-        ' the old ones are copied in after them.
-        For local_ii As Integer = _total_item To 1 Step -1
+            Dim _date_buffer As Byte() = New Byte(13) {}
+            Status = "Scanning through the Mailbox for new Items."
+            _header_index = CatalogSearch.iResultIndex
+            õ.ââ = True
+            ' Items are walked from the highest index down. New records go into the temp file before
+            ' the old ones are copied in after them.
+            For local_ii As Integer = _total_item To 1 Step -1
 
-            ''Read a value from OL to memory
-            Try
-                Status = "Scanning new items in " & _mb.Name & ". " & _total_item - local_ii & "/" & _total_item
-                Dim _sender As String = _item.Item(local_ii).SenderEmailAddress
-                Dim _subject As String = _item.Item(local_ii).Subject
-                Dim _body As String = _item.Item(local_ii).Body
-                Dim _local_backward_less As Date = _item.Item(local_ii).ReceivedTime
+                ''Read a value from OL to memory
+                Try
+                    Status = "Scanning new items in " & _mb.Name & ". " & _total_item - local_ii & "/" & _total_item
+                    Dim _sender As String = _item.Item(local_ii).SenderEmailAddress
+                    Dim _subject As String = _item.Item(local_ii).Subject
+                    Dim _body As String = _item.Item(local_ii).Body
+                    Dim _local_backward_less As Date = _item.Item(local_ii).ReceivedTime
 
-                Dim _sender_date As String = _format(_sender, _local_backward_less.ToShortDateString)
-                _date_conversion(_date_buffer, _local_backward_less)
+                    Dim _sender_date As String = _format(_sender, _local_backward_less.ToShortDateString)
+                    _date_conversion(_date_buffer, _local_backward_less)
 
-                ''We have already added the item earlier.
-                ''So we terminate the search algorithm.
-                If _compare_dates(_date_buffer, _last_item_in_mb) = 0 Then
-                    Exit For
-                End If
+                    ''We have already added the item earlier.
+                    ''So we terminate the search algorithm.
+                    If _compare_dates(_date_buffer, _last_item_in_mb) = 0 Then
+                        Exit For
+                    End If
 
-                Dim _body_search As String = _body
-                If _body_search.Contains(Environment.NewLine) Then
-                    ' Line breaks are stored as "\n\", so the body becomes a single word in the
-                    ' index.
-                    _body_search = _body_search.Replace(Environment.NewLine, "\n\")
-                End If
-                Dim _total_body As String = _sender & " " & _subject & " " & _body_search & _local_backward_less.ToShortDateString()
-                _total_body = _total_body.ToLower()
-                ' Each record is six words in this order. The copy loop below reads them back in
-                ' the same order.
-                _s.è(_sender_date)
-                _s.è(_sender)
-                _s.è(_subject)
-                _s.è(_body_search)
-                _s.è(_item.Item(local_ii).EntryID.ToString())
-                _s.è(_mb.StoreID.ToString())
+                    Dim _body_search As String = _body
+                    If _body_search.Contains(Environment.NewLine) Then
+                        ' Line breaks are stored as "\n\", so the body becomes a single word in the
+                        ' index.
+                        _body_search = _body_search.Replace(Environment.NewLine, "\n\")
+                    End If
+                    Dim _total_body As String = _sender & " " & _subject & " " & _body_search & _local_backward_less.ToShortDateString()
+                    _total_body = _total_body.ToLower()
+                    ' Each record is six words in this order. The copy loop below reads them back in
+                    ' the same order.
+                    _s.è(_sender_date)
+                    _s.è(_sender)
+                    _s.è(_subject)
+                    _s.è(_body_search)
+                    _s.è(_item.Item(local_ii).EntryID.ToString())
+                    _s.è(_mb.StoreID.ToString())
 
-                If ìã.è(_total_body, _search_query) <> -1 Then
-                    Dim _res As New âë
-                    _res.è = _subject
-                    _res.ì = _sender_date
-                    _res.ý = 7
-                    _res.Sender = _sender
-                    _res.ã = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
-                    _res.ò = False
-                    ù.í.Add(_res)
-                    _thread_matches += 1
+                    If ìã.è(_total_body, _search_query) <> -1 Then
+                        Dim _res As New âë
+                        _res.è = _subject
+                        _res.ì = _sender_date
+                        _res.ý = 7
+                        _res.Sender = _sender
+                        _res.ã = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
+                        _res.ò = False
+                        ù.í.Add(_res)
+                        _thread_matches += 1
 
-                    _temp_date = _local_backward_less.ToShortDateString
-                    CatalogSearch.iResultIndex += 1
-                    õ.ââ = True
-                    _match_count += 1
-                End If
-            Catch
-                '' Decoding errors.
-            End Try
+                        _temp_date = _local_backward_less.ToShortDateString
+                        CatalogSearch.iResultIndex += 1
+                        õ.ââ = True
+                        _match_count += 1
+                    End If
+                Catch
+                    '' Decoding errors.
+                End Try
 
-        Next
+            Next
 
-        Dim test As New Stopwatch
-        test.Start()
+            Dim test As New Stopwatch
+            test.Start()
 
-        Status = "Found " & _thread_matches & " results."
-        ''Break the mailbox.dat, read it and then check if it matches the query.
-        ''If matches then add it else just skip!!.
-        _fp.Seek(20, IO.SeekOrigin.Begin)
+            Status = "Found " & _thread_matches & " results."
+            ''Break the mailbox.dat, read it and then check if it matches the query.
+            ''If matches then add it else just skip!!.
+            _fp.Seek(20, IO.SeekOrigin.Begin)
 
-        Dim _temp_dictionary As New ìâ(_fp)
-        ' Old records are checked against the query and copied after the new ones, so the index
-        ' keeps every item it has seen.
-        Do While Not _temp_dictionary.â()
-            ''Extract the values from the file.
-            Try
-                Dim _sender_date As String = _temp_dictionary.è()
-                _temp_dictionary.â()
-                Dim _sender As String = _temp_dictionary.è()
-                _temp_dictionary.â()
-                Dim _subject As String = _temp_dictionary.è()
-                _temp_dictionary.â()
-                Dim _body As String = _temp_dictionary.è()
-                _temp_dictionary.â()
-                Dim _entry_id As String = _temp_dictionary.è()
-                _temp_dictionary.â()
-                Dim _store_id As String = _temp_dictionary.è()
-                _s.è(_sender_date)
-                _s.è(_sender)
-                _s.è(_subject)
-                _s.è(_body)
-                _s.è(_entry_id)
-                _s.è(_store_id)
+            Dim _temp_dictionary As New ìâ(_fp)
+            ' Old records are checked against the query and copied after the new ones, so the index
+            ' keeps every item it has seen.
+            Do While Not _temp_dictionary.â()
+                ''Extract the values from the file.
+                Try
+                    Dim _sender_date As String = _temp_dictionary.è()
+                    _temp_dictionary.â()
+                    Dim _sender As String = _temp_dictionary.è()
+                    _temp_dictionary.â()
+                    Dim _subject As String = _temp_dictionary.è()
+                    _temp_dictionary.â()
+                    Dim _body As String = _temp_dictionary.è()
+                    _temp_dictionary.â()
+                    Dim _entry_id As String = _temp_dictionary.è()
+                    _temp_dictionary.â()
+                    Dim _store_id As String = _temp_dictionary.è()
+                    _s.è(_sender_date)
+                    _s.è(_sender)
+                    _s.è(_subject)
+                    _s.è(_body)
+                    _s.è(_entry_id)
+                    _s.è(_store_id)
 
-                Dim _temp_body_text As String = _sender & " " & _subject & " " & _body
-                _temp_body_text = _temp_body_text.ToLower()
+                    Dim _temp_body_text As String = _sender & " " & _subject & " " & _body
+                    _temp_body_text = _temp_body_text.ToLower()
 
-                If ìã.è(_temp_body_text, _search_query) > -1 Then
-                    _match_count += 1
-                    Dim _res As New âë
-                    _res.è = _subject
-                    _res.ì = _sender_date
-                    _res.ã = _entry_id & "////" & _store_id
-                    _res.Sender = _sender
-                    _res.ò = False
-                    _res.ý = 7
-                    ù.í.Add(_res)
-                    CatalogSearch.iResultIndex += 1
-                    Status = "Found " & _thread_matches & " results."
-                    õ.ââ = True
-                End If
-            Catch
-                ''Decoding error.
-                ''Just ignore this.
+                    If ìã.è(_temp_body_text, _search_query) > -1 Then
+                        _match_count += 1
+                        _thread_matches += 1
+                        Dim _res As New âë
+                        _res.è = _subject
+                        _res.ì = _sender_date
+                        _res.ã = _entry_id & "////" & _store_id
+                        _res.Sender = _sender
+                        _res.ò = False
+                        _res.ý = 7
+                        ù.í.Add(_res)
+                        CatalogSearch.iResultIndex += 1
+                        Status = "Found " & _thread_matches & " results."
+                        õ.ââ = True
+                    End If
+                Catch
+                    ''Decoding error.
+                    ''Just ignore this.
 
-            End Try
-        Loop
+                End Try
+            Loop
 
-        ' Both reads use the highest index. That item's received time becomes the stop point for
-        ' the next scan.
-        Dim _first_search_date As Date = _item.Item(_item.Count).ReceivedTime
-        _set_header(_temp_fp, _total_item, _first_search_date)
-        Dim _last_search_date As Date = _item.Item(_total_item).ReceivedTime
-        _set_parent_mailbox_header(_temp_fp, _last_search_date)
+            ' Both reads use the highest index. That item's received time becomes the stop point for
+            ' the next scan.
+            Dim _first_search_date As Date = _item.Item(_item.Count).ReceivedTime
+            _set_header(_temp_fp, _total_item, _first_search_date)
+            Dim _last_search_date As Date = _item.Item(_total_item).ReceivedTime
+            _set_parent_mailbox_header(_temp_fp, _last_search_date)
+        Finally
+            ' Both streams are closed, also after a failure, before the old file is deleted and the
+            ' temp file is renamed over it.
+            _fp.Close()
+            _temp_fp.Close()
+        End Try
 
-        ' Both streams must be closed before the old file is deleted and the temp file is renamed
-        ' over it.
-        _fp.Close()
-        _temp_fp.Close()
-
-        IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat")
-        Dim file_info_obj As New System.IO.FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & "_temp.dat")
-        file_info_obj.MoveTo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat")
+        IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
+        Dim file_info_obj As New System.IO.FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat")
+        file_info_obj.MoveTo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
 
     End Sub
 

@@ -56,7 +56,7 @@ Public Class misc
         ' normalquestions then skips past every table before reading paragraphs.
         NemoGraph = 0
         tsize = 16
-        firefox.Result(0).Font = New Font("Ariel", 15.75)
+        firefox.Result(0).Font = New Font("Arial", 15.75)
         constant.isreading = True
 
         ' The button is resized and given its first frame before this thread starts, so the
@@ -84,7 +84,8 @@ Public Class misc
         sw = New Stopwatch
         searchterm = firefox.searchbox.Text.ToLower()
 
-        searchterm.Replace(" ", "+")
+        ' The term is escaped for the query, its spaces given as "+".
+        searchterm = Uri.EscapeDataString(searchterm).Replace("%20", "+")
         Try
             myhttp = Net.WebRequest.Create("http://en.wikipedia.org/w/index.php?title=Special:Search&search=" & searchterm & "&go=Go")
             ' Timeout is in milliseconds, so 10000 gives up after 10 seconds.
@@ -105,18 +106,21 @@ Public Class misc
             End Try
 
             myreader = New System.IO.StreamReader(mywebresponse.GetResponseStream)
-            pos = 0
-            While Not myreader.EndOfStream()
-                pos += 1
-                read = myreader.ReadLine()
-                If String.Compare("<h2>Contents</h2>", read, True) = 0 And pos > 140 Then
-                    NemoGraph = 1
-                    Exit While
-                End If
-                content += read & vbNewLine
-            End While
-            mywebresponse.Close()
-            myreader.Close()
+            Try
+                pos = 0
+                While Not myreader.EndOfStream()
+                    pos += 1
+                    read = myreader.ReadLine()
+                    If String.Compare("<h2>Contents</h2>", read, True) = 0 And pos > 140 Then
+                        NemoGraph = 1
+                        Exit While
+                    End If
+                    content += read & vbNewLine
+                End While
+            Finally
+                mywebresponse.Close()
+                myreader.Close()
+            End Try
 
             ' The text after wgTitle=" up to the next quote is the resolved page title.
             content = content.Substring(content.IndexOf("wgTitle="))
@@ -163,6 +167,9 @@ Public Class misc
             constant.isreading = False
 
         Catch ex As Exception
+            ' A page of another shape shows the error message; the abort above for the search page
+            ' does not.
+            If Not TypeOf ex Is System.Threading.ThreadAbortException Then firefox.errormessage.Visible = True
             constant.isreading = False
         End Try
     End Sub
@@ -364,7 +371,11 @@ Public Class misc
 
                     mywebresponse = myhttp.GetResponse()
 
-                    Dim image1 As Image = Bitmap.FromStream(mywebresponse.GetResponseStream())
+                    ' The image is read into memory, so the response can be closed at once.
+                    Dim imagedata As New System.IO.MemoryStream
+                    mywebresponse.GetResponseStream().CopyTo(imagedata)
+                    mywebresponse.Close()
+                    Dim image1 As Image = Bitmap.FromStream(imagedata)
 
                     imageserial(image1.Size.Height, image1.Size.Width)
                     ' Rounds the thumbnail height to the nearest multiple of 14. For example, 85

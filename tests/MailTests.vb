@@ -45,13 +45,44 @@ Public Class MailTests
         ' Mail 1 is gone from the store: the second search can find it only in the index.
         IO.File.Delete(IO.Path.Combine(store, inbox & "/1.txt"))
         Assert.Equal({"13 " & inbox & " Found 3 results", "7 Budget approved", "7 Draft", "7 Budget meeting", "19"}, Rows("budget"))
-        Assert.Equal(3, Search._get_item_count(inbox))
+        Assert.Equal(3, Search._get_item_count(inbox & "_" & Search_Area.Selected_Folders(0).EntryID))
     End Sub
 
     <Fact>
     Public Sub NoMatchShowsNoResultsFound()
         Pick("Contacts", inbox)
         Assert.Equal({"14 Contacts No Results Found", "19", "13 " & inbox & " No Results Found", "19"}, Rows("zebra"))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyMailAndContactFoldersGetRows()
+        Put("Calendar/.calendar", "")
+        Pick("Calendar", inbox)
+        Assert.Equal({"13 " & inbox & " Found 2 results", "7 Draft", "7 Budget meeting", "19"}, Rows("budget"))
+        Assert.Equal({-1, 0}, Search_Area.Folder_Positions.Cast(Of Integer)())
+    End Sub
+
+    <Fact>
+    Public Sub ContactsMatchTheSecondAddressAndPassOverDistributionLists()
+        Put("Contacts/budget-team.txt", "DLName: Budget team")
+        Put("Contacts/ella.txt", "FullName: Ella Park", "Email1Address: ella@work.example", "Email2Address: ella@budget.example")
+        Pick("Contacts")
+        Assert.Equal({"14 Contacts Found 2 results", "6 Anna Berg anna@example.org", "6 Ella Park ella@work.example", "19"}, Rows("budget"))
+    End Sub
+
+    <Fact>
+    Public Sub SameNamedFoldersOfTwoStoresKeepTheirOwnIndex()
+        Put("Second/" & inbox & "/1.txt", "From: bo@example.org", "Subject: Budget report", "Date: 2024-03-20 10:00:00", "", "Figures.")
+        Pick(inbox)
+        Dim first As Object = Search_Area.Selected_Folders(0)
+        Environment.SetEnvironmentVariable("OUTLOOK_STORE", IO.Path.Combine(store, "Second"))
+        Pick(inbox)
+        Search_Area.Selected_Folders.Insert(0, first)
+        Search_Area.Folder_Positions.Add(-1)
+        Dim expected() As String = {"13 " & inbox & " Found 2 results", "7 Draft", "7 Budget meeting", "19", "13 " & inbox & " Found 1 results", "7 Budget report", "19"}
+        ' The second search reads both indexes.
+        Assert.Equal(expected, Rows("budget"))
+        Assert.Equal(expected, Rows("budget"))
     End Sub
 
     <Fact>
@@ -131,6 +162,8 @@ Public Class MailTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         IO.Directory.Delete(store, True)
-        IO.File.Delete(Index())
+        For Each file As String In IO.Directory.GetFiles(IO.Path.GetDirectoryName(Index()), "mailbox_" & inbox & "*")
+            IO.File.Delete(file)
+        Next
     End Sub
 End Class

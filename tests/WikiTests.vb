@@ -4,6 +4,8 @@
 ''' </summary>
 Public Class WikiTests
     Private Const Img As String = "<img alt=""A"" src=""http://en.wikipedia.org/images/"
+    ' The first request line that the proxy received.
+    Private requested As String
 
     <Fact>
     Public Sub ArticleShowsTitleTextAndThumbnail()
@@ -30,6 +32,12 @@ Public Class WikiTests
         Lookup("Zanzibar", "Search", "<p>No page.</p>")
         Assert.Equal("Search", misc.firefox.Result(0).Text)
         Assert.StartsWith("You searched for Zanzibar (all pages starting with ""Zanzibar""", misc.firefox.Result(2).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ReservedCharactersOfTheTermAreEscaped()
+        Lookup("AT&T", "AT&T", "<p>A company.</p>")
+        Assert.Contains("&search=at%26t&go=Go ", requested)
     End Sub
 
     <Fact>
@@ -81,6 +89,7 @@ Public Class WikiTests
                 Dim client As System.Net.Sockets.TcpClient = listener.AcceptTcpClient()
                 Dim reader As New System.IO.StreamReader(client.GetStream())
                 Dim request As String = reader.ReadLine()
+                If requested Is Nothing Then requested = request
                 While reader.ReadLine() <> ""
                 End While
                 Dim body As New System.IO.MemoryStream

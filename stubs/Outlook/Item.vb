@@ -1,8 +1,8 @@
 ' A stand-in for Outlook's mail and contact items (Outlook is a host program that is not rebuilt
 ' here). A mail is a text file of header lines From:, Subject:, Date: (received time), a blank line,
 ' then the body; a contact is a text file of "Key: value" lines whose keys are the property names
-' (FullName:, CompanyName:, Email1Address:, ...). Display opens a plain window with the item's
-' fields, standing in for Outlook's item window.
+' (FullName:, CompanyName:, Email1Address:, ...), a distribution list one with a DLName: line.
+' Display opens a plain window with the item's fields, standing in for Outlook's item window.
 
 Public Class MailItem
     Private ReadOnly _fields As Dictionary(Of String, String)
@@ -50,7 +50,7 @@ Public Class ContactItem
         CompanyName = ItemFile.Value(_fields, "CompanyName")
         JobTitle = ItemFile.Value(_fields, "JobTitle")
         Email1Address = ItemFile.Value(_fields, "Email1Address")
-        Email2AddressType = ItemFile.Value(_fields, "Email2AddressType")
+        Email2Address = ItemFile.Value(_fields, "Email2Address")
         Email3Address = ItemFile.Value(_fields, "Email3Address")
         WebPage = ItemFile.Value(_fields, "WebPage")
         HomeAddress = ItemFile.Value(_fields, "HomeAddress")
@@ -65,7 +65,7 @@ Public Class ContactItem
     Public ReadOnly Property CompanyName As String
     Public ReadOnly Property JobTitle As String
     Public ReadOnly Property Email1Address As String
-    Public ReadOnly Property Email2AddressType As String
+    Public ReadOnly Property Email2Address As String
     Public ReadOnly Property Email3Address As String
     Public ReadOnly Property WebPage As String
     Public ReadOnly Property HomeAddress As String
@@ -77,6 +77,14 @@ Public Class ContactItem
     Public Sub Display()
         ItemFile.Show(FullName, _fields, Nothing)
     End Sub
+End Class
+
+Public Class DistListItem
+    Friend Sub New(ByVal fields As Dictionary(Of String, String))
+        DLName = ItemFile.Value(fields, "DLName")
+    End Sub
+
+    Public ReadOnly Property DLName As String
 End Class
 
 Friend Module ItemFile

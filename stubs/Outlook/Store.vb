@@ -1,10 +1,12 @@
 ' A stand-in for Outlook (a host program that is not rebuilt here): the session, its folders and
 ' their items, read from a store folder on disk. The store is the folder named by the environment
 ' variable OUTLOOK_STORE (default ~/OutlookStore); each subfolder is one MAPI folder, a folder that
-' holds a file named .contacts is a contact folder, every other one a mail folder.
+' holds a file named .contacts is a contact folder, one with a file named .calendar a calendar, every
+' other one a mail folder.
 
 Public Enum OlItemType
     olMailItem = 0
+    olAppointmentItem = 1
     olContactItem = 2
 End Enum
 
@@ -48,6 +50,13 @@ Public Class MAPIFolder
 
     Public ReadOnly Property StoreID As String
 
+    ''' <summary>A hex string, as in Outlook: here a digest of the folder's path, so it differs between stores.</summary>
+    Public ReadOnly Property EntryID As String
+        Get
+            Return BitConverter.ToString(Security.Cryptography.MD5.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(_path))).Replace("-", "")
+        End Get
+    End Property
+
     Public ReadOnly Property Name As String
         Get
             Return IO.Path.GetFileName(_path)
@@ -81,12 +90,15 @@ Public Class MAPIFolder
 
     Friend Shared Function KindOf(ByVal folder As String) As OlItemType
         If IO.File.Exists(IO.Path.Combine(folder, ".contacts")) Then Return OlItemType.olContactItem
+        If IO.File.Exists(IO.Path.Combine(folder, ".calendar")) Then Return OlItemType.olAppointmentItem
         Return OlItemType.olMailItem
     End Function
 
     Friend Shared Function OpenItem(ByVal store As String, ByVal file As String) As Object
         Dim entryId As String = file.Substring(store.Length + 1)
         If KindOf(IO.Path.GetDirectoryName(file)) = OlItemType.olContactItem Then
+            Dim fields As Dictionary(Of String, String) = ItemFile.Read(file, False, Nothing)
+            If fields.ContainsKey("DLName") Then Return New DistListItem(fields)
             Return New ContactItem(file, entryId)
         End If
         Return New MailItem(file, entryId)
