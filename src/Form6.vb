@@ -71,7 +71,7 @@ Public Class Form6
             Try
                 If õ.ü Then
                     If Me.Opacity <= 0.95 Then
-                        Me.Opacity = Me.Opacity + 0.01
+                        Me.Invoke(New MethodInvoker(Sub() Me.Opacity = Me.Opacity + 0.01))
                     End If
                     form6flag = 1
                     Thread.Sleep(8)
@@ -82,7 +82,7 @@ Public Class Form6
                         End If
                         If Me.Opacity <> 0 Then
 
-                            Me.Opacity = Me.Opacity - 0.01
+                            Me.Invoke(New MethodInvoker(Sub() Me.Opacity = Me.Opacity - 0.01))
                         End If
                         Thread.Sleep(6)
                     End If
@@ -92,8 +92,8 @@ Public Class Form6
         End While
     End Sub
     Private Sub form5(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The fade, text and audio threads all write to controls directly, so this must be set
-        ' before form6thread starts.
+        ' Changes to controls from other threads are allowed; the fade and text threads hand theirs
+        ' to this form's thread with Invoke, as Windows does by itself and Mono does not.
         Control.CheckForIllegalCrossThreadCalls = False
         FormBorderStyle = Windows.Forms.FormBorderStyle.None
         ShowInTaskbar = False
@@ -172,7 +172,9 @@ Public Class Form6
             End If
             ' The abort callback is not called by GDI+, so Nothing is accepted here.
             Me.PictureBox1.Image = myImage.GetThumbnailImage(width, height, myCallback, myIntPtr)
+            myImage.Dispose()
         Catch
+            Me.PictureBox1.Image = Nothing
         End Try
     End Sub
     Sub previewapplication()
@@ -225,10 +227,11 @@ Public Class Form6
     Public Sub textpreview(ByVal str As String)
         Me.previewback()
         Me.cleartextlabels()
-        ' Aborts any earlier reader thread first, so only one thread uses sreader2 and
-        ' filestream2.
+        ' Aborts any earlier reader thread first and waits until it has closed its file, so only
+        ' one thread uses sreader2 and filestream2.
         If Me.textthread5.IsAlive Then
             Me.textthread5.Abort()
+            Me.textthread5.Join()
         End If
         Try
             Me.filestream2 = New IO.FileStream(str, FileMode.Open, FileAccess.Read)
@@ -294,7 +297,7 @@ Public Class Form6
     End Sub
     Sub threadtext()
         Try
-            Me.format1()
+            Me.Invoke(New MethodInvoker(AddressOf Me.format1))
             Thread.Sleep(700)
             Dim i As Integer = 1
             While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And õ.âì
@@ -326,14 +329,17 @@ Public Class Form6
                         Me.flagi((i + 1) Mod 2) += 1
                     Loop
 
-                    Me.form6label((i + 1) Mod 2).Text = Me.titletext
-                    Me.form6label((i + 1) Mod 2).Location = New Point(7, 112)
+                    Me.Invoke(New MethodInvoker(Sub()
+                                                    Me.form6label((i + 1) Mod 2).Text = Me.titletext
+                                                    Me.form6label((i + 1) Mod 2).Location = New Point(7, 112)
+                                                End Sub))
                     i = i + 1
                 End If
             End While
+        Catch
+        Finally
             Me.sreader2.Close()
             Me.filestream2.Close()
-        Catch
         End Try
     End Sub
     ''' <summary>
@@ -410,8 +416,9 @@ Public Class Form6
     End Function
 
     Public Sub loadmusic(ByVal str As Object)
+        Dim actualaudio As Microsoft.DirectX.AudioVideoPlayback.Audio = Nothing
         Try
-            Dim actualaudio As Microsoft.DirectX.AudioVideoPlayback.Audio = New Microsoft.DirectX.AudioVideoPlayback.Audio(str)
+            actualaudio = New Microsoft.DirectX.AudioVideoPlayback.Audio(str)
             actualaudio.Play()
 
             ' Set only after Play succeeds. Playback continues until the preview hides, the app
@@ -430,6 +437,7 @@ Public Class Form6
                 actualaudio = Nothing
             End If
         Catch
+            If Not IsNothing(actualaudio) Then actualaudio.Dispose()
         End Try
         ' Reached even when opening or playing the file throws.
         audioflag = 0

@@ -32,6 +32,7 @@ Module é
     Private Declare Function AVIStreamGetFrameOpen Lib "avifil32" (ByVal stream As IntPtr, ByRef format As ê) As Integer
     Private Declare Function AVIStreamGetFrame Lib "avifil32" (ByVal frameObject As Integer, ByVal position As Integer) As Integer
     Private Declare Function AVIStreamGetFrameClose Lib "avifil32" (ByVal frameObject As Integer) As Integer
+    Private Declare Function AVIStreamRelease Lib "avifil32" (ByVal stream As Integer) As Integer
     Private Declare Sub AVIFileInit Lib "avifil32" ()
     Private Declare Sub AVIFileExit Lib "avifil32" ()
     Declare Function waveOutSetVolume Lib "winmm.dll" (ByVal device As IntPtr, ByVal volume As UInt16) As Integer
@@ -63,11 +64,13 @@ Module é
     Public ç = 0
     ''' <summary>
     ''' Reads size, frame rate, codec and running time of an AVI file into ah, ai, aj, ò and å. It
-    ''' may then start â on a worker thread to animate a preview on target. Any failure ends in the
-    ''' empty Catch and leaves those fields as they were.
+    ''' may then start â on a worker thread to animate a preview on target, which then releases the
+    ''' video stream; otherwise it is released here. Any failure ends in the Catch, which releases
+    ''' the file, and leaves those fields as they were.
     ''' </summary>
     Public Sub è(ByVal fileName As String, ByVal target As Global.Form6)
 
+        If Not IsNothing(thumbGraphics) Then thumbGraphics.Dispose()
         thumbGraphics = Graphics.FromImage(thumbnail)
         thumbGraphics.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
 
@@ -95,13 +98,15 @@ Module é
                     End If
                     å = Math.Ceiling(streamInfo.dwLength / aj)
 
-                    ' Only one preview runs at a time, because û stays 1 while â is drawing. õ.ô
-                    ' turns previews off altogether.
+                    ' Only one preview runs at a time, because û is set here and stays 1 while â
+                    ' is drawing. õ.ô turns previews off altogether.
                     If û = 0 And õ.ô Then
-
+                        û = 1
                         ak = New Thread(AddressOf â)
                         ak.Start(target)
 
+                    Else
+                        AVIStreamRelease(videoStream)
                     End If
                 Else
                 End If
@@ -110,6 +115,7 @@ Module é
             Else
             End If
         Catch ex As Exception
+            AVIFileRelease(aviFile)
         End Try
 
         AVIFileExit()
@@ -120,10 +126,11 @@ Module é
     ''' <summary>
     ''' Draws frames of the open video stream onto target. CreateGraphics is called on target
     ''' late-bound, so target must have that method. Runs until the stream ends or õ.ü or õ.âì turns
-    ''' false.
+    ''' false, then releases the stream it was started with.
     ''' </summary>
     Public Sub â(ByVal target As Object)
 
+        Dim stream As Integer = videoStream
         û = 1
         âý = 0
         âò = 0
@@ -131,6 +138,7 @@ Module é
         âå = AVIStreamStart(Convert.ToInt32(videoStream))
         âò = AVIStreamLength(Convert.ToInt32(videoStream))
         âý = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
+        AVIStreamGetFrameClose(âý)
 
         ' Requests uncompressed 24-bit frames at the stream's frame size. ê follows the 40-byte
         ' BITMAPINFOHEADER layout that AVIStreamGetFrameOpen expects, so field order and Pack = 1
@@ -202,11 +210,12 @@ Module é
                     binary.Write(fileHeader.ì)
                     binary.Write(fileHeader.ã)
                     binary.Write(fileHeader.ý)
-                    buffer = Marshal.AllocHGlobal((Marshal.SizeOf(bitmapInfo) - 1))
+                    buffer = Marshal.AllocHGlobal(Marshal.SizeOf(bitmapInfo))
                     Marshal.StructureToPtr(bitmapInfo, buffer, False)
                     address = buffer.ToInt32()
                     buffer = CType(address, System.IntPtr)
                     Marshal.Copy(buffer, bytes, (Marshal.SizeOf(fileHeader)), Marshal.SizeOf(bitmapInfo) - 1)
+                    Marshal.FreeHGlobal(buffer)
                     ' The frame pointer starts with the bitmap header and the pixels follow it.
                     ' The pixels are copied to just after both headers in bytes.
                     address = framePointer + (Marshal.SizeOf(bitmapInfo))
@@ -214,7 +223,9 @@ Module é
                     Marshal.Copy(buffer, bytes, (Marshal.SizeOf(fileHeader)) + (Marshal.SizeOf(bitmapInfo)), CInt(bitmapInfo.å))
 
                     ' Each frame is scaled into a 140 by 95 box, 4 pixels in from the corner.
-                    formGrfx.DrawImage(System.Drawing.Image.FromStream(newFrame), 4, 4, 140, 95)
+                    Using frame As Image = System.Drawing.Image.FromStream(newFrame)
+                        formGrfx.DrawImage(frame, 4, 4, 140, 95)
+                    End Using
 
                     ' Waits about one frame time so the preview plays near the file's own speed.
                     System.Threading.Thread.Sleep(frameDelay)
@@ -234,10 +245,11 @@ Module é
                 newFrame = Nothing
             End If
             fileHeader = Nothing
-            AVIStreamGetFrameClose(âý)
-            AVIFileRelease(aviFile)
-            âý = 0
         Catch
+        Finally
+            AVIStreamGetFrameClose(âý)
+            AVIStreamRelease(stream)
+            âý = 0
         End Try
         ' û is cleared even after an error, so a later call to è can start a new preview.
         System.GC.Collect()

@@ -16,6 +16,7 @@ Module âô
             barWidth = CInt(Math.Floor(barWidth / 6000 * 58))
             ' volume bar is 58 pixels wide
             g.DrawImage(My.Resources.volume_bar, 2, 7, barWidth, 4)
+            g.Dispose()
         Catch
         End Try
     End Sub

@@ -76,11 +76,20 @@ Public Class PreviewTests
         For i As Integer = 1 To 20
             lines.Add("line " & i & New String("x"c, 90))
         Next
+        ' The reader thread hands its changes to the pop-up's thread.
+        Dim offThread As Boolean = False
+        Dim watch As EventHandler = Sub() offThread = offThread Or Preview.InvokeRequired
+        AddHandler Preview.Label2.TextChanged, watch
         Preview.textpreview(Put("a.txt", A(String.Join(vbCrLf, lines))))
-        System.Threading.SpinWait.SpinUntil(Function() Preview.Label2.Text <> "", 2000)
+        BarTests.Pump(Function() Preview.Label2.Text <> "")
+        RemoveHandler Preview.Label2.TextChanged, watch
+        Assert.False(offThread)
         ' Seven lines to each label; lines after a label's first are cut to 80 characters.
         Assert.Equal(lines(0) & vbCrLf & String.Join(vbCrLf, lines.GetRange(1, 6).ConvertAll(Function(s) s.Substring(0, 80))), Preview.Label1.Text)
         Assert.StartsWith(lines(7) & vbCrLf, Preview.Label2.Text)
+        ' The next preview stops the reader while it waits, and its file is closed.
+        Preview.textpreview(At("missing.txt"))
+        System.IO.File.Open(At("a.txt"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
         Preview.textthread5.Join()
     End Sub
 
