@@ -928,7 +928,7 @@ Friend Module CatalogSearch
                 ' The update ends at a catalog that cannot be read or rewritten; the ones before
                 ' it stay rewritten.
             Finally
-                If IsNothing(CatalogStream) = False Then CatalogStream.Close()
+                CloseCatalog()
                 If IsNothing(MstrStream) = False Then MstrStream.Close()
                 õ.ù = False
                 õ.âò = False

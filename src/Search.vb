@@ -161,13 +161,14 @@ Public Class Search
         ' entry id. An index named after the folder alone, as kept before, goes to the first folder
         ' of that name that is searched.
         Dim _mailbox_name As String = _mb.Name & "_" & _mb.EntryID
+        Dim _index As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat"
         Dim _old_index As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mb.Name & ".dat"
-        If IO.File.Exists(_old_index) And Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat") Then
-            IO.File.Move(_old_index, Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
+        If IO.File.Exists(_old_index) And Not IO.File.Exists(_index) Then
+            IO.File.Move(_old_index, _index)
         End If
         ''insight\mailbox_....dat existerar inte => skapa en tom fil....
-        If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat") Then
-            Dim _fs As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat", IO.FileMode.Create, IO.FileAccess.Write)
+        If Not IO.File.Exists(_index) Then
+            Dim _fs As New IO.FileStream(_index, IO.FileMode.Create, IO.FileAccess.Write)
             _set_empty_header(_fs)
             _fs.Close()
         End If
@@ -177,7 +178,7 @@ Public Class Search
         Dim _last_item_in_mb As Byte() = New Byte(13) {}
         _get_last_item(_last_item_in_mb, _mailbox_name)
         ''Open the file stream 
-        Dim _fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat", IO.FileMode.Open, IO.FileAccess.Read)
+        Dim _fp As New IO.FileStream(_index, IO.FileMode.Open, IO.FileAccess.Read)
         Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
         Try
             Dim _s As ìì
@@ -323,9 +324,9 @@ Public Class Search
             _temp_fp.Close()
         End Try
 
-        IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
+        IO.File.Delete(_index)
         Dim file_info_obj As New System.IO.FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat")
-        file_info_obj.MoveTo(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat")
+        file_info_obj.MoveTo(_index)
 
     End Sub
 
