@@ -86,19 +86,19 @@ Friend Module CatalogSearch
     End Sub
 
     Public Sub RunSearch()
-        õ.â = True
+        AppState.IsSearching = True
 
         iResultIndex = -1
 
-        ù.ë = New Hashtable()
-        ù.í.Clear()
+        SearchData.SeenPaths = New Hashtable()
+        SearchData.Results.Clear()
 
-        ' Skipped while õ.âý or õ.ù is True; UpdateCatalogs keeps õ.ù True while it rewrites
+        ' Skipped while AppState.IsSuspended or AppState.IsUpdatingCatalogs is True; UpdateCatalogs keeps AppState.IsUpdatingCatalogs True while it rewrites
         ' catalog files, so a search does not read a file being replaced.
-        If õ.âý = False And õ.ù = False Then
+        If AppState.IsSuspended = False And AppState.IsUpdatingCatalogs = False Then
             ParseFilters()
-            õ.ë = False
-            ' Every search loop stops as soon as õ.ë becomes True, so it is cleared first.
+            AppState.StopRequested = False
+            ' Every search loop stops as soon as AppState.StopRequested becomes True, so it is cleared first.
             ' Exceptions from the search are swallowed so the flags below are still set when
             ' StartSearch fails.
             Try
@@ -107,25 +107,25 @@ Friend Module CatalogSearch
             End Try
         End If
 
-        õ.ââ = True
-        õ.â = False
+        AppState.HasUpdates = True
+        AppState.IsSearching = False
     End Sub
 #Region "Filter and Sort"
     ''' <summary>
-    ''' Splits õ.ê into õ.ä and õ.î into õ.ó at each " or ", lowercase with single spaces. "ab or
+    ''' Splits AppState.QueryText into AppState.QueryTokens and AppState.FilterText into AppState.FilterTokens at each " or ", lowercase with single spaces. "ab or
     ''' cd" gives "ab" and "cd". A trailing " or " adds no empty token, but text before a leading "
     ''' or " becomes an empty token.
     ''' </summary>
     Public Sub ParseFilters()
-        Dim sFilter As String = õ.ê
+        Dim sFilter As String = AppState.QueryText
 
         Dim iStart As Integer = 0
         Dim iOrMode As Integer = 1
         Dim iPos As Integer
 
-        õ.ä.Clear()
+        AppState.QueryTokens.Clear()
 
-        If õ.ê.Length > 0 Then
+        If AppState.QueryText.Length > 0 Then
             iStart = 0
             iOrMode = 0
 
@@ -135,12 +135,12 @@ Friend Module CatalogSearch
                     ' without running past the end.
                     If (sFilter.Length - iPos) >= 4 Then
                         If ((sFilter(iPos + 1) = "o") = True And (sFilter(iPos + 2) = "r") = True And (sFilter(iPos + 3) = " ") = True) Then
-                            Dim tOrToken As New õ.ñ
-                            tOrToken.è = sFilter.Substring(iStart, iPos - iStart)
+                            Dim tOrToken As New AppState.SearchToken
+                            tOrToken.Text = sFilter.Substring(iStart, iPos - iStart)
                             ' Only the last name token gets â = True; tokens before an " or " get
-                            ' False. Every token in õ.ó gets True.
+                            ' False. Every token in AppState.FilterTokens gets True.
                             tOrToken.â = False
-                            õ.ä.Add(tOrToken)
+                            AppState.QueryTokens.Add(tOrToken)
 
                             iStart = iPos + 4
                             iOrMode = 1
@@ -156,28 +156,28 @@ Friend Module CatalogSearch
             If sFilter.Length - iStart >= 1 Then
                 Dim sRest As String = sFilter.Substring(iStart, sFilter.Length - iStart)
                 If sRest.Length > 0 Then
-                    Dim tLastToken As New õ.ñ
-                    tLastToken.è = sRest
+                    Dim tLastToken As New AppState.SearchToken
+                    tLastToken.Text = sRest
                     tLastToken.â = True
-                    õ.ä.Add(tLastToken)
+                    AppState.QueryTokens.Add(tLastToken)
                 End If
             End If
 
         End If
 
-        sFilter = õ.î
-        õ.ó.Clear()
-        If õ.î.Length > 0 Then
+        sFilter = AppState.FilterText
+        AppState.FilterTokens.Clear()
+        If AppState.FilterText.Length > 0 Then
             iStart = 0
             iOrMode = 1
             For iPos = 0 To sFilter.Length - 1
                 If sFilter(iPos) = " " Then
                     If (sFilter.Length - iPos) >= 4 Then
                         If ((sFilter(iPos + 1) = "o") = True And (sFilter(iPos + 2) = "r") = True And (sFilter(iPos + 3) = " ") = True) Then
-                            Dim tOrToken As New õ.ñ
-                            tOrToken.è = sFilter.Substring(iStart, iPos - iStart)
+                            Dim tOrToken As New AppState.SearchToken
+                            tOrToken.Text = sFilter.Substring(iStart, iPos - iStart)
                             tOrToken.â = True
-                            õ.ó.Add(tOrToken)
+                            AppState.FilterTokens.Add(tOrToken)
 
                             iStart = iPos + 4
                             iOrMode = 1
@@ -190,10 +190,10 @@ Friend Module CatalogSearch
             If sFilter.Length - iStart >= 1 Then
                 Dim sRest As String = sFilter.Substring(iStart, sFilter.Length - iStart)
                 If sRest.Length > 0 Then
-                    Dim tLastToken As New õ.ñ
-                    tLastToken.è = sRest
+                    Dim tLastToken As New AppState.SearchToken
+                    tLastToken.Text = sRest
                     tLastToken.â = True
-                    õ.ó.Add(tLastToken)
+                    AppState.FilterTokens.Add(tLastToken)
                 End If
             End If
         End If
@@ -203,19 +203,19 @@ Friend Module CatalogSearch
     Public Sub StartSearch()
         iSearchState = 1
 
-        ù.î.Clear()
+        SearchData.NoResultRows.Clear()
 
         iResultIndex = -1
-        ù.í.Clear()
-        ù.ó.Clear()
+        SearchData.Results.Clear()
+        SearchData.ó.Clear()
 
-        ' õ.í picks the scope: 0 runs the overview, 1 to 7 one catalog, 10 the media catalog; 8, 9
+        ' AppState.Mode picks the scope: 0 runs the overview, 1 to 7 one catalog, 10 the media catalog; 8, 9
         ' and values above 10 list nothing.
-        If õ.í = 0 And Not õ.ë Then
+        If AppState.Mode = 0 And Not AppState.StopRequested Then
             SearchOverview()
-        ElseIf õ.í < 8 And Not õ.ë Then
-            SearchCatalog(õ.í)
-        ElseIf (õ.í = 10) And Not õ.ë Then
+        ElseIf AppState.Mode < 8 And Not AppState.StopRequested Then
+            SearchCatalog(AppState.Mode)
+        ElseIf (AppState.Mode = 10) And Not AppState.StopRequested Then
             SearchMediaCatalog()
         End If
     End Sub
@@ -224,7 +224,7 @@ Friend Module CatalogSearch
 #Region "Catalog Startup"
     ''' <summary>
     ''' Reads only sCatalogFiles(1) on every drive key and lists an entry only when its file still
-    ''' exists. Result.ã is always "0" because iCurrID never changes.
+    ''' exists. Result.Key is always "0" because iCurrID never changes.
     ''' </summary>
     Public Sub SearchMediaCatalog()
         Dim iIndex As Integer = 1
@@ -238,20 +238,20 @@ Friend Module CatalogSearch
         Dim sbTmp As New Text.StringBuilder
         Dim sCurrDir As String = ""
 
-        Dim FolderList As ìâ
+        Dim FolderList As CatalogReader
 
         iCurrID = 0
         x = 0
         iParentID = -1
 
         iResultIndex = -1
-        õ.ââ = True
+        AppState.HasUpdates = True
 
-        Dim Result As New âë
+        Dim Result As New SearchResult
 
-        õ.ââ = True
+        AppState.HasUpdates = True
 
-        For Each pItem In ù.ý
+        For Each pItem In SearchData.Drives
             iTries = 0
             While iTries < 250
                 Try
@@ -266,56 +266,56 @@ Friend Module CatalogSearch
                 End Try
             End While
 
-            FolderList = New ìâ(CatalogStream)
+            FolderList = New CatalogReader(CatalogStream)
             iCurrID = 0
 
-            While Not FolderList.â() And Not õ.ë
+            While Not FolderList.ReadNext() And Not AppState.StopRequested
                 sbTmp.Length = 0
-                sbTmp.Append(FolderList.è())
+                sbTmp.Append(FolderList.CurrentEntry())
 
                 If sbTmp(0) = "#" Then
                     sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                 ElseIf MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
                     x = x + 1
 
-                    Result = New âë()
+                    Result = New SearchResult()
 
-                    SplitEntry(sbTmp.ToString, Result.è, Result.ì)
+                    SplitEntry(sbTmp.ToString, Result.Title, Result.Detail)
 
-                    Result.ã = CStr(iCurrID)
-                    Result.â = sCurrDir
-                    Result.ý = 1
+                    Result.Key = CStr(iCurrID)
+                    Result.Folder = sCurrDir
+                    Result.ItemType = 1
 
-                    ' ù.ë is cleared after each catalog file, so duplicates of directory plus name
+                    ' SearchData.SeenPaths is cleared after each catalog file, so duplicates of directory plus name
                     ' are dropped only within one drive's catalog.
-                    If ù.ë.Contains(Result.â & Result.è) = False Then
-                        If File.Exists(Result.â & Result.è) = True Then
+                    If SearchData.SeenPaths.Contains(Result.Folder & Result.Title) = False Then
+                        If File.Exists(Result.Folder & Result.Title) = True Then
 
-                            ù.ë.Add(Result.â & Result.è, 0)
+                            SearchData.SeenPaths.Add(Result.Folder & Result.Title, 0)
 
                             If iIndex = 0 Then
-                                Result.ý = 0
-                                If Result.ì.Length = 0 Then Result.ì = Result.â
+                                Result.ItemType = 0
+                                If Result.Detail.Length = 0 Then Result.Detail = Result.Folder
                             End If
 
-                            Result.ò = True
-                            ù.í.Add(Result)
+                            Result.IsSelected = True
+                            SearchData.Results.Add(Result)
                             iResultIndex = iResultIndex + 1
-                            õ.ââ = True
+                            AppState.HasUpdates = True
                         End If
                     End If
                 End If
             End While
 
-            ù.ë.Clear()
+            SearchData.SeenPaths.Clear()
             FolderList = Nothing
             CatalogStream.Close()
 
-            If õ.ë = True Then Exit For
+            If AppState.StopRequested = True Then Exit For
         Next
 
-        If Not õ.ë And iResultIndex > -1 Then
-            âô.â(õ.ba.frm_preview, 0)
+        If Not AppState.StopRequested And iResultIndex > -1 Then
+            MusicPlayer.ShowTrackInfo(AppState.MainForm.frm_preview, 0)
         End If
 
     End Sub
@@ -323,7 +323,7 @@ Friend Module CatalogSearch
     Public Sub SearchCatalog(ByVal iIndex As Integer)
         Dim x As Integer
 
-        ' õ.í counts from 1 and sCatalogFiles from 0, so õ.í 7 reads index 6, the folder catalog.
+        ' AppState.Mode counts from 1 and sCatalogFiles from 0, so AppState.Mode 7 reads index 6, the folder catalog.
         iIndex = iIndex - 1
 
         Dim pItem As DictionaryEntry
@@ -335,14 +335,14 @@ Friend Module CatalogSearch
         Dim y As Integer
         Dim z As Integer
 
-        Dim FolderList As ìâ
+        Dim FolderList As CatalogReader
 
         x = 0
         y = 0
         z = -1
 
-        Dim Result As New âë
-        õ.ââ = True
+        Dim Result As New SearchResult
+        AppState.HasUpdates = True
 
         ' For index 2 the count and iResultIndex carry on from the index 1 pass that recursed
         ' here. Its results are appended, and "No Results Found" appears only when both catalogs
@@ -356,7 +356,7 @@ Friend Module CatalogSearch
 
         ShowResultBar(iIndex)
 
-        For Each pItem In ù.ý
+        For Each pItem In SearchData.Drives
             iTries = 0
 
             ' Drives whose root is absent are skipped before their catalog is opened.
@@ -375,13 +375,13 @@ Friend Module CatalogSearch
                 End Try
             End While
 
-            FolderList = New ìâ(CatalogStream)
+            FolderList = New CatalogReader(CatalogStream)
 
             x = 0
 
-            While Not FolderList.â() And Not õ.ë
+            While Not FolderList.ReadNext() And Not AppState.StopRequested
                 sbTmp.Length = 0
-                sbTmp.Append(FolderList.è())
+                sbTmp.Append(FolderList.CurrentEntry())
 
                 ' A "#" line sets the directory for the entries that follow it. In the folder
                 ' catalog the header itself also becomes a result, named by the text after the
@@ -399,16 +399,16 @@ Friend Module CatalogSearch
 
                                 y = y + 1
 
-                                Result = New âë()
+                                Result = New SearchResult()
 
-                                Result.ã = ""
-                                Result.â = sCurrDir
-                                Result.ý = 5
-                                Result.è = sbTmp.ToString
+                                Result.Key = ""
+                                Result.Folder = sCurrDir
+                                Result.ItemType = 5
+                                Result.Title = sbTmp.ToString
 
-                                Result.ò = False
+                                Result.IsSelected = False
 
-                                ù.í.Add(Result)
+                                SearchData.Results.Add(Result)
                                 iResultIndex = iResultIndex + 1
 
                             End If
@@ -423,38 +423,38 @@ Friend Module CatalogSearch
                     If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
                         y = y + 1
 
-                        Result = New âë()
+                        Result = New SearchResult()
 
-                        SplitEntry(sbTmp.ToString, Result.è, Result.ì)
+                        SplitEntry(sbTmp.ToString, Result.Title, Result.Detail)
 
 
-                        Result.ã = ""
-                        Result.â = sCurrDir
-                        Result.ý = 1
+                        Result.Key = ""
+                        Result.Folder = sCurrDir
+                        Result.ItemType = 1
 
-                        If ù.ë.Contains(Result.â & Result.è) = False Then
+                        If SearchData.SeenPaths.Contains(Result.Folder & Result.Title) = False Then
 
-                            ù.ë.Add(Result.â & Result.è, 0)
+                            SearchData.SeenPaths.Add(Result.Folder & Result.Title, 0)
 
                             If iIndex = 0 Then
-                                Result.ý = 0
-                                If Result.ì.Length = 0 Then Result.ì = Result.â
+                                Result.ItemType = 0
+                                If Result.Detail.Length = 0 Then Result.Detail = Result.Folder
                             End If
-                            Result.ò = False
-                            ù.í.Add(Result)
+                            Result.IsSelected = False
+                            SearchData.Results.Add(Result)
                             iResultIndex = iResultIndex + 1
-                            õ.ââ = True
+                            AppState.HasUpdates = True
                         End If
                     End If
                 End If
-                x = FolderList.ý()
+                x = FolderList.BytesConsumed()
             End While
 
-            ù.ë.Clear()
+            SearchData.SeenPaths.Clear()
             FolderList = Nothing
             CatalogStream.Close()
 
-            If õ.ë = True Then
+            If AppState.StopRequested = True Then
                 Exit For
             End If
         Next
@@ -463,15 +463,15 @@ Friend Module CatalogSearch
         ' needed.
         If Not iIndex = 1 Then
             If y = 0 Then
-                Result = New âë
-                Result.è = "No Results Found"
-                Result.â = ""
-                Result.ý = 19
-                Result.ì = ""
-                ù.í.Add(Result)
-                ù.î.Add(Result)
+                Result = New SearchResult
+                Result.Title = "No Results Found"
+                Result.Folder = ""
+                Result.ItemType = 19
+                Result.Detail = ""
+                SearchData.Results.Add(Result)
+                SearchData.NoResultRows.Add(Result)
                 iResultIndex = iResultIndex + 1
-                õ.ââ = True
+                AppState.HasUpdates = True
             End If
         End If
 
@@ -497,8 +497,8 @@ Friend Module CatalogSearch
         Dim sbTmp As New Text.StringBuilder
         Dim sCurrDir As String = ""
 
-        Dim Current As âë
-        Dim FolderList As ìâ
+        Dim Current As SearchResult
+        Dim FolderList As CatalogReader
 
         x = 0
         y = 0
@@ -509,17 +509,17 @@ Friend Module CatalogSearch
 
         Dim i As Integer
 
-        õ.ââ = True
+        AppState.HasUpdates = True
 
         For i = 0 To 6
-            Current = New âë
-            õ.ââ = True
+            Current = New SearchResult
+            AppState.HasUpdates = True
 
             If Not i = 2 Then y = 0
 
             ShowResultBar(i)
 
-            For Each pItem In ù.ý
+            For Each pItem In SearchData.Drives
                 If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then
                     Continue For
                 End If
@@ -538,11 +538,11 @@ Friend Module CatalogSearch
                     End Try
                 End While
 
-                FolderList = New ìâ(CatalogStream)
+                FolderList = New CatalogReader(CatalogStream)
 
                 x = CInt(CatalogStream.Position)
 
-                While Not FolderList.â() And Not õ.ë
+                While Not FolderList.ReadNext() And Not AppState.StopRequested
                     ' Reaching two rows closes the file and leaves the drive loop, so the
                     ' remaining drives of this category are not read.
                     If y = 2 Then
@@ -551,7 +551,7 @@ Friend Module CatalogSearch
                     End If
 
                     sbTmp.Length = 0
-                    sbTmp.Append(FolderList.è())
+                    sbTmp.Append(FolderList.CurrentEntry())
 
                     If sbTmp(0) = "#" Then
                         sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
@@ -564,16 +564,16 @@ Friend Module CatalogSearch
 
                                 If (MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1) Then
                                     If Directory.Exists(sCurrDir) Then
-                                        Current = New âë()
+                                        Current = New SearchResult()
 
-                                        Current.ã = ""
-                                        Current.â = sCurrDir
-                                        Current.ý = 5
-                                        Current.è = sbTmp.ToString
+                                        Current.Key = ""
+                                        Current.Folder = sCurrDir
+                                        Current.ItemType = 5
+                                        Current.Title = sbTmp.ToString
 
-                                        Current.ò = False
+                                        Current.IsSelected = False
 
-                                        ù.í.Add(Current)
+                                        SearchData.Results.Add(Current)
 
                                         iResultIndex = iResultIndex + 1
                                         y = y + 1
@@ -587,61 +587,61 @@ Friend Module CatalogSearch
                     Else
                         If MatchesName(sbTmp) = 1 Then
                             If MatchesFilter(sbTmp, sCurrDir) = 1 Then
-                                Current = New âë()
+                                Current = New SearchResult()
 
-                                SplitEntry(sbTmp.ToString, Current.è, Current.ì)
+                                SplitEntry(sbTmp.ToString, Current.Title, Current.Detail)
 
                                 ' Entries whose file no longer exists are left out.
-                                If File.Exists(sCurrDir & Current.è) Then
+                                If File.Exists(sCurrDir & Current.Title) Then
 
-                                    Current.ã = ""
-                                    Current.â = sCurrDir
-                                    Current.ý = 4
+                                    Current.Key = ""
+                                    Current.Folder = sCurrDir
+                                    Current.ItemType = 4
 
-                                    If ù.ë.Contains(Current.â & Current.è) = False Then
-                                        ù.ë.Add(Current.â & Current.è, 0)
+                                    If SearchData.SeenPaths.Contains(Current.Folder & Current.Title) = False Then
+                                        SearchData.SeenPaths.Add(Current.Folder & Current.Title, 0)
 
                                         If i = 0 Then
-                                            Current.ý = 3
-                                            If Current.ì.Length = 0 Then Current.ì = Current.â
+                                            Current.ItemType = 3
+                                            If Current.Detail.Length = 0 Then Current.Detail = Current.Folder
                                         End If
 
-                                        Current.ò = False
-                                        ù.í.Add(Current)
+                                        Current.IsSelected = False
+                                        SearchData.Results.Add(Current)
                                         iResultIndex = iResultIndex + 1
                                         y = y + 1
 
-                                        õ.ââ = True
+                                        AppState.HasUpdates = True
                                     End If
                                 End If
                             End If
                         End If
                     End If
 
-                    x = FolderList.ý()
+                    x = FolderList.BytesConsumed()
                 End While
 
-                ù.ë.Clear()
+                SearchData.SeenPaths.Clear()
                 FolderList = Nothing
                 CatalogStream.Close()
 
-                If õ.ë = True Then Exit For
+                If AppState.StopRequested = True Then Exit For
             Next
 
             ' AddSpacer raises y, so an empty category ends as placeholder plus spacer and a
             ' one-row category gains one spacer; both fill two rows.
             If Not i = 1 Then
                 If y = 0 Then
-                    Current = New âë
-                    Current.è = "No Results Found"
-                    Current.â = ""
-                    Current.ý = 19
-                    Current.ì = ""
-                    ù.í.Add(Current)
-                    ù.î.Add(Current)
+                    Current = New SearchResult
+                    Current.Title = "No Results Found"
+                    Current.Folder = ""
+                    Current.ItemType = 19
+                    Current.Detail = ""
+                    SearchData.Results.Add(Current)
+                    SearchData.NoResultRows.Add(Current)
 
                     iResultIndex = iResultIndex + 1
-                    õ.ââ = True
+                    AppState.HasUpdates = True
 
                     AddSpacer(y)
 
@@ -654,21 +654,21 @@ Friend Module CatalogSearch
 
             End If
 
-            If õ.ë = True Then Exit For
+            If AppState.StopRequested = True Then Exit For
         Next
 
     End Sub
 
     ''' <summary>
-    ''' Splits "name::extra" at the position ìã.è returns for "::", e.g. "a.exe::b" gives "a.exe"
-    ''' and "b". When it returns -1, sName and sExtra keep the values they came in with. ìã.è is
+    ''' Splits "name::extra" at the position PatternFinder.Find returns for "::", e.g. "a.exe::b" gives "a.exe"
+    ''' and "b". When it returns -1, sName and sExtra keep the values they came in with. PatternFinder.Find is
     ''' handed a copy, as it lowers the text it is given, so the name keeps its case.
     ''' </summary>
     Public Sub SplitEntry(ByRef sEntry As String, ByRef sName As String, ByRef sExtra As String)
         Dim x As Short
         Dim y As String = "::"
 
-        x = ìã.è((sEntry), y)
+        x = PatternFinder.Find((sEntry), y)
 
         If Not x = -1 Then
             sName = sEntry.Substring(0, x)
@@ -678,16 +678,16 @@ Friend Module CatalogSearch
     End Sub
 
     ''' <summary>
-    ''' Adds an empty row with ý 19 and raises both iResultIndex and the caller's count through
+    ''' Adds an empty row with ItemType 19 and raises both iResultIndex and the caller's count through
     ''' ByRef.
     ''' </summary>
     Public Sub AddSpacer(ByRef iCount As Integer)
-        Dim Current As New âë
-        Current.è = ""
-        Current.â = ""
-        Current.ý = 19
-        Current.ì = ""
-        ù.í.Add(Current)
+        Dim Current As New SearchResult
+        Current.Title = ""
+        Current.Folder = ""
+        Current.ItemType = 19
+        Current.Detail = ""
+        SearchData.Results.Add(Current)
         iResultIndex = iResultIndex + 1
         iCount = iCount + 1
     End Sub
@@ -699,9 +699,9 @@ Friend Module CatalogSearch
     ''' </summary>
     Public Sub ShowResultBar(ByVal iIndex As Integer)
         Dim ptLocation As Point
-        Dim tEntry As New âë
+        Dim tEntry As New SearchResult
 
-        If õ.í = 0 Then
+        If AppState.Mode = 0 Then
             If iIndex > 2 Then
                 ptLocation = New Point(0, 70 + (84 * (iIndex - 1)))
             Else
@@ -712,27 +712,27 @@ Friend Module CatalogSearch
         End If
 
         'The first results app bar
-        âï.âõ(iIndex, ptLocation)
+        ResultsScreen.ShowCategoryBar(iIndex, ptLocation)
     End Sub
 
     ''' <summary>
-    ''' Returns 1 when any token in õ.ä matches, otherwise -1; with no tokens nothing matches. A
+    ''' Returns 1 when any token in AppState.QueryTokens matches, otherwise -1; with no tokens nothing matches. A
     ''' one-character token is compared only with the first character of the name, ignoring case.
     ''' </summary>
     Public Function MatchesName(ByRef sbName As StringBuilder) As Integer
-        Dim tToken As õ.ñ
+        Dim tToken As AppState.SearchToken
         Dim sName As String
 
-        For Each tToken In õ.ä
+        For Each tToken In AppState.QueryTokens
 
-            If tToken.è.Length = 1 Then
-                If String.Compare(sbName(0), tToken.è(0), True) = 0 Then
+            If tToken.Text.Length = 1 Then
+                If String.Compare(sbName(0), tToken.Text(0), True) = 0 Then
                     Return 1
                 End If
             Else
                 sName = sbName.ToString
 
-                If Not (ìã.è(sName, tToken.è) = -1) Then Return 1
+                If Not (PatternFinder.Find(sName, tToken.Text) = -1) Then Return 1
             End If
         Next
 
@@ -742,47 +742,47 @@ Friend Module CatalogSearch
 
     ''' <summary>
     ''' Returns 1 to accept, 0 when a "-" token excludes the name and -1 when no token matches;
-    ''' callers accept only 1. An empty õ.ó accepts everything.
+    ''' callers accept only 1. An empty AppState.FilterTokens accepts everything.
     ''' </summary>
     Public Function MatchesFilter(ByRef sbName As StringBuilder, ByRef sDir As String) As Integer
 
-        Dim tToken As õ.ñ
+        Dim tToken As AppState.SearchToken
 
         Dim sName As String
         Dim sText As String
 
-        If õ.ó.Count > 0 Then
-            For Each tToken In õ.ó
+        If AppState.FilterTokens.Count > 0 Then
+            For Each tToken In AppState.FilterTokens
                 ' "@x" tests the directory. With one letter after "@" only the directory's first
                 ' character is compared, ignoring case, so "@d" matches directories on D.
-                If (tToken.è(0) = "@") = True And (tToken.è.Length > 1) Then
-                    If tToken.è.Length = 2 Then
-                        If String.Compare(sDir(0), tToken.è(1), True) = 0 Then Return 1
+                If (tToken.Text(0) = "@") = True And (tToken.Text.Length > 1) Then
+                    If tToken.Text.Length = 2 Then
+                        If String.Compare(sDir(0), tToken.Text(1), True) = 0 Then Return 1
                     Else
                         ' A copy, so that the caller's directory keeps its case.
-                        If Not (ìã.è((sDir), tToken.è.Substring(1)) = -1) Then Return 1
+                        If Not (PatternFinder.Find((sDir), tToken.Text.Substring(1)) = -1) Then Return 1
                     End If
-                ElseIf (tToken.è(0) = "-") = True And (tToken.è.Length > 1) Then
-                    If tToken.è.Length = 2 Then
-                        If String.Compare(sbName(0), tToken.è(1), True) = 0 Then Return 0
+                ElseIf (tToken.Text(0) = "-") = True And (tToken.Text.Length > 1) Then
+                    If tToken.Text.Length = 2 Then
+                        If String.Compare(sbName(0), tToken.Text(1), True) = 0 Then Return 0
 
 
                     Else
 
                         sName = sbName.ToString
-                        sText = tToken.è.Substring(1)
+                        sText = tToken.Text.Substring(1)
 
-                        If Not (ìã.è(sName, sText) = -1) Then Return 0
+                        If Not (PatternFinder.Find(sName, sText) = -1) Then Return 0
                     End If
                     Return 1
-                ElseIf (tToken.è.Length = 1) Then
-                    If String.Compare(sbName(0), tToken.è(0), True) = 0 Then
+                ElseIf (tToken.Text.Length = 1) Then
+                    If String.Compare(sbName(0), tToken.Text(0), True) = 0 Then
                         Return 1
                     End If
                 Else
                     sText = sbName.ToString
 
-                    If Not (ìã.è(sText, tToken.è) = -1) Then Return 1
+                    If Not (PatternFinder.Find(sText, tToken.Text) = -1) Then Return 1
                 End If
             Next
 
@@ -828,32 +828,32 @@ Friend Module CatalogSearch
         Dim MstrIndex As FileInfo
         Dim MstrStream As FileStream
 
-        Dim FolderList As ìâ
+        Dim FolderList As CatalogReader
 
-        Dim MstrList As ìì
+        Dim MstrList As CatalogWriter
 
         Dim OldStatus As String
         Dim OldEnable As Boolean
 
-        If õ.ù = False And õ.âý = False Then
-            õ.ù = True
+        If AppState.IsUpdatingCatalogs = False And AppState.IsSuspended = False Then
+            AppState.IsUpdatingCatalogs = True
 
             ' Runs on its own thread; its changes to the bar are handed to the bar's thread, which
             ' Windows does by itself and Mono does not.
-            õ.ba.Invoke(New MethodInvoker(Sub()
-                                              OldStatus = õ.ba.frm_search.TextBox1.Text
-                                              OldEnable = õ.ba.frm_search.TextBox1.Enabled
+            AppState.MainForm.Invoke(New MethodInvoker(Sub()
+                                              OldStatus = AppState.MainForm.frm_search.TextBox1.Text
+                                              OldEnable = AppState.MainForm.frm_search.TextBox1.Enabled
 
-                                              õ.ba.ShowMain()
-                                              ó.ì(õ.ba.frm_search)
-                                              õ.ba.frm_search.TextBox1.Enabled = False
-                                              õ.ba.frm_search.TextBox1.Text = " Updating :  0%"
+                                              AppState.MainForm.ShowMain()
+                                              BarView.ShowSearchView(AppState.MainForm.frm_search)
+                                              AppState.MainForm.frm_search.TextBox1.Enabled = False
+                                              AppState.MainForm.frm_search.TextBox1.Text = " Updating :  0%"
                                           End Sub))
 
             Try
-                ' Spins, yielding with Sleep(0), until õ.âò becomes True; it is set back to False at
+                ' Spins, yielding with Sleep(0), until AppState.IndexerPaused becomes True; it is set back to False at
                 ' the end, so the next update waits again.
-                While õ.âò = False
+                While AppState.IndexerPaused = False
                     Thread.Sleep(0)
                 End While
 
@@ -862,17 +862,17 @@ Friend Module CatalogSearch
                 ' Progress counts each drive key for each of the seven catalogs, skipped drives
                 ' included. With 3 keys the total is 21, and after 7 steps the text shows Floor(7 / 21
                 ' * 100) = 33%.
-                FilesTotal = (ù.ý.Count * 7)
+                FilesTotal = (SearchData.Drives.Count * 7)
                 FilesProcessed = 0
 
                 For iIndex = 0 To 6
 
-                    For Each pItem In ù.ý
+                    For Each pItem In SearchData.Drives
                         FilesProcessed = FilesProcessed + 1
                         If Not (Directory.Exists(pItem.Key & Path.VolumeSeparatorChar & Path.DirectorySeparatorChar)) Then Continue For
 
-                        õ.ba.Invoke(New MethodInvoker(Sub()
-                                                          õ.ba.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
+                        AppState.MainForm.Invoke(New MethodInvoker(Sub()
+                                                          AppState.MainForm.frm_search.TextBox1.Text = "Updating: " & Math.Floor((FilesProcessed / FilesTotal) * 100) & "%"
                                                       End Sub))
                         iTries = 0
                         While iTries < 250
@@ -888,22 +888,22 @@ Friend Module CatalogSearch
                             End Try
                         End While
 
-                        FolderList = New ìâ(CatalogStream)
+                        FolderList = New CatalogReader(CatalogStream)
                         ' temp.dat is reused for every catalog; FileMode.Create truncates it each
                         ' time.
                         MstrStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
-                        MstrList = New ìì(MstrStream)
-                        While Not FolderList.â()
+                        MstrList = New CatalogWriter(MstrStream)
+                        While Not FolderList.ReadNext()
                             sbTmp.Length = 0
-                            sbTmp.Append(FolderList.è())
+                            sbTmp.Append(FolderList.CurrentEntry())
 
                             If sbTmp(0) = "#" Then
                                 sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
-                                MstrList.è(sbTmp.ToString)
+                                MstrList.WriteLine(sbTmp.ToString)
                             Else
                                 SplitEntry(sbTmp.ToString, x, y)
                                 If File.Exists(sCurrDir & x) Then
-                                    MstrList.è(sbTmp.ToString)
+                                    MstrList.WriteLine(sbTmp.ToString)
                                 End If
                             End If
                         End While
@@ -930,12 +930,12 @@ Friend Module CatalogSearch
             Finally
                 CloseCatalog()
                 If IsNothing(MstrStream) = False Then MstrStream.Close()
-                õ.ù = False
-                õ.âò = False
-                õ.ba.Invoke(New MethodInvoker(Sub()
-                                                  õ.ba.frm_search.TextBox1.Text = OldStatus
-                                                  õ.ba.frm_search.TextBox1.Enabled = OldEnable
-                                                  ó.ã(õ.ba.frm_search)
+                AppState.IsUpdatingCatalogs = False
+                AppState.IndexerPaused = False
+                AppState.MainForm.Invoke(New MethodInvoker(Sub()
+                                                  AppState.MainForm.frm_search.TextBox1.Text = OldStatus
+                                                  AppState.MainForm.frm_search.TextBox1.Enabled = OldEnable
+                                                  BarView.ShowClockView(AppState.MainForm.frm_search)
                                               End Sub))
             End Try
         End If

@@ -99,7 +99,7 @@ Public Class FileIndexer
 
     Public Sub New()
         Dim entry As DictionaryEntry
-        For Each entry In ù.ý
+        For Each entry In SearchData.Drives
             Dim drive As New System.IO.DriveInfo(CStr(entry.Key))
             Dim driveName As String = drive.Name
             If drive.IsReady = True Then
@@ -108,9 +108,9 @@ Public Class FileIndexer
                 If System.IO.File.Exists(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\insight\" + CStr(entry.Key) & "_gen_catalog.dat") And drive.IsReady Then
                     If System.IO.File.Exists(catalogFolder & CStr(entry.Key) & "_folder_catalog.dat") Then
                         Dim folderStream As New System.IO.FileStream(catalogFolder & CStr(entry.Key) & "_folder_catalog.dat", IO.FileMode.Open)
-                        Dim folderReader As New ìâ(folderStream)
-                        Do While Not folderReader.â()
-                            listedFolders(folderReader.è()) = 0
+                        Dim folderReader As New CatalogReader(folderStream)
+                        Do While Not folderReader.ReadNext()
+                            listedFolders(folderReader.CurrentEntry()) = 0
                         Loop
                         folderStream.Close()
                     End If
@@ -130,12 +130,12 @@ Public Class FileIndexer
     Public Sub WorkLoop()
         ' The stop flag is only read here, so StopIndexing takes effect after the current pass
         ' finishes.
-        Do While stopRequested = 0 And õ.âì
-            If IsNothing(õ.ba) Then
+        Do While stopRequested = 0 And AppState.IsRunning
+            If IsNothing(AppState.MainForm) Then
                 System.Threading.Thread.Sleep(10)
             Else
-                If õ.â Or õ.ù Then
-                    õ.âò = True
+                If AppState.IsSearching Or AppState.IsUpdatingCatalogs Then
+                    AppState.IndexerPaused = True
                     System.Threading.Thread.Sleep(10)
                 Else
                     ' Each pass handles at most one queued file and one created folder, with short
@@ -265,8 +265,8 @@ Public Class FileIndexer
             Dim folderEntry As String = "#" & folder.Substring(0, folder.Length - 1)
             If Not listedFolders.Contains(folderEntry) Then
                 stream = New System.IO.FileStream(catalogFolder & drive & "_folder_catalog.dat", IO.FileMode.Append)
-                Dim folderWriter As New ìì(stream)
-                folderWriter.è(folderEntry)
+                Dim folderWriter As New CatalogWriter(stream)
+                folderWriter.WriteLine(folderEntry)
                 stream.Close()
                 listedFolders(folderEntry) = 0
             End If
@@ -276,93 +276,93 @@ Public Class FileIndexer
                 Dim category As Object = System.Enum.Parse(GetType(FileCategory), extension)
                 If category = FileCategory.doc Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_document_catalog.dat", IO.FileMode.Append)
-                    Dim officeWriter As New ìì(stream)
+                    Dim officeWriter As New CatalogWriter(stream)
                     ' A "#folder" header is written only when the folder differs,
                     ' case-insensitively, from the last one written to the same catalog file. Doc
                     ' and pdf share lastDocumentFolder because they share a file. This state lives
                     ' in memory, so the first entry after a start always gets a header.
                     If String.Compare(lastDocumentFolder, folder, True) <> 0 Then
-                        officeWriter.è("#" & folder)
+                        officeWriter.WriteLine("#" & folder)
                         lastDocumentFolder = folder
                     End If
                     ' Entries have the form "name::details". The details part is empty for types
                     ' with no extractor.
-                    officeWriter.è(fileName & "::" & DocumentInfo.GetProperties(folder & fileName))
+                    officeWriter.WriteLine(fileName & "::" & DocumentInfo.GetProperties(folder & fileName))
                     officeWriter = Nothing
                 ElseIf category = FileCategory.pdf Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_document_catalog.dat", IO.FileMode.Append)
-                    Dim textWriter As New ìì(stream)
+                    Dim textWriter As New CatalogWriter(stream)
                     If String.Compare(lastDocumentFolder, folder, True) <> 0 Then
-                        textWriter.è("#" & folder)
+                        textWriter.WriteLine("#" & folder)
                         lastDocumentFolder = folder
                     End If
-                    textWriter.è(fileName & "::")
+                    textWriter.WriteLine(fileName & "::")
                     textWriter = Nothing
                 ElseIf category = FileCategory.exe Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_application_catalog.dat", IO.FileMode.Append)
-                    Dim appWriter As New ìì(stream)
+                    Dim appWriter As New CatalogWriter(stream)
                     If String.Compare(lastAppFolder, folder, True) <> 0 Then
-                        appWriter.è("#" & folder)
+                        appWriter.WriteLine("#" & folder)
                         lastAppFolder = folder
                     End If
-                    appWriter.è(fileName & "::" & AppInfo.GetVersion(folder & fileName))
+                    appWriter.WriteLine(fileName & "::" & AppInfo.GetVersion(folder & fileName))
                     appWriter = Nothing
                 ElseIf category = FileCategory.mp3 Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_media_catalog.dat", IO.FileMode.Append)
-                    Dim mp3Writer As New ìì(stream)
+                    Dim mp3Writer As New CatalogWriter(stream)
                     If String.Compare(lastMediaFolder, folder, True) <> 0 Then
-                        mp3Writer.è("#" & folder)
+                        mp3Writer.WriteLine("#" & folder)
                         lastMediaFolder = folder
                     End If
-                    mp3Writer.è(fileName & "::" & dataentry.GetTags(folder & fileName))
+                    mp3Writer.WriteLine(fileName & "::" & dataentry.GetTags(folder & fileName))
                     mp3Writer = Nothing
 
                 ElseIf category = FileCategory.wma Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_media_catalog.dat", IO.FileMode.Append)
-                    Dim wmaWriter As New ìì(stream)
+                    Dim wmaWriter As New CatalogWriter(stream)
                     If String.Compare(lastMediaFolder, folder, True) <> 0 Then
-                        wmaWriter.è("#" & folder)
+                        wmaWriter.WriteLine("#" & folder)
                         lastMediaFolder = folder
                     End If
-                    wmaWriter.è(fileName & "::" & wmaentry.GetTags(folder & fileName))
+                    wmaWriter.WriteLine(fileName & "::" & wmaentry.GetTags(folder & fileName))
                     wmaWriter = Nothing
                 ElseIf category = FileCategory.ogg Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_omedia_catalog.dat", IO.FileMode.Append)
-                    Dim otherMediaWriter As New ìì(stream)
+                    Dim otherMediaWriter As New CatalogWriter(stream)
                     If String.Compare(lastOtherMediaFolder, folder, True) <> 0 Then
-                        otherMediaWriter.è("#" & folder)
+                        otherMediaWriter.WriteLine("#" & folder)
                         lastOtherMediaFolder = folder
                     End If
-                    otherMediaWriter.è(fileName & "::")
+                    otherMediaWriter.WriteLine(fileName & "::")
                     otherMediaWriter = Nothing
                 ElseIf category = FileCategory.jpg Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_image_catalog.dat", IO.FileMode.Append)
-                    Dim photoWriter As New ìì(stream)
+                    Dim photoWriter As New CatalogWriter(stream)
                     If String.Compare(lastImageFolder, folder, True) <> 0 Then
-                        photoWriter.è("#" & folder)
+                        photoWriter.WriteLine("#" & folder)
                         lastImageFolder = folder
                     End If
-                    photoWriter.è(fileName & "::" & ImageInfo.GetDetails(folder & fileName))
+                    photoWriter.WriteLine(fileName & "::" & ImageInfo.GetDetails(folder & fileName))
                 ElseIf category = FileCategory.tiff Then
                     stream = New System.IO.FileStream(catalogFolder & drive & "_image_catalog.dat", IO.FileMode.Append)
-                    Dim imageWriter As New ìì(stream)
+                    Dim imageWriter As New CatalogWriter(stream)
                     If String.Compare(lastImageFolder, folder, True) <> 0 Then
-                        imageWriter.è("#" & folder)
+                        imageWriter.WriteLine("#" & folder)
                         lastImageFolder = folder
                     End If
-                    imageWriter.è(fileName & "::")
+                    imageWriter.WriteLine(fileName & "::")
                     imageWriter = Nothing
                 End If
 
 
             Else
                 stream = New System.IO.FileStream(catalogFolder & drive & "_gen_catalog.dat", IO.FileMode.Append)
-                Dim generalWriter As New ìì(stream)
+                Dim generalWriter As New CatalogWriter(stream)
                 If String.Compare(lastGeneralFolder, folder, True) <> 0 Then
-                    generalWriter.è("#" & folder)
+                    generalWriter.WriteLine("#" & folder)
                     lastGeneralFolder = folder
                 End If
-                generalWriter.è(fileName & "::")
+                generalWriter.WriteLine(fileName & "::")
                 generalWriter = Nothing
             End If
             stream.Close()

@@ -8,7 +8,7 @@ Public Class Form1
     Public thrIndex As System.Threading.Thread
     Public thrAnimate As System.Threading.Thread
     Public Expanded_int As Integer
-    Public frm_preview As âï
+    Public frm_preview As ResultsScreen
     Public frm_properties As frmProperties
     Public SearchResult_int As Integer = 0
     Private LastSearchText As String
@@ -31,7 +31,7 @@ Public Class Form1
         Try
             modMain.Initialize()
             modStartup.Initialize()
-            õ.ba = Me
+            AppState.MainForm = Me
             Me.Location = New Point(640, 0)
             Me.ShowInTaskbar = False
             frm_search = New Form2
@@ -40,7 +40,7 @@ Public Class Form1
             frm_results = New frmResults
             frm_results.Owner = Me
             frm_results.Show()
-            frm_preview = New âï
+            frm_preview = New ResultsScreen
             frm_preview.Owner = Me
             frm_preview.Show()
             frm_properties = New frmProperties
@@ -60,7 +60,7 @@ Public Class Form1
             modSearch.IndexProc = New modIndex.SearchProcInfo
             frm_search.Opacity = 1
             modWait.ML_Wait_IsRunning = 1
-            õ.ba = Me
+            AppState.MainForm = Me
             modRegistry.SystemTray_Registry()
             ' The flag is cleared and saved as soon as the wizard is shown, so it appears only
             ' once, even if it is closed early.
@@ -98,8 +98,8 @@ Public Class Form1
     Public Sub OnPowerChange(ByVal sender As Object, ByVal e As PowerModeChangedEventArgs)
         Try
             If e.Mode = Microsoft.Win32.PowerModes.Suspend Then
-                õ.âý = True
-                frm_preview.lx = 1
+                AppState.IsSuspended = True
+                frm_preview.StopRowRefresh = 1
             End If
         Catch
 
@@ -142,7 +142,7 @@ Public Class Form1
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
         ElseIf modSearch.WaitState = 0 Then
-            If Not modFlags.GB_IsIndexing Then ó.ã(frm_search)
+            If Not modFlags.GB_IsIndexing Then BarView.ShowClockView(frm_search)
         End If
     End Sub
 
@@ -180,7 +180,7 @@ Public Class Form1
         frm_results.Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
         frm_preview.AttractionPanel.Location = New Point(Me.Location.X, frm_preview.Location.Y + frm_preview.Height + 5)
         frm_properties.Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
-        ó.ì(frm_search)
+        BarView.ShowSearchView(frm_search)
         frm_search.Invalidate()
         If SearchResult_int > 0 Then
             Expanded_int = 1
@@ -288,13 +288,13 @@ Public Class Form1
             Dim files() As String
             ' Clearing is refused while busy or indexing. Nothing is touched unless the insight
             ' folder exists.
-            If Not õ.ù And Not modFlags.GB_IsIndexing Then
+            If Not AppState.IsUpdatingCatalogs And Not modFlags.GB_IsIndexing Then
                 If MessageBox.Show("All the indexes created by InSight would be deleted!.", "InSight", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = DialogResult.OK Then
                     If System.IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight") Then
-                        ù.ý.Clear()
-                        ù.í.Clear()
-                        frm_preview.íì.Text = ""
-                        õ.ê = ""
+                        SearchData.Drives.Clear()
+                        SearchData.Results.Clear()
+                        frm_preview.FilterBox.Text = ""
+                        AppState.QueryText = ""
                         frm_search.TextBox1.Text = ""
                         SearchResult_int = 0
                         ' Only the first Count_int items are disposed, then the count is reset to
@@ -321,9 +321,9 @@ Public Class Form1
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         ' Because Not binds tighter than Or, the prompt appears when no dialog is open, and also
         ' whenever a search or indexing run is busy, even with a dialog open.
-        If Not (modIndex.BL_DialogOpen = 1) Or õ.ù Or modFlags.GB_IsIndexing Then
+        If Not (modIndex.BL_DialogOpen = 1) Or AppState.IsUpdatingCatalogs Or modFlags.GB_IsIndexing Then
             If MessageBox.Show("InSight will not be able to monitor your files for changes, if closed!." & vbCrLf & "This may cause inaccuracy in the search results.", "InSight", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = DialogResult.OK Then
-                õ.âì = False
+                AppState.IsRunning = False
                 ' Gives a second for the cleared monitor flag to be seen before the forms close.
                 System.Threading.Thread.Sleep(1000)
                 Try
@@ -355,10 +355,10 @@ Public Class Form1
 
     Private Sub VideoPreviewToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles VideoPreviewToolStripMenuItem.Click
         If sender.checked = True Then
-            õ.ô = False
+            AppState.VideoPreview = False
             sender.checked = False
         Else
-            õ.ô = True
+            AppState.VideoPreview = True
             sender.checked = True
         End If
     End Sub
@@ -383,7 +383,7 @@ Public Class Form1
     End Sub
 
     Friend Sub Form1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
-        If Not modFlags.GB_Dragging And Not õ.ù And Not modFlags.GB_IsIndexing Then
+        If Not modFlags.GB_Dragging And Not AppState.IsUpdatingCatalogs And Not modFlags.GB_IsIndexing Then
             If modWait.ML_Collapsed = 0 Then
                 Dim pt As Point
                 If Not modFlags.GB_Dragging Then
@@ -392,7 +392,7 @@ Public Class Form1
                     ' MouseLeave also fires when the pointer moves onto a child control, so the
                     ' form collapses only if the pointer is really outside the client area, no
                     ' dialog is open and state is not 12.
-                    If Not PointerOnBar() And modIndex.BL_DialogOpen = 0 And Not (õ.í = 12) Then
+                    If Not PointerOnBar() And modIndex.BL_DialogOpen = 0 And Not (AppState.Mode = 12) Then
                         modWait.ML_Collapsed = 1
                         modWait.ML_Expanded = 0
                         Me.Collapse()
@@ -403,12 +403,12 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
-        If Not modFlags.GB_Dragging And Not õ.ù And Not modFlags.GB_IsIndexing Then
+        If Not modFlags.GB_Dragging And Not AppState.IsUpdatingCatalogs And Not modFlags.GB_IsIndexing Then
             ' Expanded_int keeps repeated enter events from expanding the bar again.
             If Expanded_int = 0 Then
                 modWait.ML_Collapsed = 0
                 Expanded_int = 1
-                ó.ì(frm_search)
+                BarView.ShowSearchView(frm_search)
                 If SearchResult_int > 0 Then Me.ShowSearchPanel(SearchResult_int)
                 modWait.ML_Expanded = 1
             End If

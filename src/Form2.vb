@@ -38,8 +38,8 @@ Public Class Form2
         Form.CheckForIllegalCrossThreadCalls = False
 
         Me.Location = New Point(Form1.Location.X + 5, Form1.Location.Y + 6)
-        ó.ã(Me)
-        ' A foreground thread by default, so it keeps the process alive until õ.âì turns
+        BarView.ShowClockView(Me)
+        ' A foreground thread by default, so it keeps the process alive until AppState.IsRunning turns
         ' False.
         loadthread = New System.Threading.Thread(AddressOf Me.loadtime2)
         loadthread.Start()
@@ -80,7 +80,7 @@ Public Class Form2
         End If
 
 
-        If ó.av = 1 Then
+        If BarView.ClockViewShown = 1 Then
             Dim newG As Graphics = Me.CreateGraphics()
             Style_Analog(newG)
             newG.Dispose()
@@ -116,24 +116,24 @@ Public Class Form2
                 ' by digit and must hold entries 0 through 9.
                 seconddigits = rem2 Mod 10
                 firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(52, 0, 15, 32))
-                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(67, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(52, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(67, 0, 15, 32))
 
                 Dim ret As Integer = rems.IndexOf(":")
                 rem2 = rems.Substring(0, rems.IndexOf(":"))
                 rems = rems.Substring(rems.IndexOf(":") + 1)
                 seconddigits = rem2 Mod 10
                 firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(87, 0, 15, 32))
-                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(102, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(87, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(102, 0, 15, 32))
 
                 ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
                 ' makes "." the decimal point in every locale, and Floor yields 7.
                 rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
                 seconddigits = rem2 Mod 10
                 firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(âÿ.nv(firstdigtis), New Rectangle(122, 0, 15, 32))
-                g.DrawImage(âÿ.nv(seconddigits), New Rectangle(137, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(122, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(137, 0, 15, 32))
 
                 ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
                 ' Setting lastchecked to Now blocks further runs until the day changes.
@@ -164,11 +164,11 @@ Public Class Form2
             Me.Label2.Text = CStr(today)
         End If
         thismonth = Date.Now.Month
-        âÿ.â(Me.Label1, thismonth)
+        ClockGraphics.SetMonthLabel(Me.Label1, thismonth)
 
-        Do While õ.âì
+        Do While AppState.IsRunning
             Try
-                If Not modFlags.GB_Dragging And ó.av = 1 And õ.âì Then
+                If Not modFlags.GB_Dragging And BarView.ClockViewShown = 1 And AppState.IsRunning Then
                     Style_Analog(newG)
                 End If
 
@@ -226,7 +226,7 @@ Public Class Form2
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
         Me.PictureBox1.Image = My.Resources.settings_icon_enter
 
-        If modIndex.BL_IndexAddacount = 0 And Not modIndex.BL_DialogOpen = 1 And Not õ.ù Then
+        If modIndex.BL_IndexAddacount = 0 And Not modIndex.BL_DialogOpen = 1 And Not AppState.IsUpdatingCatalogs Then
             Form1.ShowSearchPanel(1)
         End If
 
@@ -235,22 +235,22 @@ Public Class Form2
 
     Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
         Try
-            If Not fr.nosco And sender.enabled = True Then
+            If Not BarFlags.nosco And sender.enabled = True Then
                 Dim ct2 As String = TextBox1.Text
-                Form1.frm_preview.íì.Text = ""
-                õ.ê = ct2.ToLower
-                õ.î = ""
+                Form1.frm_preview.FilterBox.Text = ""
+                AppState.QueryText = ct2.ToLower
+                AppState.FilterText = ""
 
                 ' Empty text clears the query state but starts no search.
                 If ct2.Length = 0 Then
                     Exit Sub
                 End If
 
-                Form1.frm_preview.íý.Value = 0
+                Form1.frm_preview.ResultsScrollBar.Value = 0
 
                 ' With a scan active, the running search is aborted and released before each new
                 ' keystroke starts another.
-                If õ.â Then
+                If AppState.IsSearching Then
                     CatalogSearch.SearchThread.Abort()
                     CatalogSearch.CloseCatalog()
                     CatalogSearch.SearchThread = New Thread(AddressOf CatalogSearch.RunSearch)
@@ -270,21 +270,21 @@ Public Class Form2
                     TextBox1.SelectionLength = 0
                 End If
 
-                If fr.musicplaying Then
+                If BarFlags.musicplaying Then
 
-                    If Not IsNothing(ù.bc) Then
+                    If Not IsNothing(SearchData.TrackAudio) Then
                         ' Seeking to Duration moves playback to its end before the music controls
                         ' are reset.
-                        ù.bc.CurrentPosition = ù.bc.Duration
+                        SearchData.TrackAudio.CurrentPosition = SearchData.TrackAudio.Duration
                     End If
 
                     Form1.frm_preview.buttload.Abort()
                     Form1.frm_preview.bsw = 0
-                    fr.musicplaying = False
+                    BarFlags.musicplaying = False
                     buttono(Form1.frm_preview, 0)
                     Form1.frm_preview.getbackgroundbutton().Image = My.Resources.music_background
                     Form1.frm_preview.getplsButton().Image = My.Resources.play_button
-                    Form1.frm_preview.s = 0
+                    Form1.frm_preview.TrackIndex = 0
 
 
                 End If
@@ -299,7 +299,7 @@ Public Class Form2
     End Sub
     Private Sub Form2_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
 
-        If Not modFlags.GB_Dragging And Not fr.nosco And Not modIndex.BL_DialogOpen = 1 Then
+        If Not modFlags.GB_Dragging And Not BarFlags.nosco And Not modIndex.BL_DialogOpen = 1 Then
             If modWait.ML_Collapsed = 0 Then
                 Dim mousepos As Point
                 Dim area As Rectangle
@@ -309,10 +309,10 @@ Public Class Form2
                     area = Form1.ClientRectangle
                     ' Hides only when the cursor is also outside the main window. modWait.ML_Collapsed
                     ' stays 1 until MouseEnter resets it, so this runs once per exit.
-                    If Not Form1.PointerOnBar() And modSearch.WaitState = 0 And Not õ.í = 12 Then
+                    If Not Form1.PointerOnBar() And modSearch.WaitState = 0 And Not AppState.Mode = 12 Then
                         modWait.ML_Collapsed = 1
                         modWait.ML_Expanded = 0
-                        If Not fr.keepvisible Then
+                        If Not BarFlags.keepvisible Then
                             Form1.Collapse()
                         End If
                     End If
@@ -329,14 +329,14 @@ Public Class Form2
 
     Private Sub Form2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
 
-        If Not modFlags.GB_Dragging And Not fr.nosco And Not modIndex.BL_DialogOpen = 1 Then
+        If Not modFlags.GB_Dragging And Not BarFlags.nosco And Not modIndex.BL_DialogOpen = 1 Then
             If modWait.ML_Expanded = 0 Then
                 If Form1.Expanded_int = 0 Then
                     modWait.ML_Collapsed = 0
                     ' shownstate is set before fading in, so repeated enters don't start a second
                     ' fade.
                     Form1.Expanded_int = 1
-                    ó.ì(Form1.frm_search)
+                    BarView.ShowSearchView(Form1.frm_search)
                     If Form1.SearchResult_int > 0 Then
                         Form1.ShowSearchPanel(Form1.SearchResult_int)
                     End If
@@ -360,8 +360,8 @@ Public Class Form2
     Protected Overrides Function ProcessTabKey(ByVal forward As Boolean) As Boolean
         If TextBox1.Focused Then
             ' Tab from the search box moves focus to getinitiated only for these chec2 values.
-            If õ.í < 8 Or õ.í = 10 Then
-                Form1.frm_preview.íì.Focus()
+            If AppState.Mode < 8 Or AppState.Mode = 10 Then
+                Form1.frm_preview.FilterBox.Focus()
             End If
         End If
     End Function

@@ -64,19 +64,19 @@ Public Class Form6
     ''' <summary>
     ''' Fades in by 0.01 every 8 ms, stopping at about 0.96 because the check allows one step past
     ''' 0.95. Fades out by 0.01 every 6 ms. A full fade-in takes at least 96 x 8 ms, about 0.77 s.
-    ''' Exceptions are swallowed so the loop keeps running until õ.âì is false.
+    ''' Exceptions are swallowed so the loop keeps running until AppState.IsRunning is false.
     ''' </summary>
     Sub form4()
-        While õ.âì
+        While AppState.IsRunning
             Try
-                If õ.ü Then
+                If AppState.ShowPreview Then
                     If Me.Opacity <= 0.95 Then
                         Me.Invoke(New MethodInvoker(Sub() Me.Opacity = Me.Opacity + 0.01))
                     End If
                     form6flag = 1
                     Thread.Sleep(8)
                 Else
-                    If Not õ.ü Then
+                    If Not AppState.ShowPreview Then
                         If form6flag = 1 Then
                             form6flag = 0
                         End If
@@ -300,14 +300,14 @@ Public Class Form6
             Me.Invoke(New MethodInvoker(AddressOf Me.format1))
             Thread.Sleep(700)
             Dim i As Integer = 1
-            While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And õ.âì
+            While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And AppState.IsRunning
                 Me.timerflag = 1
                 Me.textflag = 1
                 Me.loopflag = 0
                 ' Waits while the current label scrolls, until it reaches y 0 or loopflag passes
                 ' (lines + 1) x 13 ticks. For 7 lines that is 104 ticks, about 3.1 s at 30 ms per
                 ' tick.
-                Do While form6label(i Mod 2).Location.Y > 0 And ((flagi(i Mod 2) + 1) * 13) > Me.loopflag And õ.ü
+                Do While form6label(i Mod 2).Location.Y > 0 And ((flagi(i Mod 2) + 1) * 13) > Me.loopflag And AppState.ShowPreview
                     Thread.Sleep(5)
                 Loop
                 Me.textflag = 0
@@ -424,7 +424,7 @@ Public Class Form6
             ' Set only after Play succeeds. Playback continues until the preview hides, the app
             ' stops, or the next musicpreview zeroes this flag.
             dataentry.flagdata = 1
-            While õ.ü And õ.âì And dataentry.flagdata = 1
+            While AppState.ShowPreview And AppState.IsRunning And dataentry.flagdata = 1
                 Thread.Sleep(2)
             End While
             If Not IsNothing(actualaudio) Then
@@ -473,14 +473,14 @@ Public Class Form6
         Try
             Me.previewback()
             Me.moviefixedposition()
-            é.è(str, Me)
+            MpegPicker.ExtractMovie(str, Me)
             Me.BackgroundImage = My.Resources.movie_backdrop
             ' mpegpicker.extractmovie must run first; it fills the width, height, rate, format and
             ' duration read here.
-            Me.label(9).Text = Me.label(9).Text & é.ah & " x " & é.ai
-            Me.label(12).Text = é.aj & " Fps "
-            Me.label(13).Text = Me.label(13).Text & é.ò
-            Me.label(14).Text = é.ã(é.å)
+            Me.label(9).Text = Me.label(9).Text & MpegPicker.VideoWidth & " x " & MpegPicker.VideoHeight
+            Me.label(12).Text = MpegPicker.FrameRate & " Fps "
+            Me.label(13).Text = Me.label(13).Text & MpegPicker.Codec
+            Me.label(14).Text = MpegPicker.ConvertDuration(MpegPicker.DurationSeconds)
             Me.Invalidate()
         Catch
         End Try

@@ -1,68 +1,68 @@
 ''' <summary>
-''' The results screen, panel 2 under the bar. It shows the rows of ù.í in lf (title), lg
-''' (detail) and li (check), paged by the scroll bar íý; the tabs at the top switch the mode
+''' The results screen, panel 2 under the bar. It shows the rows of SearchData.Results in TitleLabels (title), DetailLabels
+''' (detail) and CheckMarks (check), paged by the scroll bar ResultsScrollBar; the tabs at the top switch the mode
 ''' (TabModes.SwitchMode), and the same rows serve as the music player's playlist. The preview
 ''' pop-up (AttractionPanel) sits under it.
 ''' </summary>
-Public Class âï
+Public Class ResultsScreen
     Inherits System.Windows.Forms.Form
 
     ''' <summary>The category bars of the overview, by catalog index; slot 2 stays empty.</summary>
-    Public Shared ma(6) As PictureBox
+    Public Shared OverviewBars(6) As PictureBox
 
-    Public lf(14) As Label
-    Public lg(14) As Label
-    Public li(14) As PictureBox
+    Public TitleLabels(14) As Label
+    Public DetailLabels(14) As Label
+    Public CheckMarks(14) As PictureBox
     ''' <summary>Number of rows the current mode shows.</summary>
-    Public ll As Integer = 0
-    Public WithEvents íý As New VScrollBar
+    Public VisibleRowCount As Integer = 0
+    Public WithEvents ResultsScrollBar As New VScrollBar
     ''' <summary>The filter box at the top; typing in the bar clears it, Tab from the bar reaches it.</summary>
-    Public WithEvents íì As New TextBox
-    Public WithEvents íú As New PictureBox
-    Public WithEvents îó As New PictureBox
-    Public WithEvents íç As New PictureBox
-    Public WithEvents íÿ As New PictureBox
-    Public WithEvents êè As New PictureBox
+    Public WithEvents FilterBox As New TextBox
+    Public WithEvents SearchTab As New PictureBox
+    Public WithEvents MailTab As New PictureBox
+    Public WithEvents MusicTab As New PictureBox
+    Public WithEvents EncyclopediaTab As New PictureBox
+    Public WithEvents QuickLaunchTab As New PictureBox
     ''' <summary>Backdrop of the top and of the rows.</summary>
-    Public îí As New PictureBox
-    Public ëí As New PictureBox
+    Public TabBackground As New PictureBox
+    Public ResultsBackground As New PictureBox
     ''' <summary>How many rows were found.</summary>
-    Public îî As New Label
-    Public WithEvents íå As New Label
-    Public WithEvents ëî As New Label
+    Public RowCountLabel As New Label
+    Public WithEvents SelectAllLabel As New Label
+    Public WithEvents DeleteSelectedLabel As New Label
     Private categoryBars(6) As PictureBox
 
     ' The music player: play button, volume bar, elapsed time, track labels and the other
     ' buttons of its panel.
-    Public WithEvents íó As New PictureBox
-    Public êé As New PictureBox
-    Public êì As New PictureBox
+    Public WithEvents PlayButton As New PictureBox
+    Public VolumeBar As New PictureBox
+    Public ElapsedTimeBox As New PictureBox
     Public íí As New PictureBox
     Public íî As New PictureBox
     Public íñ As New PictureBox
     Public íù As New PictureBox
     Public êù As New PictureBox
     Private musicBackground As New PictureBox
-    Public ëó As New Label
-    Public ëñ As New Label
-    Public ëù As New Label
-    Public ëú As New Label
-    Public ëç As New Label
-    Public ëÿ As New Label
-    Public lj(5) As Label
-    Public lk(9) As Bitmap
-    Public lh(11) As Image
+    Public SongLabel As New Label
+    Public ArtistLabel As New Label
+    Public AlbumLabel As New Label
+    Public YearLabel As New Label
+    Public TrackNumberLabel As New Label
+    Public SpareTrackLabel As New Label
+    Public TrackLabels(5) As Label
+    Public DigitImages(9) As Bitmap
+    Public FrameImages(11) As Image
     ''' <summary>The highlighted tab, and the image it takes back when another is chosen.</summary>
-    Public lr As PictureBox
-    Public ls As Bitmap
+    Public HighlightedTab As PictureBox
+    Public HighlightedTabDisabledImage As Bitmap
     ''' <summary>The playing thread, 1 while playing, and the playlist index of the track.</summary>
     Public buttload As System.Threading.Thread
     Public bsw As Integer = 0
-    Public s As Integer = 0
+    Public TrackIndex As Integer = 0
 
-    ''' <summary>The row refresh thread; it runs while lx is 0.</summary>
-    Public lz As System.Threading.Thread
-    Public lx As Integer = 0
+    ''' <summary>The row refresh thread; it runs while StopRowRefresh is 0.</summary>
+    Public RowRefreshThread As System.Threading.Thread
+    Public StopRowRefresh As Integer = 0
 
     Public AttractionPanel As Form6
 
@@ -73,7 +73,7 @@ Public Class âï
         Me.StartPosition = FormStartPosition.Manual
         Me.ClientSize = New Size(264, 636)
         Dim i As Integer
-        Dim tabs() As PictureBox = {íú, îó, íç, íÿ, êè}
+        Dim tabs() As PictureBox = {SearchTab, MailTab, MusicTab, EncyclopediaTab, QuickLaunchTab}
         For i = 0 To 4
             tabs(i).Location = New Point(4 + 34 * i, 602)
             tabs(i).Size = New Size(32, 32)
@@ -82,23 +82,23 @@ Public Class âï
             Me.Controls.Add(tabs(i))
         Next
         For i = 0 To 14
-            lf(i) = New Label
-            lf(i).Size = New Size(210, 14)
-            lf(i).Cursor = Cursors.Hand
-            lf(i).Tag = i
-            AddHandler lf(i).Click, AddressOf Row_Click
-            AddHandler lf(i).MouseEnter, AddressOf Row_MouseEnter
-            AddHandler lf(i).MouseLeave, AddressOf Row_MouseLeave
-            lg(i) = New Label
-            lg(i).Size = New Size(218, 12)
-            li(i) = New PictureBox
-            li(i).Size = New Size(16, 16)
-            li(i).BackgroundImageLayout = ImageLayout.Stretch
-            li(i).Tag = i
-            AddHandler li(i).Click, AddressOf Check_Click
-            Me.Controls.Add(lf(i))
-            Me.Controls.Add(lg(i))
-            Me.Controls.Add(li(i))
+            TitleLabels(i) = New Label
+            TitleLabels(i).Size = New Size(210, 14)
+            TitleLabels(i).Cursor = Cursors.Hand
+            TitleLabels(i).Tag = i
+            AddHandler TitleLabels(i).Click, AddressOf Row_Click
+            AddHandler TitleLabels(i).MouseEnter, AddressOf Row_MouseEnter
+            AddHandler TitleLabels(i).MouseLeave, AddressOf Row_MouseLeave
+            DetailLabels(i) = New Label
+            DetailLabels(i).Size = New Size(218, 12)
+            CheckMarks(i) = New PictureBox
+            CheckMarks(i).Size = New Size(16, 16)
+            CheckMarks(i).BackgroundImageLayout = ImageLayout.Stretch
+            CheckMarks(i).Tag = i
+            AddHandler CheckMarks(i).Click, AddressOf Check_Click
+            Me.Controls.Add(TitleLabels(i))
+            Me.Controls.Add(DetailLabels(i))
+            Me.Controls.Add(CheckMarks(i))
         Next
         For i = 0 To 6
             If i <> 2 Then
@@ -113,55 +113,55 @@ Public Class âï
                 Me.Controls.Add(categoryBars(i))
             End If
         Next
-        íì.Location = New Point(22, 38)
-        íì.Size = New Size(220, 20)
-        íý.Location = New Point(247, 90)
-        íý.Size = New Size(17, 480)
-        íý.Minimum = 0
-        îî.Location = New Point(210, 580)
-        îî.AutoSize = True
-        îî.ForeColor = Color.Gray
-        For Each lbl As Label In New Label() {íå, ëî}
+        FilterBox.Location = New Point(22, 38)
+        FilterBox.Size = New Size(220, 20)
+        ResultsScrollBar.Location = New Point(247, 90)
+        ResultsScrollBar.Size = New Size(17, 480)
+        ResultsScrollBar.Minimum = 0
+        RowCountLabel.Location = New Point(210, 580)
+        RowCountLabel.AutoSize = True
+        RowCountLabel.ForeColor = Color.Gray
+        For Each lbl As Label In New Label() {SelectAllLabel, DeleteSelectedLabel}
             lbl.AutoSize = True
             lbl.ForeColor = Color.White
             lbl.BackColor = Color.Transparent
             lbl.Cursor = Cursors.Hand
         Next
-        ëî.Location = New Point(110, 580)
-        íó.SizeMode = PictureBoxSizeMode.StretchImage
-        íó.Cursor = Cursors.Hand
-        êé.Location = New Point(180, 180)
-        êé.Size = New Size(62, 12)
-        êì.Location = New Point(180, 150)
-        êì.Size = New Size(36, 14)
+        DeleteSelectedLabel.Location = New Point(110, 580)
+        PlayButton.SizeMode = PictureBoxSizeMode.StretchImage
+        PlayButton.Cursor = Cursors.Hand
+        VolumeBar.Location = New Point(180, 180)
+        VolumeBar.Size = New Size(62, 12)
+        ElapsedTimeBox.Location = New Point(180, 150)
+        ElapsedTimeBox.Size = New Size(36, 14)
         musicBackground.Location = New Point(0, 110)
         musicBackground.Size = New Size(264, 98)
         musicBackground.SizeMode = PictureBoxSizeMode.StretchImage
         musicBackground.Image = My.Resources.music_background
-        For Each lbl As Label In New Label() {ëó, ëñ, ëù, ëú, ëç, ëÿ}
+        For Each lbl As Label In New Label() {SongLabel, ArtistLabel, AlbumLabel, YearLabel, TrackNumberLabel, SpareTrackLabel}
             lbl.AutoSize = True
             lbl.ForeColor = Color.White
             lbl.BackColor = Color.Transparent
         Next
-        îí.Location = New Point(0, 600)
-        îí.Size = New Size(264, 36)
-        îí.BackColor = Color.Black
-        ëí.Location = New Point(0, 0)
-        ëí.Size = New Size(264, 636)
-        ëí.Image = My.Resources.search_results_bar
-        Me.Controls.AddRange(New Control() {íì, íý, îî, íå, ëî, íó, êé, êì, íí, íî, íñ, íù, êù, ëó, ëñ, ëù, ëú, ëç, ëÿ, musicBackground, îí, ëí})
+        TabBackground.Location = New Point(0, 600)
+        TabBackground.Size = New Size(264, 36)
+        TabBackground.BackColor = Color.Black
+        ResultsBackground.Location = New Point(0, 0)
+        ResultsBackground.Size = New Size(264, 636)
+        ResultsBackground.Image = My.Resources.search_results_bar
+        Me.Controls.AddRange(New Control() {FilterBox, ResultsScrollBar, RowCountLabel, SelectAllLabel, DeleteSelectedLabel, PlayButton, VolumeBar, ElapsedTimeBox, íí, íî, íñ, íù, êù, SongLabel, ArtistLabel, AlbumLabel, YearLabel, TrackNumberLabel, SpareTrackLabel, musicBackground, TabBackground, ResultsBackground})
         ' Leaving the screen, from itself or from any of its controls, is leaving the bar.
         AddHandler Me.MouseLeave, AddressOf Screen_MouseLeave
         For Each ctl As Control In Me.Controls
             AddHandler ctl.MouseLeave, AddressOf Screen_MouseLeave
         Next
         TabModes.HideAllControls(Me)
-        âô.ì(Me)
-        âô.ã(Me)
-        âô.ý(Me)
+        MusicPlayer.LoadDigitImages(Me)
+        MusicPlayer.CollectTrackLabels(Me)
+        MusicPlayer.LoadFrameImages(Me)
     End Sub
 
-    Private Sub âï_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ResultsScreen_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The pop-up places itself under this screen, so it is made once the screen is in its place.
         Me.Location = New Point(Form1.Location.X + 5, Form1.Location.Y + 41)
         AttractionPanel = New Form6
@@ -170,62 +170,62 @@ Public Class âï
         Me.BeginInvoke(New MethodInvoker(AddressOf Me.Hide))
     End Sub
 
-    Public Function êÿ() As PictureBox
+    Public Function ApplicationsBar() As PictureBox
         Return categoryBars(0)
     End Function
-    Public Function îè() As PictureBox
+    Public Function MediaBar() As PictureBox
         Return categoryBars(1)
     End Function
-    Public Function îì() As PictureBox
+    Public Function DocumentsBar() As PictureBox
         Return categoryBars(3)
     End Function
-    Public Function îý() As PictureBox
+    Public Function ImagesBar() As PictureBox
         Return categoryBars(4)
     End Function
-    Public Function îå() As PictureBox
+    Public Function MiscellaneousBar() As PictureBox
         Return categoryBars(5)
     End Function
-    Public Function îé() As PictureBox
+    Public Function FoldersBar() As PictureBox
         Return categoryBars(6)
     End Function
     Public Function getbackgroundbutton() As PictureBox
         Return musicBackground
     End Function
     Public Function getplsButton() As PictureBox
-        Return íó
+        Return PlayButton
     End Function
 
     ''' <summary>
     ''' Shows the bar of catalog iIndex at location; the search thread calls it, so the screen's
     ''' own thread does the work.
     ''' </summary>
-    Public Shared Sub âõ(ByVal iIndex As Integer, ByVal location As Point)
-        If IsNothing(ma(iIndex)) Then Exit Sub
-        õ.ba.frm_preview.Invoke(New MethodInvoker(Sub()
-                                                ma(iIndex).Location = location
-                                                ma(iIndex).Image = TabModes.TabImages(iIndex)
-                                                ma(iIndex).Visible = True
-                                                ma(iIndex).Enabled = True
-                                                ma(iIndex).BringToFront()
+    Public Shared Sub ShowCategoryBar(ByVal iIndex As Integer, ByVal location As Point)
+        If IsNothing(OverviewBars(iIndex)) Then Exit Sub
+        AppState.MainForm.frm_preview.Invoke(New MethodInvoker(Sub()
+                                                OverviewBars(iIndex).Location = location
+                                                OverviewBars(iIndex).Image = TabModes.TabImages(iIndex)
+                                                OverviewBars(iIndex).Visible = True
+                                                OverviewBars(iIndex).Enabled = True
+                                                OverviewBars(iIndex).BringToFront()
                                             End Sub))
     End Sub
 
     ''' <summary>
-    ''' Starts the thread that shows the rows again whenever õ.ââ says the list changed.
+    ''' Starts the thread that shows the rows again whenever AppState.HasUpdates says the list changed.
     ''' </summary>
     Public Sub StartRows()
-        If Not IsNothing(lz) AndAlso lz.IsAlive Then Exit Sub
-        lx = 0
-        õ.âã = True
-        lz = New System.Threading.Thread(AddressOf RowLoop)
-        lz.IsBackground = True
-        lz.Start()
+        If Not IsNothing(RowRefreshThread) AndAlso RowRefreshThread.IsAlive Then Exit Sub
+        StopRowRefresh = 0
+        AppState.RowLoopRunning = True
+        RowRefreshThread = New System.Threading.Thread(AddressOf RowLoop)
+        RowRefreshThread.IsBackground = True
+        RowRefreshThread.Start()
     End Sub
 
     Private Sub RowLoop()
-        Do While lx = 0 And õ.âì
-            If õ.ââ And Me.IsHandleCreated Then
-                õ.ââ = False
+        Do While StopRowRefresh = 0 And AppState.IsRunning
+            If AppState.HasUpdates And Me.IsHandleCreated Then
+                AppState.HasUpdates = False
                 Me.Invoke(New MethodInvoker(AddressOf ShowRows))
             End If
             System.Threading.Thread.Sleep(50)
@@ -233,72 +233,72 @@ Public Class âï
     End Sub
 
     ''' <summary>
-    ''' Fills the ll rows from ù.í, from the scroll bar's position on.
+    ''' Fills the VisibleRowCount rows from SearchData.Results, from the scroll bar's position on.
     ''' </summary>
     Public Sub ShowRows()
         Dim first As Integer = 0
-        ' The search thread refills ù.í meanwhile, so the rows come from a copy of it.
+        ' The search thread refills SearchData.Results meanwhile, so the rows come from a copy of it.
         Dim rows() As Object
         Try
-            rows = ù.í.ToArray()
+            rows = SearchData.Results.ToArray()
         Catch
             Exit Sub
         End Try
         Dim count As Integer = rows.Length
-        If íý.Visible Then
-            íý.Maximum = Math.Max(0, count - 1)
-            first = íý.Value
+        If ResultsScrollBar.Visible Then
+            ResultsScrollBar.Maximum = Math.Max(0, count - 1)
+            first = ResultsScrollBar.Value
         End If
-        For i As Integer = 0 To ll - 1
-            Dim row As âë = Nothing
-            If first + i < count Then row = CType(rows(first + i), âë)
+        For i As Integer = 0 To VisibleRowCount - 1
+            Dim row As SearchResult = Nothing
+            If first + i < count Then row = CType(rows(first + i), SearchResult)
             If IsNothing(row) Then
-                lf(i).Text = ""
-                lg(i).Text = ""
-                li(i).Visible = False
+                TitleLabels(i).Text = ""
+                DetailLabels(i).Text = ""
+                CheckMarks(i).Visible = False
             Else
-                lf(i).Text = row.è
-                lg(i).Text = row.ì
-                li(i).Visible = õ.í <> 10 And Not (row.ý = 19 Or row.ý = 13 Or row.ý = 14)
+                TitleLabels(i).Text = row.Title
+                DetailLabels(i).Text = row.Detail
+                CheckMarks(i).Visible = AppState.Mode <> 10 And Not (row.ItemType = 19 Or row.ItemType = 13 Or row.ItemType = 14)
                 ' A checked row shows the check; an unchecked one an empty box.
-                li(i).BackColor = If(row.ò, Color.Transparent, Color.DimGray)
-                li(i).BackgroundImage = If(row.ò, My.Resources.check, Nothing)
+                CheckMarks(i).BackColor = If(row.IsSelected, Color.Transparent, Color.DimGray)
+                CheckMarks(i).BackgroundImage = If(row.IsSelected, My.Resources.check, Nothing)
             End If
         Next
-        îî.Text = (CatalogSearch.iResultIndex + 1) & " rows"
+        RowCountLabel.Text = (CatalogSearch.iResultIndex + 1) & " rows"
     End Sub
 
-    Private Function RowAt(ByVal sender As Object) As âë
+    Private Function RowAt(ByVal sender As Object) As SearchResult
         Dim index As Integer = CInt(sender.Tag)
-        If íý.Visible Then index += íý.Value
-        If index < ù.í.Count Then Return CType(ù.í(index), âë)
+        If ResultsScrollBar.Visible Then index += ResultsScrollBar.Value
+        If index < SearchData.Results.Count Then Return CType(SearchData.Results(index), SearchResult)
         Return Nothing
     End Function
 
     Private Sub Row_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim row As âë = RowAt(sender)
+        Dim row As SearchResult = RowAt(sender)
         If IsNothing(row) Then Exit Sub
         Try
-            If row.ý = 6 Or row.ý = 7 Then
-                Search._open(row.ý, row)
-            ElseIf row.ý = 19 Or row.ý = 13 Or row.ý = 14 Then
-            ElseIf õ.í = 10 Then
+            If row.ItemType = 6 Or row.ItemType = 7 Then
+                Search._open(row.ItemType, row)
+            ElseIf row.ItemType = 19 Or row.ItemType = 13 Or row.ItemType = 14 Then
+            ElseIf AppState.Mode = 10 Then
                 ' In the player a row chooses the track.
-                s = ù.í.IndexOf(row)
-                âô.â(Me, s)
-            ElseIf row.ý = 5 Then
-                Process.Start(row.â)
+                TrackIndex = SearchData.Results.IndexOf(row)
+                MusicPlayer.ShowTrackInfo(Me, TrackIndex)
+            ElseIf row.ItemType = 5 Then
+                Process.Start(row.Folder)
             Else
-                Process.Start(row.â & row.è)
+                Process.Start(row.Folder & row.Title)
             End If
         Catch
         End Try
     End Sub
 
     Private Sub Check_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim row As âë = RowAt(sender)
+        Dim row As SearchResult = RowAt(sender)
         If IsNothing(row) Then Exit Sub
-        row.ò = Not row.ò
+        row.IsSelected = Not row.IsSelected
         ShowRows()
     End Sub
 
@@ -306,15 +306,15 @@ Public Class âï
     ''' The pointer on a row shows the preview of its file, by its kind.
     ''' </summary>
     Private Sub Row_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
-        Dim row As âë = RowAt(sender)
+        Dim row As SearchResult = RowAt(sender)
         If IsNothing(row) Then Exit Sub
-        If row.ý = 19 Or row.ý = 13 Or row.ý = 14 Or row.ý = 6 Or row.ý = 7 Then Exit Sub
-        Dim path As String = row.â & row.è
+        If row.ItemType = 19 Or row.ItemType = 13 Or row.ItemType = 14 Or row.ItemType = 6 Or row.ItemType = 7 Then Exit Sub
+        Dim path As String = row.Folder & row.Title
         ' Set first: the music preview's player runs while it is set.
-        õ.ü = True
-        Dim extension As String = System.IO.Path.GetExtension(row.è).TrimStart(".").ToLower
-        If row.ý = 5 Then
-            AttractionPanel.folderpreviewshow(row.â)
+        AppState.ShowPreview = True
+        Dim extension As String = System.IO.Path.GetExtension(row.Title).TrimStart(".").ToLower
+        If row.ItemType = 5 Then
+            AttractionPanel.folderpreviewshow(row.Folder)
         ElseIf Array.IndexOf(New String() {"jpg", "jpeg", "png", "bmp", "gif", "tif", "tiff"}, extension) >= 0 Then
             AttractionPanel.imagepreview(path)
         ElseIf extension = "exe" Then
@@ -326,18 +326,18 @@ Public Class âï
         ElseIf Array.IndexOf(New String() {"txt", "xml", "html", "htm", "rtf", "ini", "log", "csv"}, extension) >= 0 Then
             AttractionPanel.textpreview(path)
         Else
-            õ.ü = False
+            AppState.ShowPreview = False
             Exit Sub
         End If
         AttractionPanel.Location = New Point(Me.Location.X - 5, Me.Location.Y + Me.Height + 5)
     End Sub
 
     Private Sub Row_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        õ.ü = False
+        AppState.ShowPreview = False
     End Sub
 
     Friend Sub Screen_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        If Not õ.ba.PointerOnBar() Then õ.ba.Form1_MouseLeave(sender, e)
+        If Not AppState.MainForm.PointerOnBar() Then AppState.MainForm.Form1_MouseLeave(sender, e)
     End Sub
 
     Private Sub Bar_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -352,19 +352,19 @@ Public Class âï
         sender.Image = TabModes.TabImages(CInt(sender.Tag))
     End Sub
 
-    Private Sub íú_Click(ByVal sender As Object, ByVal e As EventArgs) Handles íú.Click
+    Private Sub SearchTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SearchTab.Click
         TabModes.SwitchMode(0)
     End Sub
-    Private Sub îó_Click(ByVal sender As Object, ByVal e As EventArgs) Handles îó.Click
+    Private Sub MailTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MailTab.Click
         TabModes.SwitchMode(8)
     End Sub
-    Private Sub íç_Click(ByVal sender As Object, ByVal e As EventArgs) Handles íç.Click
+    Private Sub MusicTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MusicTab.Click
         TabModes.SwitchMode(10)
     End Sub
-    Private Sub íÿ_Click(ByVal sender As Object, ByVal e As EventArgs) Handles íÿ.Click
+    Private Sub EncyclopediaTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EncyclopediaTab.Click
         TabModes.SwitchMode(11)
     End Sub
-    Private Sub êè_Click(ByVal sender As Object, ByVal e As EventArgs) Handles êè.Click
+    Private Sub QuickLaunchTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles QuickLaunchTab.Click
         TabModes.SwitchMode(12)
     End Sub
 
@@ -372,28 +372,28 @@ Public Class âï
     ''' The filter of the search ("@d" a drive, "@text" a folder, "-text" a name left out, "a or b")
     ''' runs the search again with the bar's query.
     ''' </summary>
-    Private Sub íì_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles íì.TextChanged
-        If íì.Focused And (õ.í < 8 Or õ.í = 10) Then
-            Dim search As New õ
-            search.è(õ.ba.frm_search.TextBox1.Text, íì.Text)
+    Private Sub FilterBox_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FilterBox.TextChanged
+        If FilterBox.Focused And (AppState.Mode < 8 Or AppState.Mode = 10) Then
+            Dim search As New AppState
+            search.BeginSearch(AppState.MainForm.frm_search.TextBox1.Text, FilterBox.Text)
         End If
     End Sub
 
-    Private Sub íý_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles íý.ValueChanged
+    Private Sub ResultsScrollBar_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResultsScrollBar.ValueChanged
         ShowRows()
     End Sub
 
     ''' <summary>
     ''' "Select All" checks every row; in the player the same label writes the playlist.
     ''' </summary>
-    Private Sub íå_Click(ByVal sender As Object, ByVal e As EventArgs) Handles íå.Click
-        If õ.í = 10 Then
+    Private Sub SelectAllLabel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectAllLabel.Click
+        If AppState.Mode = 10 Then
             Dim dialog As New SaveFileDialog
             dialog.Filter = "M3U playlist|*.m3u"
             If dialog.ShowDialog() = DialogResult.OK Then WritePlaylist(dialog.FileName)
         Else
-            For Each row As âë In ù.í
-                If Not (row.ý = 19 Or row.ý = 13 Or row.ý = 14) Then row.ò = True
+            For Each row As SearchResult In SearchData.Results
+                If Not (row.ItemType = 19 Or row.ItemType = 13 Or row.ItemType = 14) Then row.IsSelected = True
             Next
             ShowRows()
         End If
@@ -401,8 +401,8 @@ Public Class âï
 
     Public Sub WritePlaylist(ByVal fileName As String)
         Dim writer As New System.IO.StreamWriter(fileName)
-        For Each row As âë In ù.í
-            If row.ý <> 19 Then writer.WriteLine(row.â & row.è)
+        For Each row As SearchResult In SearchData.Results
+            If row.ItemType <> 19 Then writer.WriteLine(row.Folder & row.Title)
         Next
         writer.Close()
     End Sub
@@ -410,20 +410,20 @@ Public Class âï
     ''' <summary>
     ''' Deletes the files and folders of the checked rows, and drops their rows.
     ''' </summary>
-    Private Sub ëî_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ëî.Click
-        For Each row As âë In ù.í.ToArray()
-            If row.ò Then
+    Private Sub DeleteSelectedLabel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSelectedLabel.Click
+        For Each row As SearchResult In SearchData.Results.ToArray()
+            If row.IsSelected Then
                 Try
-                    If row.ý = 5 Then
-                        System.IO.Directory.Delete(row.â, True)
+                    If row.ItemType = 5 Then
+                        System.IO.Directory.Delete(row.Folder, True)
                     Else
-                        System.IO.File.Delete(row.â & row.è)
+                        System.IO.File.Delete(row.Folder & row.Title)
                     End If
                     ' The overview lays its rows out by position: there a spacer takes the row's place.
-                    If õ.í = 0 Then
-                        ù.í(ù.í.IndexOf(row)) = New âë With {.ý = 19}
+                    If AppState.Mode = 0 Then
+                        SearchData.Results(SearchData.Results.IndexOf(row)) = New SearchResult With {.ItemType = 19}
                     Else
-                        ù.í.Remove(row)
+                        SearchData.Results.Remove(row)
                         CatalogSearch.iResultIndex -= 1
                     End If
                 Catch
@@ -436,14 +436,14 @@ Public Class âï
     ''' <summary>
     ''' Plays the chosen track, or stops the one playing.
     ''' </summary>
-    Private Sub íó_Click(ByVal sender As Object, ByVal e As EventArgs) Handles íó.Click
+    Private Sub PlayButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PlayButton.Click
         If bsw = 0 Then
-            If s >= ù.í.Count Then Exit Sub
+            If TrackIndex >= SearchData.Results.Count Then Exit Sub
             bsw = 1
-            fr.musicplaying = True
+            BarFlags.musicplaying = True
             buttload = New System.Threading.Thread(AddressOf PlayTrack)
             buttload.IsBackground = True
-            buttload.Start(CType(ù.í(s), âë))
+            buttload.Start(CType(SearchData.Results(TrackIndex), SearchResult))
         Else
             bsw = 0
         End If
@@ -452,21 +452,21 @@ Public Class âï
     Private Sub PlayTrack(ByVal track As Object)
         Dim frame As Integer = 0
         Try
-            ù.bc = New Microsoft.DirectX.AudioVideoPlayback.Audio(track.â & track.è)
-            ù.bc.Play()
-            Do While bsw = 1 And ù.bc.Playing And õ.âì
+            SearchData.TrackAudio = New Microsoft.DirectX.AudioVideoPlayback.Audio(track.Folder & track.Title)
+            SearchData.TrackAudio.Play()
+            Do While bsw = 1 And SearchData.TrackAudio.Playing And AppState.IsRunning
                 Me.Invoke(New MethodInvoker(Sub()
-                                                buttono(Me, CInt(Math.Floor(ù.bc.CurrentPosition)))
-                                                musicBackground.Image = lh(frame Mod 12)
+                                                buttono(Me, CInt(Math.Floor(SearchData.TrackAudio.CurrentPosition)))
+                                                musicBackground.Image = FrameImages(frame Mod 12)
                                             End Sub))
                 frame += 1
                 System.Threading.Thread.Sleep(250)
             Loop
-            ù.bc.Stop()
+            SearchData.TrackAudio.Stop()
         Catch
         End Try
         bsw = 0
-        fr.musicplaying = False
+        BarFlags.musicplaying = False
         Me.Invoke(New MethodInvoker(Sub()
                                         buttono(Me, 0)
                                         musicBackground.Image = My.Resources.music_background
@@ -474,7 +474,7 @@ Public Class âï
     End Sub
 
     Public Sub Closeall()
-        lx = 1
+        StopRowRefresh = 1
         Me.Owner = Nothing
         AttractionPanel.Form6close()
         Me.Close()

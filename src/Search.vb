@@ -21,46 +21,46 @@ Public Class Search
     Public Shared Sub Start(ByVal _query As String)
         ' The flag is set here and cleared only at the end of Run_Search, so a second call while a
         ' search runs is ignored.
-        If õ.â Then Exit Sub
-        õ.â = True
+        If AppState.IsSearching Then Exit Sub
+        AppState.IsSearching = True
         ' Last_Index starts at -1, so the first added row gets index 0.
         CatalogSearch.iResultIndex = -1
         For _i As Integer = 0 To Search_Area.Folder_Positions.Count - 1
             Search_Area.Folder_Positions(_i) = -1
         Next
-        ù.í.Clear()
+        SearchData.Results.Clear()
         _search_query = _query
         _search_thread = New System.Threading.Thread(AddressOf Run_Search)
         _search_thread.Start()
     End Sub
 
     Public Shared Sub Run_Search()
-        ù.í.Clear()
+        SearchData.Results.Clear()
         Status = "Initiating Search."
         _search_query = _search_query.ToLower
         Dim z As Integer = 0
         For Each mb As Outlook.MAPIFolder In Search_Area.Selected_Folders
             _match_count = 0
             _thread_matches = 0
-            Dim a As New âë
+            Dim a As New SearchResult
             ' The folder title is pushed right with spaces until it spans the 208 pixel header
             ' width.
-            a.è = Pad_Left(mb.Name, 208, _header_font)
+            a.Title = Pad_Left(mb.Name, 208, _header_font)
             _header_index = CatalogSearch.iResultIndex
 
             ' Only mail and contact folders get a header row; row types 13 and 14 mark those
             ' headers.
             If mb.DefaultItemType = Outlook.OlItemType.olMailItem Then
-                ù.í.Add(a)
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                a.ý = 13
+                a.ItemType = 13
                 Search_Mails(mb)
             ElseIf mb.DefaultItemType = Outlook.OlItemType.olContactItem Then
-                ù.í.Add(a)
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                a.ý = 14
+                a.ItemType = 14
                 Search_Contacts(mb)
             Else
                 ' Any other folder, such as a calendar, is not searched and gets no rows.
@@ -71,25 +71,25 @@ Public Class Search
             ' The header row is filled in only after the folder is scanned, because the match
             ' count is known only then.
             If _match_count = 0 Then
-                a = ù.í(_header_index)
-                a.ì = Pad_Left(("No Results Found"), 219, _small_font)
-                a = New âë
-                a.è = "  "
-                a.ì = "__________________________________________"
-                a.ý = 19
-                ù.í.Add(a)
+                a = SearchData.Results(_header_index)
+                a.Detail = Pad_Left(("No Results Found"), 219, _small_font)
+                a = New SearchResult
+                a.Title = "  "
+                a.Detail = "__________________________________________"
+                a.ItemType = 19
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
-                õ.ââ = True
+                AppState.HasUpdates = True
             Else
-                a = ù.í(_header_index)
-                a.ì = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
-                a = New âë
-                a.è = "  "
-                a.ì = "__________________________________________"
-                a.ý = 19
-                ù.í.Add(a)
+                a = SearchData.Results(_header_index)
+                a.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
+                a = New SearchResult
+                a.Title = "  "
+                a.Detail = "__________________________________________"
+                a.ItemType = 19
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
-                õ.ââ = True
+                AppState.HasUpdates = True
             End If
             ' One entry per selected folder, in selection order. Folder_Positions must have at
             ' least as many slots as there are selected folders; slots not reached, and those of
@@ -99,7 +99,7 @@ Public Class Search
         Next
 
         Status = ""
-        õ.â = False
+        AppState.IsSearching = False
     End Sub
 
     Public Shared Sub Search_Contacts(ByVal _mb As Outlook.MAPIFolder)
@@ -128,17 +128,17 @@ Public Class Search
             _s += _c.NickName
             _s += _c.HomeTelephoneNumber
             _s += _c.BusinessTelephoneNumber
-            If ìã.è(_s, _search_query) <> -1 Then
-                Dim _results As New âë
-                _results.è = _c.FullName
-                _results.ì = _c.Email1Address
+            If PatternFinder.Find(_s, _search_query) <> -1 Then
+                Dim _results As New SearchResult
+                _results.Title = _c.FullName
+                _results.Detail = _c.Email1Address
                 ' _open splits the key at the first "////" into entry id and store id.
-                _results.ã = _c.EntryID & "////" & _mb.StoreID
-                _results.ý = 6 ''In case, folder default item type is contact folder.
-                _results.ò = False
-                ù.í.Add(_results)
+                _results.Key = _c.EntryID & "////" & _mb.StoreID
+                _results.ItemType = 6 ''In case, folder default item type is contact folder.
+                _results.IsSelected = False
+                SearchData.Results.Add(_results)
                 CatalogSearch.iResultIndex += 1
-                õ.ââ = True
+                AppState.HasUpdates = True
                 _match_count += 1
             End If
             _c = _item.GetNext()
@@ -181,11 +181,11 @@ Public Class Search
         Dim _fp As New IO.FileStream(_index, IO.FileMode.Open, IO.FileAccess.Read)
         Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
         Try
-            Dim _s As ìì
+            Dim _s As CatalogWriter
             ' The empty header goes in first, so the later header writes at offsets 0 and 5 overwrite
             ' it in place.
             _set_empty_header(_temp_fp)
-            _s = New ìì(_temp_fp)
+            _s = New CatalogWriter(_temp_fp)
             ' Records start after the 20-byte header.
             _temp_fp.Seek(20, IO.SeekOrigin.Begin)
             _fp.Seek(20, IO.SeekOrigin.Begin)
@@ -193,7 +193,7 @@ Public Class Search
             Dim _date_buffer As Byte() = New Byte(13) {}
             Status = "Scanning through the Mailbox for new Items."
             _header_index = CatalogSearch.iResultIndex
-            õ.ââ = True
+            AppState.HasUpdates = True
             ' Items are walked from the highest index down. New records go into the temp file before
             ' the old ones are copied in after them.
             For local_ii As Integer = _total_item To 1 Step -1
@@ -225,27 +225,27 @@ Public Class Search
                     _total_body = _total_body.ToLower()
                     ' Each record is six words in this order. The copy loop below reads them back in
                     ' the same order.
-                    _s.è(_sender_date)
-                    _s.è(_sender)
-                    _s.è(_subject)
-                    _s.è(_body_search)
-                    _s.è(_item.Item(local_ii).EntryID.ToString())
-                    _s.è(_mb.StoreID.ToString())
+                    _s.WriteLine(_sender_date)
+                    _s.WriteLine(_sender)
+                    _s.WriteLine(_subject)
+                    _s.WriteLine(_body_search)
+                    _s.WriteLine(_item.Item(local_ii).EntryID.ToString())
+                    _s.WriteLine(_mb.StoreID.ToString())
 
-                    If ìã.è(_total_body, _search_query) <> -1 Then
-                        Dim _res As New âë
-                        _res.è = _subject
-                        _res.ì = _sender_date
-                        _res.ý = 7
+                    If PatternFinder.Find(_total_body, _search_query) <> -1 Then
+                        Dim _res As New SearchResult
+                        _res.Title = _subject
+                        _res.Detail = _sender_date
+                        _res.ItemType = 7
                         _res.Sender = _sender
-                        _res.ã = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
-                        _res.ò = False
-                        ù.í.Add(_res)
+                        _res.Key = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
+                        _res.IsSelected = False
+                        SearchData.Results.Add(_res)
                         _thread_matches += 1
 
                         _temp_date = _local_backward_less.ToShortDateString
                         CatalogSearch.iResultIndex += 1
-                        õ.ââ = True
+                        AppState.HasUpdates = True
                         _match_count += 1
                     End If
                 Catch
@@ -262,47 +262,47 @@ Public Class Search
             ''If matches then add it else just skip!!.
             _fp.Seek(20, IO.SeekOrigin.Begin)
 
-            Dim _temp_dictionary As New ìâ(_fp)
+            Dim _temp_dictionary As New CatalogReader(_fp)
             ' Old records are checked against the query and copied after the new ones, so the index
             ' keeps every item it has seen.
-            Do While Not _temp_dictionary.â()
+            Do While Not _temp_dictionary.ReadNext()
                 ''Extract the values from the file.
                 Try
-                    Dim _sender_date As String = _temp_dictionary.è()
-                    _temp_dictionary.â()
-                    Dim _sender As String = _temp_dictionary.è()
-                    _temp_dictionary.â()
-                    Dim _subject As String = _temp_dictionary.è()
-                    _temp_dictionary.â()
-                    Dim _body As String = _temp_dictionary.è()
-                    _temp_dictionary.â()
-                    Dim _entry_id As String = _temp_dictionary.è()
-                    _temp_dictionary.â()
-                    Dim _store_id As String = _temp_dictionary.è()
-                    _s.è(_sender_date)
-                    _s.è(_sender)
-                    _s.è(_subject)
-                    _s.è(_body)
-                    _s.è(_entry_id)
-                    _s.è(_store_id)
+                    Dim _sender_date As String = _temp_dictionary.CurrentEntry()
+                    _temp_dictionary.ReadNext()
+                    Dim _sender As String = _temp_dictionary.CurrentEntry()
+                    _temp_dictionary.ReadNext()
+                    Dim _subject As String = _temp_dictionary.CurrentEntry()
+                    _temp_dictionary.ReadNext()
+                    Dim _body As String = _temp_dictionary.CurrentEntry()
+                    _temp_dictionary.ReadNext()
+                    Dim _entry_id As String = _temp_dictionary.CurrentEntry()
+                    _temp_dictionary.ReadNext()
+                    Dim _store_id As String = _temp_dictionary.CurrentEntry()
+                    _s.WriteLine(_sender_date)
+                    _s.WriteLine(_sender)
+                    _s.WriteLine(_subject)
+                    _s.WriteLine(_body)
+                    _s.WriteLine(_entry_id)
+                    _s.WriteLine(_store_id)
 
                     Dim _temp_body_text As String = _sender & " " & _subject & " " & _body
                     _temp_body_text = _temp_body_text.ToLower()
 
-                    If ìã.è(_temp_body_text, _search_query) > -1 Then
+                    If PatternFinder.Find(_temp_body_text, _search_query) > -1 Then
                         _match_count += 1
                         _thread_matches += 1
-                        Dim _res As New âë
-                        _res.è = _subject
-                        _res.ì = _sender_date
-                        _res.ã = _entry_id & "////" & _store_id
+                        Dim _res As New SearchResult
+                        _res.Title = _subject
+                        _res.Detail = _sender_date
+                        _res.Key = _entry_id & "////" & _store_id
                         _res.Sender = _sender
-                        _res.ò = False
-                        _res.ý = 7
-                        ù.í.Add(_res)
+                        _res.IsSelected = False
+                        _res.ItemType = 7
+                        SearchData.Results.Add(_res)
                         CatalogSearch.iResultIndex += 1
                         Status = "Found " & _thread_matches & " results."
-                        õ.ââ = True
+                        AppState.HasUpdates = True
                     End If
                 Catch
                     ''Decoding error.
@@ -526,11 +526,11 @@ Public Class Search
         Return _num
     End Function
 
-    Public Shared Sub _open(ByVal file_type As Integer, ByRef _source As âë)
+    Public Shared Sub _open(ByVal file_type As Integer, ByRef _source As SearchResult)
         ' Key must contain "////", or the Substring calls throw.
-        Dim _index As Short = _source.ã.IndexOf("////")
-        Dim m_obj0 As Object = _source.ã.Substring(0, _index)
-        Dim m_obj1 As Object = _source.ã.Substring(_index + 4)
+        Dim _index As Short = _source.Key.IndexOf("////")
+        Dim m_obj0 As Object = _source.Key.Substring(0, _index)
+        Dim m_obj1 As Object = _source.Key.Substring(_index + 4)
         Dim _object As New Outlook.Application
         Dim _source_namespace As Outlook.NameSpace = _object.GetNamespace("MAPI")
 

@@ -8,10 +8,10 @@ Partial Public Class TabModes
 
     ''' <summary>
     ''' The e-mail screen: the results rows of the file search, a label that opens the folder
-    ''' picker, and Enter in the box at the top (íì) starts the e-mail search on its text. The
-    ''' search button íú stays unused here: SwitchMode shows it disabled from mode 8 on.
+    ''' picker, and Enter in the box at the top (FilterBox) starts the e-mail search on its text. The
+    ''' search button SearchTab stays unused here: SwitchMode shows it disabled from mode 8 on.
     ''' </summary>
-    Private Shared Function ý(ByRef screen As âï) As Integer
+    Private Shared Function ShowMail(ByRef screen As ResultsScreen) As Integer
         Dim rows As Integer = ShowSearchResults(screen)
         If IsNothing(MailFolderLabel) Then
             MailFolderLabel = New Label
@@ -23,7 +23,7 @@ Partial Public Class TabModes
             AddHandler MailFolderLabel.MouseClick, AddressOf Search_GUI.left_lbl_onclick
             AddHandler MailFolderLabel.MouseEnter, AddressOf Search_GUI.mouse_over
             AddHandler MailFolderLabel.MouseLeave, AddressOf Search_GUI.mouse_exit
-            AddHandler screen.íì.KeyDown, AddressOf MailQuery_KeyDown
+            AddHandler screen.FilterBox.KeyDown, AddressOf MailQuery_KeyDown
             screen.Controls.Add(MailFolderLabel)
             AddHandler MailFolderLabel.MouseLeave, AddressOf screen.Screen_MouseLeave
         End If
@@ -31,15 +31,15 @@ Partial Public Class TabModes
         MailFolderLabel.Enabled = True
         MailFolderLabel.BringToFront()
         ' The screen starts empty: the rows of the last file search are not mails.
-        ù.í.Clear()
-        õ.ââ = True
+        SearchData.Results.Clear()
+        AppState.HasUpdates = True
         screen.StartRows()
         Return rows
     End Function
 
     Private Shared Sub MailQuery_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
         ' As in the bar, empty text starts no search.
-        If õ.í = 8 And e.KeyCode = Keys.Enter And Not sender.Text = "" Then
+        If AppState.Mode = 8 And e.KeyCode = Keys.Enter And Not sender.Text = "" Then
             Search.Start(sender.Text)
         End If
     End Sub

@@ -5,10 +5,10 @@ Partial Public Class TabModes
     ''' the five mode tabs, which stay live so the user can leave. The rows are hidden, so their
     ''' refresh thread is stopped.
     ''' </summary>
-    Private Shared Sub í(ByRef screen As âï)
+    Private Shared Sub ShowEncyclopedia(ByRef screen As ResultsScreen)
         HideAllControls(screen)
         StopSearchThread(screen)
-        For Each tab As PictureBox In New PictureBox() {screen.íú, screen.îó, screen.íç, screen.íÿ, screen.êè}
+        For Each tab As PictureBox In New PictureBox() {screen.SearchTab, screen.MailTab, screen.MusicTab, screen.EncyclopediaTab, screen.QuickLaunchTab}
             tab.Visible = True
             tab.Enabled = True
         Next

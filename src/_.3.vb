@@ -1,37 +1,37 @@
-Module ó
-    Public av = 0
+Module BarView
+    Public ClockViewShown = 0
     ''' <summary>
     ''' Clears the four search fields and shows them again. ãó is collapsed to zero width but left
     ''' visible.
     ''' </summary>
-    Public Sub â(ByRef bar As âã)
+    Public Sub â(ByRef bar As SearchFieldsBar)
         'Este metodo inicializa el search bar
         With bar
-            .ãè.Text = ""
-            .ãì.Text = ""
-            .ãý.Text = ""
-            .ãé.Text = ""
-            .ãè.Visible = True
-            .ãì.Visible = True
-            .ãý.Visible = True
-            .ãé.Visible = True
+            .SearchField1.Text = ""
+            .SearchField2.Text = ""
+            .SearchField3.Text = ""
+            .SearchField4.Text = ""
+            .SearchField1.Visible = True
+            .SearchField2.Visible = True
+            .SearchField3.Visible = True
+            .SearchField4.Visible = True
             .ãó.Width = 0
             .ãå.Visible = True
             .ãó.Visible = True
         End With
     End Sub
     ''' <summary>
-    ''' Switches the panel to the search view. av = 0 records that view, and ã sets it to 1 for the
+    ''' Switches the panel to the search view. ClockViewShown = 0 records that view, and ShowClockView sets it to 1 for the
     ''' other view.
     ''' </summary>
-    Public Sub ì(ByRef panel As Form2)
+    Public Sub ShowSearchView(ByRef panel As Form2)
 
         Try
 
             ' Layout is suspended so the many visibility changes are applied in one pass.
             panel.SuspendLayout()
 
-            av = 0
+            ClockViewShown = 0
             panel.BackgroundImage = My.Resources.search_bar
             panel.PictureBox1.Visible = True
             panel.Label1.Visible = False
@@ -47,7 +47,7 @@ Module ó
         Catch
         End Try
     End Sub
-    Public Sub ã(ByRef panel As Form2)
+    Public Sub ShowClockView(ByRef panel As Form2)
 
         Try
             panel.SuspendLayout()
@@ -61,7 +61,7 @@ Module ó
             panel.PictureBox5.Visible = True
             panel.PictureBox6.Visible = True
             panel.Invalidate()
-            av = 1
+            ClockViewShown = 1
             panel.ResumeLayout(True)
         Catch
         End Try

@@ -2,11 +2,11 @@ Imports System.Collections.Specialized
 Imports System.Drawing
 Imports Microsoft.DirectX.AudioVideoPlayback
 
-Module ù
-    Public bc As Audio
+Module SearchData
+    Public TrackAudio As Audio
 
-    Public ã As Hashtable
-    Public ý As Hashtable
+    Public IndexFileDrives As Hashtable
+    Public Drives As Hashtable
 
     Public Class ï
         Public è As Object
@@ -26,26 +26,26 @@ Module ù
     End Class
     Public be As StringCollection
     Public ì As Integer = 0
-    Public ò As Integer = 0
-    Public å As Integer = 0
+    Public ResultsScreenShown As Integer = 0
+    Public QuickLaunchShown As Integer = 0
     Public æ As Integer = 0
 
-    Public ë As New Hashtable
-    Public í As New ArrayList
+    Public SeenPaths As New Hashtable
+    Public Results As New ArrayList
     Public ê As New ArrayList
-    Public î As New ArrayList
+    Public NoResultRows As New ArrayList
     Public ä As New ArrayList
     Public ó As New ArrayList
     Public ö As Integer = 0
 
 
     ''' <summary>
-    ''' Rebuilds ã with each ready drive that is not a CD drive, does not start with A, and has an
+    ''' Rebuilds IndexFileDrives with each ready drive that is not a CD drive, does not start with A, and has an
     ''' index file at Documents\insight\&lt;letter&gt;.dat. For "C:\" it looks for C.dat. Values are
     ''' always 0.
     ''' </summary>
     Public Sub è()
-        ã = New Hashtable
+        IndexFileDrives = New Hashtable
 
         Dim driveName As String
         Dim currentDrive As System.IO.DriveInfo
@@ -61,7 +61,7 @@ Module ù
 
                     If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\insight\" & driveName.Substring(0, driveName.Length - 2) & ".dat") Then
 
-                        ã.Add(driveName, 0)
+                        IndexFileDrives.Add(driveName, 0)
 
                     End If
                 End If
@@ -75,7 +75,7 @@ Module ù
 
     ''' <summary>
     ''' Keeps characters at zero-based positions 1, 3, 6, 10 and so on, each gap one wider, nine in
-    ''' all, and overwrites õ.ç with them. The source must be longer than 45 characters.
+    ''' all, and overwrites AppState.ç with them. The source must be longer than 45 characters.
     ''' </summary>
     Public Sub â()
         Dim result = ""
@@ -84,12 +84,12 @@ Module ù
 
         For index = 1 To 9
 
-            result = result & Global.õ.ç(index + offset)
+            result = result & Global.AppState.ç(index + offset)
 
             offset = index + offset
 
         Next
-        Global.õ.ç = result
+        Global.AppState.ç = result
     End Sub
 
 End Module

@@ -5,21 +5,21 @@ Imports System.Threading
 ''' <summary>
 ''' Running-time conversion formats an AVI file's length as text.
 ''' </summary>
-Module é
+Module MpegPicker
 
-    Public ah As String
-    Public ai As String
-    Public aj As Integer
-    Public ak As Thread
+    Public VideoWidth As String
+    Public VideoHeight As String
+    Public FrameRate As Integer
+    Public PreviewThread As Thread
     Public ý As String
-    Public ò As String
-    Public å As String
+    Public Codec As String
+    Public DurationSeconds As String
     Private aviFile As Integer
     Private thumbGraphics As Graphics
     Private frameDelay As Integer
     Private framePointer As Integer
-    Private fileHeader As î
-    Public û As Integer
+    Private fileHeader As BITMAPFILEHEADER
+    Public PreviewRunning As Integer
 
 
     Private Declare Function AVIFileOpen Lib "avifil32" (ByRef file As Long, ByVal fileName As String, ByVal mode As Integer, ByVal handler As IntPtr) As Integer
@@ -29,7 +29,7 @@ Module é
     Private Declare Function AVIStreamInfo Lib "avifil32" (ByVal stream As Integer, ByRef info As AviStreamDetails, ByVal size As Integer) As Integer
     Private Declare Function AVIStreamStart Lib "avifil32" (ByVal stream As Integer) As Integer
     Private Declare Function AVIStreamLength Lib "avifil32" (ByVal stream As Integer) As Integer
-    Private Declare Function AVIStreamGetFrameOpen Lib "avifil32" (ByVal stream As IntPtr, ByRef format As ê) As Integer
+    Private Declare Function AVIStreamGetFrameOpen Lib "avifil32" (ByVal stream As IntPtr, ByRef format As BITMAPINFOHEADER) As Integer
     Private Declare Function AVIStreamGetFrame Lib "avifil32" (ByVal frameObject As Integer, ByVal position As Integer) As Integer
     Private Declare Function AVIStreamGetFrameClose Lib "avifil32" (ByVal frameObject As Integer) As Integer
     Private Declare Function AVIStreamRelease Lib "avifil32" (ByVal stream As Integer) As Integer
@@ -41,7 +41,7 @@ Module é
 
     Const OF_SHARE_DENY_WRITE As Integer = &H20
     ''' <summary>
-    ''' Stream types are FourCC codes packed low byte first, the same order ì reads them back in.
+    ''' Stream types are FourCC codes packed low byte first, the same order FourCCToString reads them back in.
     ''' </summary>
     Const streamtypeVIDEO As Integer = &H73646976
     Const streamtypeAUDIO As Integer = &H73647561
@@ -58,17 +58,17 @@ Module é
     Dim spareE As Integer = 0
     Dim videoStream As Integer = 1
     Dim spareF As Integer = 1
-    Dim bitmapInfo As ê
+    Dim bitmapInfo As BITMAPINFOHEADER
     Dim thumbnail As New Bitmap(140, 95)
 
     Public ç = 0
     ''' <summary>
-    ''' Reads size, frame rate, codec and running time of an AVI file into ah, ai, aj, ò and å. It
-    ''' may then start â on a worker thread to animate a preview on target, which then releases the
+    ''' Reads size, frame rate, codec and running time of an AVI file into VideoWidth, VideoHeight, FrameRate, Codec and DurationSeconds. It
+    ''' may then start PlayPreview on a worker thread to animate a preview on target, which then releases the
     ''' video stream; otherwise it is released here. Any failure ends in the Catch, which releases
     ''' the file, and leaves those fields as they were.
     ''' </summary>
-    Public Sub è(ByVal fileName As String, ByVal target As Global.Form6)
+    Public Sub ExtractMovie(ByVal fileName As String, ByVal target As Global.Form6)
 
         If Not IsNothing(thumbGraphics) Then thumbGraphics.Dispose()
         thumbGraphics = Graphics.FromImage(thumbnail)
@@ -79,31 +79,31 @@ Module é
         Try
             If AVIFileOpen(aviFile, fileName, OF_SHARE_DENY_WRITE, Nothing) = 0 Then
                 If AVIFileInfo(aviFile, fileInfo, Marshal.SizeOf(fileInfo)) = 0 Then
-                    ai = fileInfo.dwHeight
-                    ah = fileInfo.dwWidth
+                    VideoHeight = fileInfo.dwHeight
+                    VideoWidth = fileInfo.dwWidth
                     ' Frames per second are rounded to a whole number. A rate of 30000 over a
                     ' scale of 1001 gives 29.97, which is stored as 30.
-                    aj = CType(fileInfo.dwRate / fileInfo.dwScale, Integer)
-                    ' Milliseconds between preview frames, rounded up: 30 fps gives 34. If aj
+                    FrameRate = CType(fileInfo.dwRate / fileInfo.dwScale, Integer)
+                    ' Milliseconds between preview frames, rounded up: 30 fps gives 34. If FrameRate
                     ' rounds to 0, the result cannot fit an Integer and the Catch ends the call.
-                    frameDelay = System.Math.Ceiling(1000 / aj)
+                    frameDelay = System.Math.Ceiling(1000 / FrameRate)
                     ' Codec and length come from the first video stream. If none is found,
                     ' streamInfo keeps what the last file left. The running time below is computed
-                    ' from it: stream length over aj, rounded up, so 900 frames at 30 fps is 30
+                    ' from it: stream length over FrameRate, rounded up, so 900 frames at 30 fps is 30
                     ' seconds.
                     If AVIFileGetStream(aviFile, videoStream, streamtypeVIDEO, 0) = 0 Then
                         If AVIStreamInfo(videoStream, streamInfo, Marshal.SizeOf(streamInfo)) = 0 Then
-                            ò = ì(streamInfo.fccHandler)
+                            Codec = FourCCToString(streamInfo.fccHandler)
                         End If
                     End If
-                    å = Math.Ceiling(streamInfo.dwLength / aj)
+                    DurationSeconds = Math.Ceiling(streamInfo.dwLength / FrameRate)
 
-                    ' Only one preview runs at a time, because û is set here and stays 1 while â
-                    ' is drawing. õ.ô turns previews off altogether.
-                    If û = 0 And õ.ô Then
-                        û = 1
-                        ak = New Thread(AddressOf â)
-                        ak.Start(target)
+                    ' Only one preview runs at a time, because PreviewRunning is set here and stays 1 while PlayPreview
+                    ' is drawing. AppState.VideoPreview turns previews off altogether.
+                    If PreviewRunning = 0 And AppState.VideoPreview Then
+                        PreviewRunning = 1
+                        PreviewThread = New Thread(AddressOf PlayPreview)
+                        PreviewThread.Start(target)
 
                     Else
                         AVIStreamRelease(videoStream)
@@ -120,68 +120,68 @@ Module é
 
         AVIFileExit()
     End Sub
-    Public âý As Integer = 0
-    Public âò As Integer = 0
-    Public âå As Integer = 0
+    Public FrameDecoder As Integer = 0
+    Public StreamLength As Integer = 0
+    Public StreamStart As Integer = 0
     ''' <summary>
     ''' Draws frames of the open video stream onto target. CreateGraphics is called on target
-    ''' late-bound, so target must have that method. Runs until the stream ends or õ.ü or õ.âì turns
+    ''' late-bound, so target must have that method. Runs until the stream ends or AppState.ShowPreview or AppState.IsRunning turns
     ''' false, then releases the stream it was started with.
     ''' </summary>
-    Public Sub â(ByVal target As Object)
+    Public Sub PlayPreview(ByVal target As Object)
 
         Dim stream As Integer = videoStream
-        û = 1
-        âý = 0
-        âò = 0
-        âå = 0
-        âå = AVIStreamStart(Convert.ToInt32(videoStream))
-        âò = AVIStreamLength(Convert.ToInt32(videoStream))
-        âý = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
-        AVIStreamGetFrameClose(âý)
+        PreviewRunning = 1
+        FrameDecoder = 0
+        StreamLength = 0
+        StreamStart = 0
+        StreamStart = AVIStreamStart(Convert.ToInt32(videoStream))
+        StreamLength = AVIStreamLength(Convert.ToInt32(videoStream))
+        FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
+        AVIStreamGetFrameClose(FrameDecoder)
 
-        ' Requests uncompressed 24-bit frames at the stream's frame size. ê follows the 40-byte
+        ' Requests uncompressed 24-bit frames at the stream's frame size. BITMAPINFOHEADER follows the 40-byte
         ' BITMAPINFOHEADER layout that AVIStreamGetFrameOpen expects, so field order and Pack = 1
         ' must stay.
         bitmapInfo = Nothing
         With bitmapInfo
-            .ý = 24
-            .í = 0
-            .ë = 0
-            .ò = 0
-            .ã = 1
-            .è = Marshal.SizeOf(bitmapInfo)
-            .æ = 0
-            .é = 0
-            .ì = Convert.ToInt32(streamInfo.rcFrame.Bottom)
-            .â = Convert.ToInt32(streamInfo.rcFrame.Right)
+            .biBitCount = 24
+            .biClrImportant = 0
+            .biClrUsed = 0
+            .biCompression = 0
+            .biPlanes = 1
+            .biSize = Marshal.SizeOf(bitmapInfo)
+            .biXPelsPerMeter = 0
+            .biYPelsPerMeter = 0
+            .biHeight = Convert.ToInt32(streamInfo.rcFrame.Bottom)
+            .biWidth = Convert.ToInt32(streamInfo.rcFrame.Right)
         End With
         Try
-            âý = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
+            FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
             Dim sleepInterval As Integer = 16
             ' Playback starts one sixteenth into the stream, so a 1600-frame video starts at frame
             ' 100. This first frame only supplies the header whose image size sets the buffer
             ' sizes.
-            framePointer = AVIStreamGetFrame(âý, âò / sleepInterval)
+            framePointer = AVIStreamGetFrame(FrameDecoder, StreamLength / sleepInterval)
             If framePointer <> 0 Then
                 Dim framePtr As New IntPtr(framePointer)
-                bitmapInfo = CType(Marshal.PtrToStructure(framePtr, bitmapInfo.GetType), ê)
+                bitmapInfo = CType(Marshal.PtrToStructure(framePtr, bitmapInfo.GetType), BITMAPINFOHEADER)
                 ' Builds a 14-byte bitmap file header so each frame can be read back as a bitmap
-                ' file. ý is the pixel offset: 14 plus 40 gives 54.
+                ' file. bfOffBits is the pixel offset: 14 plus 40 gives 54.
                 fileHeader = Nothing
-                fileHeader.è = BitmapFileType
-                fileHeader.â = CInt(55 + bitmapInfo.å)
+                fileHeader.bfType = BitmapFileType
+                fileHeader.bfSize = CInt(55 + bitmapInfo.biSizeImage)
 
-                fileHeader.ã = 0
-                fileHeader.ì = 0
-                fileHeader.ý = Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader)
+                fileHeader.bfReserved2 = 0
+                fileHeader.bfReserved1 = 0
+                fileHeader.bfOffBits = Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader)
                 Dim address As Integer
                 Dim bytes() As Byte = Nothing
                 ' ReDim takes the last index, so the buffer holds both headers, the pixels and one
                 ' spare byte.
-                ReDim bytes(CInt(Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader) + bitmapInfo.å))
+                ReDim bytes(CInt(Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader) + bitmapInfo.biSizeImage))
 
-                Dim position As Integer = âò / 16
+                Dim position As Integer = StreamLength / 16
                 Dim newFrame As System.IO.MemoryStream
                 ' Both streams wrap the same array without copying it. Whatever the writer and
                 ' Marshal.Copy put into bytes is what Image.FromStream reads.
@@ -194,22 +194,22 @@ Module é
                 formGrfx.InterpolationMode = Drawing2D.InterpolationMode.Bilinear
 
 
-                ' Clearing õ.ü or õ.âì from another thread stops the preview after the current
+                ' Clearing AppState.ShowPreview or AppState.IsRunning from another thread stops the preview after the current
                 ' frame.
-                While (position < âò And õ.ü And õ.âì)
-                    framePointer = AVIStreamGetFrame(âý, position)
+                While (position < StreamLength And AppState.ShowPreview And AppState.IsRunning)
+                    framePointer = AVIStreamGetFrame(FrameDecoder, position)
                     Dim buffer As IntPtr
                     buffer = CType(framePointer, System.IntPtr)
-                    bitmapInfo = CType(Marshal.PtrToStructure(buffer, bitmapInfo.GetType), ê)
+                    bitmapInfo = CType(Marshal.PtrToStructure(buffer, bitmapInfo.GetType), BITMAPINFOHEADER)
 
                     ' The header is written field by field in struct order, little-endian, to
                     ' offsets 0 to 13.
                     binary.Seek(0, IO.SeekOrigin.Begin)
-                    binary.Write(fileHeader.è)
-                    binary.Write(fileHeader.â)
-                    binary.Write(fileHeader.ì)
-                    binary.Write(fileHeader.ã)
-                    binary.Write(fileHeader.ý)
+                    binary.Write(fileHeader.bfType)
+                    binary.Write(fileHeader.bfSize)
+                    binary.Write(fileHeader.bfReserved1)
+                    binary.Write(fileHeader.bfReserved2)
+                    binary.Write(fileHeader.bfOffBits)
                     buffer = Marshal.AllocHGlobal(Marshal.SizeOf(bitmapInfo))
                     Marshal.StructureToPtr(bitmapInfo, buffer, False)
                     address = buffer.ToInt32()
@@ -220,7 +220,7 @@ Module é
                     ' The pixels are copied to just after both headers in bytes.
                     address = framePointer + (Marshal.SizeOf(bitmapInfo))
                     buffer = CType(address, System.IntPtr)
-                    Marshal.Copy(buffer, bytes, (Marshal.SizeOf(fileHeader)) + (Marshal.SizeOf(bitmapInfo)), CInt(bitmapInfo.å))
+                    Marshal.Copy(buffer, bytes, (Marshal.SizeOf(fileHeader)) + (Marshal.SizeOf(bitmapInfo)), CInt(bitmapInfo.biSizeImage))
 
                     ' Each frame is scaled into a 140 by 95 box, 4 pixels in from the corner.
                     Using frame As Image = System.Drawing.Image.FromStream(newFrame)
@@ -232,7 +232,7 @@ Module é
                     position = position + 1
                 End While
 
-                For index As Integer = 0 To CInt(Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader) + bitmapInfo.å - 1)
+                For index As Integer = 0 To CInt(Marshal.SizeOf(bitmapInfo) + Marshal.SizeOf(fileHeader) + bitmapInfo.biSizeImage - 1)
                     bytes(index) = 0
                 Next
 
@@ -247,31 +247,31 @@ Module é
             fileHeader = Nothing
         Catch
         Finally
-            AVIStreamGetFrameClose(âý)
+            AVIStreamGetFrameClose(FrameDecoder)
             AVIStreamRelease(stream)
-            âý = 0
+            FrameDecoder = 0
         End Try
-        ' û is cleared even after an error, so a later call to è can start a new preview.
+        ' PreviewRunning is cleared even after an error, so a later call to ExtractMovie can start a new preview.
         System.GC.Collect()
-        û = 0
+        PreviewRunning = 0
     End Sub
 
     ''' <summary>
     ''' Packed to 40 bytes with no padding between fields.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
-    Public Structure ê
-        Public è As UInteger
-        Public â As Integer
-        Public ì As Integer
-        Public ã As Int16
-        Public ý As Int16
-        Public ò As UInteger
-        Public å As UInteger
-        Public æ As Integer
-        Public é As Integer
-        Public ë As UInteger
-        Public í As UInteger
+    Public Structure BITMAPINFOHEADER
+        Public biSize As UInteger
+        Public biWidth As Integer
+        Public biHeight As Integer
+        Public biPlanes As Int16
+        Public biBitCount As Int16
+        Public biCompression As UInteger
+        Public biSizeImage As UInteger
+        Public biXPelsPerMeter As Integer
+        Public biYPelsPerMeter As Integer
+        Public biClrUsed As UInteger
+        Public biClrImportant As UInteger
     End Structure
     ''' <summary>
     ''' Filled by AVIFileInfo, so field order and sizes must match the native AVIFILEINFO record.
@@ -318,17 +318,17 @@ Module é
     ''' Packed to 14 bytes, because default packing would pad out the Integer fields.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
-    Public Structure î
-        Public è As Short
-        Public â As Integer
-        Public ì As Short
-        Public ã As Short
-        Public ý As Integer
+    Public Structure BITMAPFILEHEADER
+        Public bfType As Short
+        Public bfSize As Integer
+        Public bfReserved1 As Short
+        Public bfReserved2 As Short
+        Public bfOffBits As Integer
     End Structure
     ''' <summary>
     ''' Unpacks a FourCC, low byte first: &amp;H44434241 gives "ABCD".
     ''' </summary>
-    Public Function ì(ByVal value As Integer) As String
+    Public Function FourCCToString(ByVal value As Integer) As String
         Dim chars(0 To 3) As Char
         Try
             chars(0) = Convert.ToChar((value And &HFF))
@@ -343,7 +343,7 @@ Module é
     ''' Formats a non-negative count of seconds as hh:mm:ss, so 3725 gives "01:02:05". Hours above
     ''' 99 print with all their digits.
     ''' </summary>
-    Public Function ã(ByVal totalSeconds As Integer) As String
+    Public Function ConvertDuration(ByVal totalSeconds As Integer) As String
         Dim result As String = ""
         Try
             Dim hours As Integer = Math.Floor(totalSeconds / 3600)

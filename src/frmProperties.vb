@@ -1,13 +1,13 @@
 ''' <summary>
 ''' Panel 3, the quick launch screen: the applications of the catalogs, each started by a click.
-''' Its tab åì leaves it for the results screen.
+''' Its tab QuickLaunchTab leaves it for the results screen.
 ''' </summary>
 Public Class frmProperties
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents åì As New PictureBox
+    Public WithEvents QuickLaunchTab As New PictureBox
     ''' <summary>The tab that is lit.</summary>
-    Public ãã As PictureBox
+    Public HighlightedTab As PictureBox
     Private launchers(14) As Label
 
     Public Sub New()
@@ -17,11 +17,11 @@ Public Class frmProperties
         Me.BackColor = Color.Black
         Me.ClientSize = New Size(264, 567)
         Me.Opacity = 0
-        åì.Location = New Point(140, 2)
-        åì.Size = New Size(32, 32)
-        åì.SizeMode = PictureBoxSizeMode.StretchImage
-        åì.Cursor = Cursors.Hand
-        Me.Controls.Add(åì)
+        QuickLaunchTab.Location = New Point(140, 2)
+        QuickLaunchTab.Size = New Size(32, 32)
+        QuickLaunchTab.SizeMode = PictureBoxSizeMode.StretchImage
+        QuickLaunchTab.Cursor = Cursors.Hand
+        Me.Controls.Add(QuickLaunchTab)
         For i As Integer = 0 To 14
             launchers(i) = New Label
             launchers(i).Location = New Point(10, 50 + 32 * i)
@@ -41,17 +41,17 @@ Public Class frmProperties
     ''' Lists the applications of the drives' application catalogs, and shows the screen over the
     ''' results screen.
     ''' </summary>
-    Public Sub ï()
+    Public Sub ShowQuickLaunch()
         Dim index As Integer = 0
         Dim folder As String = ""
         Dim name As String = ""
         Dim detail As String = ""
-        For Each pItem As DictionaryEntry In ù.ý
+        For Each pItem As DictionaryEntry In SearchData.Drives
             Try
                 Dim stream As New System.IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\" & pItem.Key & "_application_catalog.dat", System.IO.FileMode.Open)
-                Dim reader As New ìâ(stream)
-                Do While index < 15 AndAlso Not reader.â()
-                    Dim entry As String = reader.è()
+                Dim reader As New CatalogReader(stream)
+                Do While index < 15 AndAlso Not reader.ReadNext()
+                    Dim entry As String = reader.CurrentEntry()
                     If entry.StartsWith("#") Then
                         folder = entry.Substring(1)
                     Else
@@ -69,8 +69,8 @@ Public Class frmProperties
             launchers(i).Text = ""
             launchers(i).Tag = Nothing
         Next
-        Me.Location = õ.ba.frm_preview.Location
-        Me.Size = õ.ba.frm_preview.Size
+        Me.Location = AppState.MainForm.frm_preview.Location
+        Me.Size = AppState.MainForm.frm_preview.Size
         Me.Show()
         Me.BringToFront()
     End Sub
@@ -83,7 +83,7 @@ Public Class frmProperties
         End Try
     End Sub
 
-    Private Sub åì_Click(ByVal sender As Object, ByVal e As EventArgs) Handles åì.Click
+    Private Sub QuickLaunchTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles QuickLaunchTab.Click
         TabModes.SwitchMode(0)
         Me.Hide()
     End Sub

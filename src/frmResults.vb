@@ -39,7 +39,7 @@ Public Class frmResults
     ''' The pointer leaving the panel, not into the bar, collapses the bar as leaving the bar does.
     ''' </summary>
     Private Sub frmResults_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave, catalogList.MouseLeave
-        õ.ba.Form1_MouseLeave(sender, e)
+        AppState.MainForm.Form1_MouseLeave(sender, e)
     End Sub
 
     ''' <summary>

@@ -1,26 +1,26 @@
 Option Strict On
 
-Module âÿ
+Module ClockGraphics
     ''' <summary>
-    ''' Indexed by digit, so nv(d) holds the image for digit d.
+    ''' Indexed by digit, so ClockDigits(d) holds the image for digit d.
     ''' </summary>
-    Public nv(9) As Bitmap
+    Public ClockDigits(9) As Bitmap
 
-    Public Sub è()
+    Public Sub LoadDigits()
         'Date/Time Graphics
         Try
             ' If one resource fails to load, the empty Catch leaves that entry and every later one
             ' as Nothing.
-            nv(0) = New Bitmap(My.Resources._0)
-            nv(1) = New Bitmap(My.Resources._1)
-            nv(2) = New Bitmap(My.Resources._2)
-            nv(3) = New Bitmap(My.Resources._3)
-            nv(4) = New Bitmap(My.Resources._4)
-            nv(5) = New Bitmap(My.Resources._5)
-            nv(6) = New Bitmap(My.Resources._6)
-            nv(7) = New Bitmap(My.Resources._7)
-            nv(8) = New Bitmap(My.Resources._8)
-            nv(9) = New Bitmap(My.Resources._9)
+            ClockDigits(0) = New Bitmap(My.Resources._0)
+            ClockDigits(1) = New Bitmap(My.Resources._1)
+            ClockDigits(2) = New Bitmap(My.Resources._2)
+            ClockDigits(3) = New Bitmap(My.Resources._3)
+            ClockDigits(4) = New Bitmap(My.Resources._4)
+            ClockDigits(5) = New Bitmap(My.Resources._5)
+            ClockDigits(6) = New Bitmap(My.Resources._6)
+            ClockDigits(7) = New Bitmap(My.Resources._7)
+            ClockDigits(8) = New Bitmap(My.Resources._8)
+            ClockDigits(9) = New Bitmap(My.Resources._9)
         Catch
         End Try
     End Sub
@@ -29,7 +29,7 @@ Module âÿ
     ''' A month outside 1 to 12 leaves the label text unchanged. The leading spaces are part of each
     ''' displayed name, so keep them when editing.
     ''' </summary>
-    Public Sub â(ByRef monthLabel As Label, ByRef month As Integer)
+    Public Sub SetMonthLabel(ByRef monthLabel As Label, ByRef month As Integer)
         If month = 1 Then
             monthLabel.Text = "  January"
         ElseIf month = 2 Then

@@ -1,15 +1,15 @@
 Option Explicit On
 Option Strict On
 
-Module âô
+Module MusicPlayer
 
     ''' <summary>
     ''' Drawing through CreateGraphics is not kept. The bar disappears on the control's next repaint
     ''' and must be drawn again.
     ''' </summary>
-    Public Sub è(ByRef player As âï)
+    Public Sub DrawVolumeBar(ByRef player As ResultsScreen)
         Try
-            Dim g As Graphics = player.êé.CreateGraphics
+            Dim g As Graphics = player.VolumeBar.CreateGraphics
             Dim barWidth As Integer = dataentry.volume
             ' Here / gives a Double, so the fraction is kept until Floor. 3000 gives 29 pixels and
             ' 6000 gives the full 58.
@@ -21,10 +21,10 @@ Module âô
         End Try
     End Sub
 
-    Public Sub â(ByRef player As âï, ByVal index As Integer)
+    Public Sub ShowTrackInfo(ByRef player As ResultsScreen, ByVal index As Integer)
 
         Dim filePath As String
-        Dim track As âë
+        Dim track As SearchResult
         Try
 
             ' A ne of -1 marks an empty playlist, and the Else branch then blanks all six labels.
@@ -33,9 +33,9 @@ Module âô
 
                 dataentry.reset()        'reset metadata variables
 
-                track = CType(ù.í.Item(index), âë)
+                track = CType(SearchData.Results.Item(index), SearchResult)
 
-                filePath = String.Copy(track.â & track.è)
+                filePath = String.Copy(track.Folder & track.Title)
 
                 ' The extension compare ignores case, so ".MP3" also takes the first branch. A
                 ' path with no dot makes Substring throw, and the empty Catch then leaves the
@@ -67,32 +67,32 @@ Module âô
                     dataentry.album = dataentry.album.Substring(0, 32) + "..."
                 End If
 
-                player.ëó.Text = dataentry.song
+                player.SongLabel.Text = dataentry.song
                 If Not dataentry.artist = "" Then
-                    player.ëñ.Text = dataentry.artist
+                    player.ArtistLabel.Text = dataentry.artist
                 Else
-                    player.ëñ.Text = "Unknown Artist"
+                    player.ArtistLabel.Text = "Unknown Artist"
                 End If
 
                 If Not dataentry.album = "" Then
-                    player.ëù.Text = dataentry.album
+                    player.AlbumLabel.Text = dataentry.album
                 Else
-                    player.ëù.Text = "Unknown Album"
+                    player.AlbumLabel.Text = "Unknown Album"
                 End If
 
                 If Not dataentry.year = "" Then
-                    player.ëú.Text = dataentry.year
+                    player.YearLabel.Text = dataentry.year
                 Else
-                    player.ëú.Text = "Unknown"
+                    player.YearLabel.Text = "Unknown"
                 End If
 
                 If Not dataentry.track = "" Then
-                    player.ëç.Text = dataentry.track
+                    player.TrackNumberLabel.Text = dataentry.track
                 Else
-                    player.ëç.Text = "Unknown"
+                    player.TrackNumberLabel.Text = "Unknown"
                 End If
 
-                player.ëÿ.Text = ""
+                player.SpareTrackLabel.Text = ""
 
 
             Else    'play called with nothing in playlist
@@ -101,65 +101,65 @@ Module âô
 
                 'clear metadata fields
 
-                player.ëó.Text = ""
-                player.ëñ.Text = ""
-                player.ëù.Text = ""
-                player.ëú.Text = ""
-                player.ëç.Text = ""
-                player.ëÿ.Text = ""
+                player.SongLabel.Text = ""
+                player.ArtistLabel.Text = ""
+                player.AlbumLabel.Text = ""
+                player.YearLabel.Text = ""
+                player.TrackNumberLabel.Text = ""
+                player.SpareTrackLabel.Text = ""
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Public Sub ì(ByRef player As âï)
+    Public Sub LoadDigitImages(ByRef player As ResultsScreen)
         'Digit graphics
         Try
-            player.lk(0) = New Bitmap(My.Resources._0_media)
-            player.lk(1) = New Bitmap(My.Resources._1_media)
-            player.lk(2) = New Bitmap(My.Resources._2_media)
-            player.lk(3) = New Bitmap(My.Resources._3_media)
-            player.lk(4) = New Bitmap(My.Resources._4_media)
-            player.lk(5) = New Bitmap(My.Resources._5_media)
-            player.lk(6) = New Bitmap(My.Resources._6_media)
-            player.lk(7) = New Bitmap(My.Resources._7_media)
-            player.lk(8) = New Bitmap(My.Resources._8_media)
-            player.lk(9) = New Bitmap(My.Resources._9_media)
+            player.DigitImages(0) = New Bitmap(My.Resources._0_media)
+            player.DigitImages(1) = New Bitmap(My.Resources._1_media)
+            player.DigitImages(2) = New Bitmap(My.Resources._2_media)
+            player.DigitImages(3) = New Bitmap(My.Resources._3_media)
+            player.DigitImages(4) = New Bitmap(My.Resources._4_media)
+            player.DigitImages(5) = New Bitmap(My.Resources._5_media)
+            player.DigitImages(6) = New Bitmap(My.Resources._6_media)
+            player.DigitImages(7) = New Bitmap(My.Resources._7_media)
+            player.DigitImages(8) = New Bitmap(My.Resources._8_media)
+            player.DigitImages(9) = New Bitmap(My.Resources._9_media)
         Catch
         End Try
     End Sub
 
 
     ''' <summary>
-    ''' Keep this order in step with any code that reaches these labels through lj.
+    ''' Keep this order in step with any code that reaches these labels through TrackLabels.
     ''' </summary>
-    Public Sub ã(ByRef player As âï)
+    Public Sub CollectTrackLabels(ByRef player As ResultsScreen)
         ' Create array of metadata labels
-        player.lj(0) = player.ëó
-        player.lj(1) = player.ëñ
-        player.lj(2) = player.ëù
-        player.lj(3) = player.ëú
-        player.lj(4) = player.ëç
-        player.lj(5) = player.ëÿ
+        player.TrackLabels(0) = player.SongLabel
+        player.TrackLabels(1) = player.ArtistLabel
+        player.TrackLabels(2) = player.AlbumLabel
+        player.TrackLabels(3) = player.YearLabel
+        player.TrackLabels(4) = player.TrackNumberLabel
+        player.TrackLabels(5) = player.SpareTrackLabel
 
     End Sub
 
-    Public Sub ý(ByRef player As âï)
+    Public Sub LoadFrameImages(ByRef player As ResultsScreen)
         ' frame images
         Try
-            ' lh(0) to lh(11) hold frame_01 to frame_12, one less than the resource number.
-            player.lh(0) = My.Resources.frame_01
-            player.lh(1) = My.Resources.frame_02
-            player.lh(2) = My.Resources.frame_03
-            player.lh(3) = My.Resources.frame_04
-            player.lh(4) = My.Resources.frame_05
-            player.lh(5) = My.Resources.frame_06
-            player.lh(6) = My.Resources.frame_07
-            player.lh(7) = My.Resources.frame_08
-            player.lh(8) = My.Resources.frame_09
-            player.lh(9) = My.Resources.frame_10
-            player.lh(10) = My.Resources.frame_11
-            player.lh(11) = My.Resources.frame_12
+            ' FrameImages(0) to FrameImages(11) hold frame_01 to frame_12, one less than the resource number.
+            player.FrameImages(0) = My.Resources.frame_01
+            player.FrameImages(1) = My.Resources.frame_02
+            player.FrameImages(2) = My.Resources.frame_03
+            player.FrameImages(3) = My.Resources.frame_04
+            player.FrameImages(4) = My.Resources.frame_05
+            player.FrameImages(5) = My.Resources.frame_06
+            player.FrameImages(6) = My.Resources.frame_07
+            player.FrameImages(7) = My.Resources.frame_08
+            player.FrameImages(8) = My.Resources.frame_09
+            player.FrameImages(9) = My.Resources.frame_10
+            player.FrameImages(10) = My.Resources.frame_11
+            player.FrameImages(11) = My.Resources.frame_12
         Catch
         End Try
     End Sub

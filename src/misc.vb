@@ -27,7 +27,7 @@ Public Class misc
     Public Shared Sub widthgraphics()
         Dim curimage As Integer = 0
 
-        While constant.isreading And õ.âì
+        While constant.isreading And AppState.IsRunning
             firefox.searchbutton().Image = CType(firefox.Searchimagearray(curimage), System.Drawing.Image)
             curimage += 1
             curimage = curimage Mod 12

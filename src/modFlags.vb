@@ -1,5 +1,5 @@
 ''' <summary>
-''' Flags of the main bar that have no older name. The other flags the bar reads live in õ.
+''' Flags of the main bar that have no older name. The other flags the bar reads live in AppState.
 ''' </summary>
 Module modFlags
     ''' <summary>True while the move cross is held; DragForm loops until it is cleared.</summary>

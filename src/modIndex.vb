@@ -28,7 +28,7 @@ Module modIndex
         Dim newKeys As New ArrayList
         For Each drive In System.IO.DriveInfo.GetDrives()
             key = drive.Name.Substring(0, 1)
-            If drive.IsReady AndAlso drive.DriveType = System.IO.DriveType.Fixed AndAlso Not ù.ý.Contains(key) AndAlso Not newKeys.Contains(key) Then
+            If drive.IsReady AndAlso drive.DriveType = System.IO.DriveType.Fixed AndAlso Not SearchData.Drives.Contains(key) AndAlso Not newKeys.Contains(key) Then
                 newKeys.Add(key)
             End If
         Next
@@ -48,12 +48,12 @@ Module modIndex
     End Sub
 
     Private Sub WatchNewDrives(ByVal keys As Object)
-        Do While GB_HashIndex.ProcessedCount < GB_HashIndex.PendingCount And õ.âì
+        Do While GB_HashIndex.ProcessedCount < GB_HashIndex.PendingCount And AppState.IsRunning
             System.Threading.Thread.Sleep(100)
         Loop
         For Each key As String In keys
             GB_HashIndex.WatchDrive(key)
-            ù.ý(key) = 0
+            SearchData.Drives(key) = 0
         Next
         modFlags.GB_IsIndexing = False
     End Sub

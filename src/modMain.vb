@@ -4,16 +4,16 @@
 Module modMain
 
     Public Sub Initialize()
-        âû.ì()
+        CatalogFormat.BuildKey()
         CatalogSearch.InitCatalogFiles()
         ' The drive table holds each drive whose general catalog exists, as the indexer watches it.
         Dim drive As System.IO.DriveInfo
         Dim key As String
-        ù.ý = New Hashtable
+        SearchData.Drives = New Hashtable
         For Each drive In System.IO.DriveInfo.GetDrives()
             key = drive.Name.Substring(0, 1)
-            If drive.IsReady AndAlso Not ù.ý.Contains(key) AndAlso System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\" & key & "_gen_catalog.dat") Then
-                ù.ý.Add(key, 0)
+            If drive.IsReady AndAlso Not SearchData.Drives.Contains(key) AndAlso System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\" & key & "_gen_catalog.dat") Then
+                SearchData.Drives.Add(key, 0)
             End If
         Next
     End Sub

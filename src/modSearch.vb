@@ -25,14 +25,14 @@ Module modSearch
                     SetHeight(target, size)
                 Next
                 target.Invoke(New MethodInvoker(AddressOf target.Hide))
-                If target Is õ.ba.frm_results Then modIndex.BL_IndexAddacount = 0
-                If target Is õ.ba.frm_preview Then modIndex.BL_ThreadCount = 0
-                If target Is õ.ba.frm_properties Then modIndex.BL_SearchThreadCount = 0
-                If modWait.ML_Collapsed = 1 Then õ.ba.Invoke(New MethodInvoker(AddressOf CollapseBar))
+                If target Is AppState.MainForm.frm_results Then modIndex.BL_IndexAddacount = 0
+                If target Is AppState.MainForm.frm_preview Then modIndex.BL_ThreadCount = 0
+                If target Is AppState.MainForm.frm_properties Then modIndex.BL_SearchThreadCount = 0
+                If modWait.ML_Collapsed = 1 Then AppState.MainForm.Invoke(New MethodInvoker(AddressOf CollapseBar))
             Else
                 Dim opening As System.Threading.Thread = System.Threading.Thread.CurrentThread
-                If opening Is õ.ba.thrAnimate AndAlso SetHeight(target, 0, opening) Then
-                    target.Invoke(New MethodInvoker(Sub() If opening Is õ.ba.thrAnimate Then target.Show()))
+                If opening Is AppState.MainForm.thrAnimate AndAlso SetHeight(target, 0, opening) Then
+                    target.Invoke(New MethodInvoker(Sub() If opening Is AppState.MainForm.thrAnimate Then target.Show()))
                     For size = 0 To height Step height \ 8
                         If Not SetHeight(target, size, opening) Then Exit Try
                     Next
@@ -45,7 +45,7 @@ Module modSearch
     End Sub
 
     Private Sub CollapseBar()
-        ó.ã(õ.ba.frm_search)
+        BarView.ShowClockView(AppState.MainForm.frm_search)
     End Sub
 
     ''' <summary>
@@ -55,7 +55,7 @@ Module modSearch
     Private Function SetHeight(ByVal target As Form, ByVal height As Integer, Optional ByVal opening As System.Threading.Thread = Nothing) As Boolean
         Dim current As Boolean
         target.Invoke(New MethodInvoker(Sub()
-                                            current = opening Is Nothing OrElse opening Is õ.ba.thrAnimate
+                                            current = opening Is Nothing OrElse opening Is AppState.MainForm.thrAnimate
                                             If current Then target.Height = height
                                         End Sub))
         System.Threading.Thread.Sleep(10)

@@ -3,7 +3,7 @@
 ''' </summary>
 Module modStartup
     Public Sub Initialize()
-        âÿ.è()
-        ä.è()
+        ClockGraphics.LoadDigits()
+        SharedIcons.LoadIcons()
     End Sub
 End Module

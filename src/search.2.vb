@@ -2,7 +2,7 @@
 ''' Finds a pattern in text by comparing UTF-32 bytes, four per character, and skips ahead with a
 ''' last-occurrence table.
 ''' </summary>
-Public Class ìã
+Public Class PatternFinder
     Private Shared MatchStart As Integer
     Private Shared TextIndex As Integer
     Private Shared PatternIndex As Integer
@@ -12,7 +12,7 @@ Public Class ìã
     Private Shared Encoder As New System.Text.UTF32Encoding
 
     'Returns the character index of the pattern in the text, or -1 when it is not found.
-    Public Shared Function è(ByRef text As String, ByRef pattern As String) As Integer
+    Public Shared Function Find(ByRef text As String, ByRef pattern As String) As Integer
         Dim textBytes As Byte()
         Dim position As Integer
         Dim patternBytes As Byte()

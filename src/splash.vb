@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Borderless splash form. All of its setup is in InitializeComponent.
 ''' </summary>
-Public Class ìè
+Public Class SplashForm
 
 End Class

@@ -2,10 +2,10 @@ Option Strict On
 Option Explicit On
 
 ''' <summary>
-''' Reads back documents written by ìì, one per call to â, and holds each text in ä. It uses the key
-''' in âû.å, so âû.ì must have run first.
+''' Reads back documents written by CatalogWriter, one per call to ReadNext, and holds each text in EntryText. It uses the key
+''' in CatalogFormat.ScrambleKey, so CatalogFormat.BuildKey must have run first.
 ''' </summary>
-Public Class ìâ
+Public Class CatalogReader
     'This buffer holds the encoded data which we read from the input file.
     Private decodedBuffer(8192) As Byte
     'This buffer holds the decoded bytes which are turned into characters.
@@ -40,7 +40,7 @@ Public Class ìâ
     Private CurrentCharacterPosition As Integer = 0
 
     'The decoded text of the current document.
-    Public ä As System.Text.StringBuilder
+    Public EntryText As System.Text.StringBuilder
 
     'When this field is 1 we keep decoding, 0 means that the end of the document
     'was found and -1 means that a 231 was found at the end of the buffer.
@@ -75,31 +75,31 @@ Public Class ìâ
 
         IArrayLastChar = 0
         CurrentCharacterPosition = 0
-        ' State 0 with both positions at 0 tells the first call to â to read the header straight
+        ' State 0 with both positions at 0 tells the first call to ReadNext to read the header straight
         ' from the stream.
         EncodingState = 0
 
         'How many bytes we have processed so far.
         position = CInt(InputStream.Position)
 
-        ä = New System.Text.StringBuilder
-        ä.Length = 0
+        EntryText = New System.Text.StringBuilder
+        EntryText.Length = 0
 
     End Sub
 
     'Returns the current document's text
-    Public Function è() As String
-        Return ä.ToString
+    Public Function CurrentEntry() As String
+        Return EntryText.ToString
     End Function
 
     ''' <summary>
     ''' Decodes the next document. Returns False when its end marker was found and True when the
     ''' file ran out first, which includes having nothing left to read.
     ''' </summary>
-    Public Function â() As Boolean
+    Public Function ReadNext() As Boolean
 
         EncodingState = 1
-        ä.Length = 0
+        EntryText.Length = 0
         TotalCount = 0
         If (IArrayLastChar = 0 And CurrentCharacterPosition = 0 And Me.position < InputBufferLength) Then
             ' start of the file, the first byte holds the key position
@@ -117,7 +117,7 @@ Public Class ìâ
         End If
 
         Do While Not (EncodingState = 0) And (Me.position < InputBufferLength)
-            ì()
+            DecodeNextBlock()
         Loop
         If EncodingState = 0 Then
             Return False
@@ -126,7 +126,7 @@ Public Class ìâ
         End If
     End Function
 
-    Public Function ì() As Integer
+    Public Function DecodeNextBlock() As Integer
         'This method will read the next encoded bytes from the input file,
         'decode them and append them to the text.
 
@@ -173,7 +173,7 @@ Public Class ìâ
             End If
 
             ' Reverses the writer's step: 95 - 150 = -55, and adding 255 gives 200 back.
-            Current = decodedBuffer(IArrayLastChar) - âû.å(MagicNumber)
+            Current = decodedBuffer(IArrayLastChar) - CatalogFormat.ScrambleKey(MagicNumber)
 
             'If this value is less than 0 we add 255 to correct for it.
 
@@ -191,7 +191,7 @@ Public Class ìâ
             IArrayLastChar += 1
         Loop
 
-11:     ä.Append(System.Text.Encoding.Unicode.GetChars(NewArr, 0, OutputArraycount))
+11:     EntryText.Append(System.Text.Encoding.Unicode.GetChars(NewArr, 0, OutputArraycount))
 
         If EncodingState = 0 Then
             ' A nonzero CurrentCharacterPosition lets the next document start from the buffer
@@ -225,7 +225,7 @@ Public Class ìâ
 
         Me.InputStream = Nothing
     End Sub
-    Public Function ý() As Integer
+    Public Function BytesConsumed() As Integer
 
         ' The stream position minus the bytes read but not yet consumed gives how far decoding has
         ' gone.

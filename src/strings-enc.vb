@@ -3,9 +3,9 @@ Option Explicit On
 
 ''' <summary>
 ''' Writes each document as a two-byte header, the scrambled UTF-16 bytes and the end marker 231 0
-''' 231 0, which ìâ reads back. It uses âû.å, so âû.ì must run first.
+''' 231 0, which CatalogReader reads back. It uses CatalogFormat.ScrambleKey, so CatalogFormat.BuildKey must run first.
 ''' </summary>
-Public Class ìì
+Public Class CatalogWriter
     'Used as the output file
     Private _outputstream As IO.FileStream
     Private OutBufferCounter As Integer
@@ -24,7 +24,7 @@ Public Class ìì
         Me._outputstream = outputFile
     End Sub
 
-    Public Sub è(ByRef Document As String)
+    Public Sub WriteLine(ByRef Document As String)
         'function to encode the string - passed by ref to avoid using more stack
 
         'Localy declared variables
@@ -62,7 +62,7 @@ Public Class ìì
             If InputLengthRemaining > 512 Then
                 System.Text.Encoding.Unicode.GetBytes(Document, LocalCharacterPosition, 512, _Encode_in_buffer, 0)
 
-                Temp_Holder = â(System.Text.Encoding.Unicode.GetByteCount(Document.Substring(LocalCharacterPosition, 512)))
+                Temp_Holder = EncodeChunk(System.Text.Encoding.Unicode.GetByteCount(Document.Substring(LocalCharacterPosition, 512)))
                 _outputstream.Write(_Encode_out_buffer, 0, CInt(Temp_Holder))
 
                 LocalCharacterPosition += 512   ' 2 bytes make one char (UNICODE)
@@ -73,7 +73,7 @@ Public Class ìì
 
                 System.Text.Encoding.Unicode.GetBytes(Document, LocalCharacterPosition, InputLengthRemaining, _Encode_in_buffer, 0)
 
-                Temp_Holder = â(System.Text.Encoding.Unicode.GetByteCount(Document.Substring(LocalCharacterPosition, InputLengthRemaining)))
+                Temp_Holder = EncodeChunk(System.Text.Encoding.Unicode.GetByteCount(Document.Substring(LocalCharacterPosition, InputLengthRemaining)))
                 _outputstream.Write(_Encode_out_buffer, 0, CInt(Temp_Holder))
 
                 LocalCharacterPosition += InputLengthRemaining
@@ -88,7 +88,7 @@ Public Class ìì
     End Sub
 
     'Function that performs the charater level encoding.
-    Public Function â(ByVal CharacterCount As Integer) As Integer
+    Public Function EncodeChunk(ByVal CharacterCount As Integer) As Integer
 
         ' MagicNumber is a field, so the key position continues across chunks, as the reader's
         ' does.
@@ -101,7 +101,7 @@ Public Class ìì
             'of 9 characters that the encoded can check in 9 increments.
 
             'This cycles through the key array.
-            EncodedByte = _Encode_in_buffer(Index) + âû.å(MagicNumber)
+            EncodedByte = _Encode_in_buffer(Index) + CatalogFormat.ScrambleKey(MagicNumber)
 
             ' For example, 200 + 150 = 350 wraps to 95. The reader subtracts and then adds 255
             ' back.

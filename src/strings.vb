@@ -1,10 +1,10 @@
 Option Strict On
 
 ''' <summary>
-''' Module-level scrambler. Its key array å is also read by ìâ and ìì, so ì must run before any of
+''' Module-level scrambler. Its key array ScrambleKey is also read by CatalogReader and CatalogWriter, so BuildKey must run before any of
 ''' them encode or decode.
 ''' </summary>
-Module âû
+Module CatalogFormat
     Private EncodedValue, KeyIndex, EncodedLength As Integer
 
     'This buffer holds the encoded data which we write to the output file.
@@ -28,8 +28,8 @@ Module âû
     ''' <summary>
     ''' Nine key values, indexed 0 to 8. The key position wraps back to 0 after 8.
     ''' </summary>
-    Public å(8) As Integer
-    Public æ As Byte() = New Byte(3) {13, 0, 10, 0}
+    Public ScrambleKey(8) As Integer
+    Public NewLineBytes As Byte() = New Byte(3) {13, 0, 10, 0}
 
     Public Sub è(ByRef text As String, ByRef output As IO.FileStream)
         ChunkCounter = -1
@@ -59,20 +59,20 @@ Module âû
             Else
                 ChunkCounter += 1
                 System.Text.Encoding.Unicode.GetBytes(text, BufferPosition, text.Length, InputBuffer, 0)
-                EncodedLength = â(System.Text.Encoding.Unicode.GetByteCount(text.Substring(BufferPosition, CharactersRemaining)))
+                EncodedLength = EncodeBuffer(System.Text.Encoding.Unicode.GetByteCount(text.Substring(BufferPosition, CharactersRemaining)))
                 output.Write(OutputBuffer, 0, EncodedLength)
                 BufferPosition += CharactersRemaining
             End If
         Loop
         'Write the magic number that tells us where to stop reading.
-        output.Write(æ, 0, 4)
+        output.Write(NewLineBytes, 0, 4)
     End Sub
 
     ''' <summary>
     ''' KeyIndex is a field, so the key position carries on from one chunk to the next, as the
     ''' reader expects.
     ''' </summary>
-    Public Function â(ByVal count As Integer) As Integer
+    Public Function EncodeBuffer(ByVal count As Integer) As Integer
         BufferPosition = 0
 
         Dim i As Integer
@@ -80,7 +80,7 @@ Module âû
         For i = 0 To count - 1
 
             ' Sums above 255 wrap by subtracting 255, so 200 + 150 = 350 becomes 95.
-            EncodedValue = InputBuffer(i) + å(KeyIndex)
+            EncodedValue = InputBuffer(i) + ScrambleKey(KeyIndex)
 
             If EncodedValue > 255 Then
                 EncodedValue -= 255
@@ -111,14 +111,14 @@ Module âû
 
     End Function
 
-    Public Sub ì()
+    Public Sub BuildKey()
         'This sub will create the encryption key.
 
         Dim n As Integer 'Not really all that useful but for the fun of it...
         Dim key As String = "SteveJobs"
         'Take the characters in the key and add 100 to them.
         For n = 0 To 8
-            å(n) = AscW(key.Chars(n)) + 100
+            ScrambleKey(n) = AscW(key.Chars(n)) + 100
         Next
     End Sub
 End Module

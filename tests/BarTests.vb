@@ -24,7 +24,7 @@ Public Class BarFixture
 
     ''' <summary>As Exit does: the running flag is cleared, so every worker loop ends.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        õ.âì = False
+        AppState.IsRunning = False
     End Sub
 End Class
 
@@ -48,10 +48,10 @@ Public Class BarTests
 
     <Fact>
     Public Sub StartShowsTheClockViewAndNoPanel()
-        Assert.Same(bar, õ.ba)
+        Assert.Same(bar, AppState.MainForm)
         Assert.Equal(New Point(640, 0), bar.Location)
-        Assert.NotNull(âÿ.nv(9))
-        Assert.Equal(1, ó.av)
+        Assert.NotNull(ClockGraphics.ClockDigits(9))
+        Assert.Equal(1, BarView.ClockViewShown)
         Assert.False(bar.frm_search.TextBox1.Visible)
         Assert.Equal(Date.Now.Day.ToString("00"), bar.frm_search.Label2.Text)
         Assert.False(bar.frm_results.Visible Or bar.frm_preview.Visible Or bar.frm_properties.Visible)
@@ -59,7 +59,7 @@ Public Class BarTests
 
     <Fact>
     Public Sub PanelsOpenOneAtATimeAndCollapseRemembersTheOpenOne()
-        ó.ì(bar.frm_search)
+        BarView.ShowSearchView(bar.frm_search)
         bar.ShowSearchPanel(1)
         Pump(Function() bar.frm_results.Height = 320)
         Assert.Equal(1, modIndex.BL_IndexAddacount)
@@ -75,8 +75,8 @@ Public Class BarTests
         Pump(Function() Not bar.frm_preview.Visible)
         Assert.Equal(2, bar.SearchResult_int)
         Assert.Equal(0, modIndex.BL_ThreadCount)
-        Pump(Function() ó.av = 1)
-        Assert.Equal(1, ó.av)
+        Pump(Function() BarView.ClockViewShown = 1)
+        Assert.Equal(1, BarView.ClockViewShown)
         modWait.ML_Collapsed = 0
     End Sub
 
@@ -100,9 +100,9 @@ Public Class BarTests
             Dim click As Reflection.MethodInfo = GetType(Form1).GetMethod(pair.Item1, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             click.Invoke(bar, {item, EventArgs.Empty})
             Assert.False(item.Checked)
-            Assert.False(If(pair.Item1.StartsWith("Enable"), modFlags.GB_AudioPreview, õ.ô))
+            Assert.False(If(pair.Item1.StartsWith("Enable"), modFlags.GB_AudioPreview, AppState.VideoPreview))
             click.Invoke(bar, {item, EventArgs.Empty})
-            Assert.True(item.Checked And modFlags.GB_AudioPreview And õ.ô)
+            Assert.True(item.Checked And modFlags.GB_AudioPreview And AppState.VideoPreview)
         Next
     End Sub
 
@@ -118,7 +118,7 @@ Public Class BarTests
         indexer.ProcessFile(dir & "shakekept.txt")
         indexer.ProcessFile(dir & "shakegone.txt")
         System.IO.File.Delete(dir & "shakegone.txt")
-        ù.ý("/") = 0
+        SearchData.Drives("/") = 0
         ' The tray menu runs it on a thread of its own, which hands each change of the box to the bar's.
         Dim fromOtherThread As New List(Of Boolean)
         Dim record As EventHandler = Sub() fromOtherThread.Add(bar.frm_search.TextBox1.InvokeRequired)
@@ -128,12 +128,12 @@ Public Class BarTests
         RemoveHandler bar.frm_search.TextBox1.TextChanged, record
         Assert.Equal({False}, fromOtherThread.Distinct())
         indexer.StopIndexing()
-        õ.í = 4
-        õ.ê = "shake"
-        õ.î = ""
+        AppState.Mode = 4
+        AppState.QueryText = "shake"
+        AppState.FilterText = ""
         CatalogSearch.RunSearch()
-        Assert.Equal({"shakekept.txt"}, (From row As âë In ù.í Select row.è).ToArray())
-        Assert.False(õ.ù)
+        Assert.Equal({"shakekept.txt"}, (From row As SearchResult In SearchData.Results Select row.Title).ToArray())
+        Assert.False(AppState.IsUpdatingCatalogs)
     End Sub
 
     <Fact>
@@ -142,24 +142,24 @@ Public Class BarTests
         System.IO.File.WriteAllText(catalogs & "_gen_catalog.dat", "")
         ' Its temporary file cannot be made.
         System.IO.Directory.CreateDirectory(catalogs & "temp.dat")
-        ù.ý("/") = 0
+        SearchData.Drives("/") = 0
         Dim indexer As New FileIndexer
         CatalogSearch.UpdateCatalogs()
         indexer.StopIndexing()
         System.IO.Directory.Delete(catalogs & "temp.dat")
-        Assert.False(õ.ù)
+        Assert.False(AppState.IsUpdatingCatalogs)
         Assert.True(bar.frm_search.TextBox1.Enabled)
     End Sub
 
     <Fact>
     Public Sub SuspendStopsNewSearches()
         bar.OnPowerChange(Nothing, New Microsoft.Win32.PowerModeChangedEventArgs(Microsoft.Win32.PowerModes.Suspend))
-        õ.í = 0
-        õ.ê = "a"
+        AppState.Mode = 0
+        AppState.QueryText = "a"
         CatalogSearch.RunSearch()
-        õ.âý = False
-        Assert.Empty(ù.í)
-        Assert.Equal(1, bar.frm_preview.lx)
+        AppState.IsSuspended = False
+        Assert.Empty(SearchData.Results)
+        Assert.Equal(1, bar.frm_preview.StopRowRefresh)
     End Sub
     ''' <summary>Answers OK to the message box the bar is about to show.</summary>
     Private Shared Sub AnswerOk()
@@ -176,12 +176,12 @@ Public Class BarTests
     <Fact>
     Public Sub ClearIndexesDeletesTheCatalogsAndEmptiesTheLists()
         System.IO.File.WriteAllText(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight/_gen_catalog.dat", "x")
-        ù.í.Add(New âë)
+        SearchData.Results.Add(New SearchResult)
         AnswerOk()
         GetType(Form1).GetMethod("ClearIndexesToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {Nothing, EventArgs.Empty})
         Assert.Empty(System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight"))
-        Assert.Empty(ù.í)
-        Assert.Equal(0, ù.ý.Count)
+        Assert.Empty(SearchData.Results)
+        Assert.Equal(0, SearchData.Drives.Count)
         Assert.Equal(0, modIndex.GB_HashIndex.WatcherCount)
     End Sub
 
@@ -192,24 +192,24 @@ Public Class BarTests
         Dim data(159999) As Byte
         data(0) = &HFF : data(1) = &HFB : data(2) = &H90 : data(3) = &H64
         System.IO.File.WriteAllBytes(song, data)
-        Dim track As New âë
-        track.â = System.IO.Path.GetDirectoryName(song) & "/"
-        track.è = System.IO.Path.GetFileName(song)
-        ù.í.Clear()
-        ù.í.Add(track)
-        Dim screen As âï = bar.frm_preview
-        screen.s = 0
-        GetType(âï).GetMethod("íó_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(screen, {Nothing, EventArgs.Empty})
-        Pump(Function() Not IsNothing(ù.bc) AndAlso ù.bc.CurrentPosition >= 1)
-        Assert.True(fr.musicplaying And ù.bc.Playing)
+        Dim track As New SearchResult
+        track.Folder = System.IO.Path.GetDirectoryName(song) & "/"
+        track.Title = System.IO.Path.GetFileName(song)
+        SearchData.Results.Clear()
+        SearchData.Results.Add(track)
+        Dim screen As ResultsScreen = bar.frm_preview
+        screen.TrackIndex = 0
+        GetType(ResultsScreen).GetMethod("PlayButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(screen, {Nothing, EventArgs.Empty})
+        Pump(Function() Not IsNothing(SearchData.TrackAudio) AndAlso SearchData.TrackAudio.CurrentPosition >= 1)
+        Assert.True(BarFlags.musicplaying And SearchData.TrackAudio.Playing)
         Assert.Equal(1, screen.bsw)
         bar.frm_search.TextBox1.Text = "stop"
-        Pump(Function() Not fr.musicplaying And Not CatalogSearch.SearchThread.IsAlive)
-        Assert.False(ù.bc.Playing)
+        Pump(Function() Not BarFlags.musicplaying And Not CatalogSearch.SearchThread.IsAlive)
+        Assert.False(SearchData.TrackAudio.Playing)
         Assert.Equal(0, screen.bsw)
         ' The playlist is written as the paths of its tracks.
-        ù.í.Clear()
-        ù.í.Add(track)
+        SearchData.Results.Clear()
+        SearchData.Results.Add(track)
         screen.WritePlaylist(song & ".m3u")
         Assert.Equal({song}, System.IO.File.ReadAllLines(song & ".m3u"))
     End Sub
@@ -232,13 +232,13 @@ Public Class BarTests
         Cursor.Position = New Point(0, 700)
         modWait.ML_Collapsed = 0
         bar.Expanded_int = 1
-        ó.ì(bar.frm_search)
+        BarView.ShowSearchView(bar.frm_search)
         bar.ShowSearchPanel(1)
         Dim opening As System.Threading.Thread = bar.thrAnimate
         GetType(frmResults).GetMethod("frmResults_MouseLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_results, {bar.frm_results, EventArgs.Empty})
         Pump(Function() Not bar.frm_results.Visible And modSearch.WaitState = 0 And Not opening.IsAlive)
         Assert.False(bar.frm_results.Visible)
-        Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, ó.av})
+        Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, BarView.ClockViewShown})
         modWait.ML_Collapsed = 0
     End Sub
 
@@ -247,13 +247,13 @@ Public Class BarTests
         Dim dir As String = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/d" & Guid.NewGuid().ToString("N") & "/full").Parent.FullName & "/"
         System.IO.File.WriteAllText(dir & "full/inner.txt", "x")
         System.IO.File.WriteAllText(dir & "a.txt", "x")
-        Dim image As New âë With {.è = "b.png", .â = dir, .ý = 4}
-        ù.í.Clear()
-        ù.í.AddRange({New âë With {.è = "a.txt", .â = dir, .ý = 4, .ò = True}, New âë With {.ý = 19}, image, New âë With {.è = "full", .â = dir & "full", .ý = 5, .ò = True}})
-        õ.í = 0
-        GetType(âï).GetMethod("ëî_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_preview, {Nothing, EventArgs.Empty})
+        Dim image As New SearchResult With {.Title = "b.png", .Folder = dir, .ItemType = 4}
+        SearchData.Results.Clear()
+        SearchData.Results.AddRange({New SearchResult With {.Title = "a.txt", .Folder = dir, .ItemType = 4, .IsSelected = True}, New SearchResult With {.ItemType = 19}, image, New SearchResult With {.Title = "full", .Folder = dir & "full", .ItemType = 5, .IsSelected = True}})
+        AppState.Mode = 0
+        GetType(ResultsScreen).GetMethod("DeleteSelectedLabel_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_preview, {Nothing, EventArgs.Empty})
         Assert.False(System.IO.File.Exists(dir & "a.txt") Or System.IO.Directory.Exists(dir & "full"))
-        Assert.Equal(4, ù.í.Count)
-        Assert.Same(image, ù.í(2))
+        Assert.Equal(4, SearchData.Results.Count)
+        Assert.Same(image, SearchData.Results(2))
     End Sub
 End Class

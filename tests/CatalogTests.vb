@@ -13,11 +13,11 @@ Public Class CatalogTests
         If System.IO.Directory.Exists(catalogs) Then System.IO.Directory.Delete(catalogs, True)
         modConfig.Load_Config()
         modMain.Initialize()
-        ù.ý("/") = 0
+        SearchData.Drives("/") = 0
         dir = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/t" & Guid.NewGuid().ToString("N")).FullName & "/"
         indexer = New FileIndexer()
         indexer.StopIndexing()
-        õ.î = ""
+        AppState.FilterText = ""
     End Sub
 
     Private Function Index(ByVal ParamArray names() As String) As String
@@ -30,11 +30,11 @@ Public Class CatalogTests
     End Function
 
     Private Function Search(ByVal mode As Integer, ByVal query As String, Optional ByVal filter As String = "") As String()
-        õ.í = CByte(mode)
-        õ.ê = query
-        õ.î = filter
+        AppState.Mode = CByte(mode)
+        AppState.QueryText = query
+        AppState.FilterText = filter
         CatalogSearch.RunSearch()
-        Return (From row As âë In ù.í Select row.è).ToArray()
+        Return (From row As SearchResult In SearchData.Results Select row.Title).ToArray()
     End Function
 
     <Fact>
@@ -89,7 +89,7 @@ Public Class CatalogTests
         Index("tool.exe", "keep.tmp", "noext", "song.mp3", "clip.avi", "page.html")
         Assert.Equal({"tool.exe"}, Search(1, "t"))
         ' Applications show their folder when they have no version.
-        Assert.Equal(dir, CType(ù.í(0), âë).ì)
+        Assert.Equal(dir, CType(SearchData.Results(0), SearchResult).Detail)
         Assert.Equal({"song.mp3"}, Search(2, "s"))
         Assert.Equal({"clip.avi"}, Search(3, "c"))
         Assert.Equal({"page.html"}, Search(4, "p"))
@@ -150,24 +150,24 @@ Public Class CatalogTests
 
     <Fact>
     Public Sub PatternIsFoundFarIntoALongText()
-        Assert.Equal(40000, ìã.è(New String("x"c, 40000) & "Found", "found"))
+        Assert.Equal(40000, PatternFinder.Find(New String("x"c, 40000) & "Found", "found"))
     End Sub
 
     <Fact>
     Public Sub CatalogReaderGivesBackWhatTheWriterWrote()
         Dim path As String = System.IO.Path.GetTempFileName()
         Dim stream As New System.IO.FileStream(path, System.IO.FileMode.Create)
-        Dim writer As New ìì(stream)
-        writer.è("#/docs/")
-        writer.è(New String("é"c, 600) & "::")
+        Dim writer As New CatalogWriter(stream)
+        writer.WriteLine("#/docs/")
+        writer.WriteLine(New String("é"c, 600) & "::")
         stream.Close()
         stream = New System.IO.FileStream(path, System.IO.FileMode.Open)
-        Dim reader As New ìâ(stream)
-        Assert.False(reader.â())
-        Assert.Equal("#/docs/", reader.è())
-        Assert.False(reader.â())
-        Assert.Equal(New String("é"c, 600) & "::", reader.è())
-        Assert.True(reader.â())
+        Dim reader As New CatalogReader(stream)
+        Assert.False(reader.ReadNext())
+        Assert.Equal("#/docs/", reader.CurrentEntry())
+        Assert.False(reader.ReadNext())
+        Assert.Equal(New String("é"c, 600) & "::", reader.CurrentEntry())
+        Assert.True(reader.ReadNext())
         stream.Close()
     End Sub
 
@@ -176,7 +176,7 @@ Public Class CatalogTests
         Index("Docs/Summary_Omega.txt")
         ' The overview lists only files that exist: by the name and folder as written.
         Assert.Contains("Summary_Omega.txt", Search(0, "summary", "@docs"))
-        Assert.Contains(dir & "Docs/", From row As âë In ù.í Select row.â)
+        Assert.Contains(dir & "Docs/", From row As SearchResult In SearchData.Results Select row.Folder)
     End Sub
 
     <Fact>

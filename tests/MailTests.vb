@@ -9,7 +9,7 @@ Public Class MailTests
     Private ReadOnly inbox As String = "Inbox" & IO.Path.GetRandomFileName().Substring(0, 8)
 
     Public Sub New()
-        âû.ì()
+        CatalogFormat.BuildKey()
         modConfig.Load_Config()
         Environment.SetEnvironmentVariable("OUTLOOK_STORE", store)
         Put("Contacts/.contacts", "")
@@ -89,7 +89,7 @@ Public Class MailTests
     Public Sub OpeningAMailRowShowsThatMail()
         Pick(inbox)
         Rows("meeting")
-        Search._open(7, ù.í(1))
+        Search._open(7, SearchData.Results(1))
         Dim window As Form = Nothing
         For Each f As Form In Application.OpenForms
             If f.Text = "Budget meeting" Then window = f
@@ -126,13 +126,13 @@ Public Class MailTests
     Private Function Rows(ByVal query As String) As String()
         Search.Start(query)
         Dim started As Date = Now
-        Do While õ.â And Now < started.AddSeconds(10)
+        Do While AppState.IsSearching And Now < started.AddSeconds(10)
             Threading.Thread.Sleep(50)
         Loop
         Dim list As New List(Of String)
-        For Each r As âë In ù.í
+        For Each r As SearchResult In SearchData.Results
             ' A mail's detail is its sender and date in the local format, so only its title is kept.
-            list.Add((r.ý & " " & r.è.Trim() & " " & If(r.ý = 19 Or r.ý = 7, "", r.ì.Trim())).Trim())
+            list.Add((r.ItemType & " " & r.Title.Trim() & " " & If(r.ItemType = 19 Or r.ItemType = 7, "", r.Detail.Trim())).Trim())
         Next
         Return list.ToArray()
     End Function

@@ -10,7 +10,7 @@ Public Class PreviewTests
             ' Form6 places itself under the results screen of the default Form1.
             Dim forms As Object = GetType(Form1).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
             Dim bar As Form1 = CType(forms.GetType.GetProperty("Form1").GetValue(forms), Form1)
-            If IsNothing(bar.frm_preview) Then bar.frm_preview = New âï
+            If IsNothing(bar.frm_preview) Then bar.frm_preview = New ResultsScreen
             popup = New Form6
         End If
         Return popup

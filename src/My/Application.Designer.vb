@@ -18,7 +18,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateSplashScreen()
-            Me.SplashScreen = Global.ìè
+            Me.SplashScreen = Global.SplashForm
         End Sub
     End Class
 
