@@ -3,10 +3,10 @@ Imports System.threading
 Public Class Form6
     Inherits System.Windows.Forms.Form
     ''' <summary>
-    ''' Runs the fade loop in form4 for as long as the form exists; it starts from form5.
+    ''' Runs the fade loop in fadeloop for as long as the form exists; it starts from Form6_Load.
     ''' </summary>
-    Private form6thread As New Thread(New ThreadStart(AddressOf Me.form4))
-    Dim form6flag As Integer
+    Private fadethread As New Thread(New ThreadStart(AddressOf Me.fadeloop))
+    Dim fadingin As Integer
     ''' <summary>
     ''' Fifteen labels, 0 to 14. Indexes 0 to 8 hold music tags and 9 to 14 hold movie details.
     ''' </summary>
@@ -17,13 +17,13 @@ Public Class Form6
     Dim sreader2 As StreamReader
     Dim obj As Object = 0
     Dim stringtext As String
-    Dim flagi(1) As Integer
+    Dim linecount(1) As Integer
     Dim timerflag As Integer
     Dim filestream2 As FileStream
-    Dim loopflag As Integer
+    Dim scrollticks As Integer
     Dim titletext As String
-    Private form6Y2 As Integer
-    Private form6Y As Integer
+    Private labelx As Integer
+    Private labely As Integer
     Public textflag As Integer
     Public audioflag As Integer = 0
 
@@ -66,19 +66,19 @@ Public Class Form6
     ''' 0.95. Fades out by 0.01 every 6 ms. A full fade-in takes at least 96 x 8 ms, about 0.77 s.
     ''' Exceptions are swallowed so the loop keeps running until AppState.IsRunning is false.
     ''' </summary>
-    Sub form4()
+    Sub fadeloop()
         While AppState.IsRunning
             Try
                 If AppState.ShowPreview Then
                     If Me.Opacity <= 0.95 Then
                         Me.Invoke(New MethodInvoker(Sub() Me.Opacity = Me.Opacity + 0.01))
                     End If
-                    form6flag = 1
+                    fadingin = 1
                     Thread.Sleep(8)
                 Else
                     If Not AppState.ShowPreview Then
-                        If form6flag = 1 Then
-                            form6flag = 0
+                        If fadingin = 1 Then
+                            fadingin = 0
                         End If
                         If Me.Opacity <> 0 Then
 
@@ -91,13 +91,13 @@ Public Class Form6
             End Try
         End While
     End Sub
-    Private Sub form5(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form6_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Changes to controls from other threads are allowed; the fade and text threads hand theirs
         ' to this form's thread with Invoke, as Windows does by itself and Mono does not.
         Control.CheckForIllegalCrossThreadCalls = False
         FormBorderStyle = Windows.Forms.FormBorderStyle.None
         ShowInTaskbar = False
-        form6thread.Start()
+        fadethread.Start()
         Dim count As Integer = 0
         Dim stylemain As New Font("Arial", 8, Drawing.FontStyle.Regular)
         count = 0
@@ -206,7 +206,7 @@ Public Class Form6
             size = ""
             ' Example: 3,145,728 bytes is 3 MB. 512,000 bytes is 0.488 MB, which is under 1, so it is
             ' shown as 500 KB.
-            bytes = (((bytes)) / 1024) / 1024
+            bytes = bytes / 1024 / 1024
             If bytes >= 1 Then
                 size = bytes & " MB"
             Else
@@ -261,18 +261,18 @@ Public Class Form6
     ''' Fills label 0 with up to 7 lines at y 9, then label 1 with the next 7 at y 112. Each line is
     ''' cut to 80 characters.
     ''' </summary>
-    Sub format1()
+    Sub filltextlabels()
         Dim title As String = ""
         If Me.sreader2.EndOfStream = False Then
             title = Me.sreader2.ReadLine
-            Me.flagi(0) = 1
-            Do While Me.flagi(0) < 7 And Me.sreader2.EndOfStream = False
+            Me.linecount(0) = 1
+            Do While Me.linecount(0) < 7 And Me.sreader2.EndOfStream = False
                 Me.stringtext = sreader2.ReadLine
                 If Me.stringtext.Length > 80 Then
                     Me.stringtext = Me.stringtext.Substring(0, 80)
                 End If
                 title = title + vbNewLine + Me.stringtext
-                Me.flagi(0) += 1
+                Me.linecount(0) += 1
             Loop
         End If
         Me.form6label(0).Text = title
@@ -281,14 +281,14 @@ Public Class Form6
         title = ""
         If Me.sreader2.EndOfStream = False Then
             title = sreader2.ReadLine
-            Me.flagi(1) = 1
-            Do While Me.flagi(1) < 7 And Me.sreader2.EndOfStream = False
+            Me.linecount(1) = 1
+            Do While Me.linecount(1) < 7 And Me.sreader2.EndOfStream = False
                 Me.stringtext = sreader2.ReadLine
                 If Me.stringtext.Length > 80 Then
                     Me.stringtext = Me.stringtext.Substring(0, 80)
                 End If
                 title = title + vbNewLine + Me.stringtext
-                Me.flagi(1) += 1
+                Me.linecount(1) += 1
             Loop
         End If
         Me.form6label(1).Text = title
@@ -297,17 +297,17 @@ Public Class Form6
     End Sub
     Sub threadtext()
         Try
-            Me.Invoke(New MethodInvoker(AddressOf Me.format1))
+            Me.Invoke(New MethodInvoker(AddressOf Me.filltextlabels))
             Thread.Sleep(700)
             Dim i As Integer = 1
             While Not (Me.sreader2.EndOfStream) And Me.textflag <> 0 And AppState.IsRunning
                 Me.timerflag = 1
                 Me.textflag = 1
-                Me.loopflag = 0
-                ' Waits while the current label scrolls, until it reaches y 0 or loopflag passes
+                Me.scrollticks = 0
+                ' Waits while the current label scrolls, until it reaches y 0 or scrollticks passes
                 ' (lines + 1) x 13 ticks. For 7 lines that is 104 ticks, about 3.1 s at 30 ms per
                 ' tick.
-                Do While form6label(i Mod 2).Location.Y > 0 And ((flagi(i Mod 2) + 1) * 13) > Me.loopflag And AppState.ShowPreview
+                Do While form6label(i Mod 2).Location.Y > 0 And ((linecount(i Mod 2) + 1) * 13) > Me.scrollticks And AppState.ShowPreview
                     Thread.Sleep(5)
                 Loop
                 Me.textflag = 0
@@ -315,18 +315,18 @@ Public Class Form6
                 Me.titletext = ""
                 ' The other label is refilled with up to 9 lines and parked at y 112, below the
                 ' visible text.
-                Me.flagi((i + 1) Mod 2) = 0
+                Me.linecount((i + 1) Mod 2) = 0
                 If Me.sreader2.EndOfStream = False Then
                     Me.titletext = Me.sreader2.ReadLine
-                    Me.flagi((i + 1) Mod 2) = 1
+                    Me.linecount((i + 1) Mod 2) = 1
 
-                    Do While Me.flagi((i + 1) Mod 2) < 9 And Me.sreader2.EndOfStream = False
+                    Do While Me.linecount((i + 1) Mod 2) < 9 And Me.sreader2.EndOfStream = False
                         Me.stringtext = sreader2.ReadLine
                         If Me.stringtext.Length > 80 Then
                             Me.stringtext = Me.stringtext.Substring(0, 80)
                         End If
                         Me.titletext = Me.titletext + vbNewLine + Me.stringtext
-                        Me.flagi((i + 1) Mod 2) += 1
+                        Me.linecount((i + 1) Mod 2) += 1
                     Loop
 
                     Me.Invoke(New MethodInvoker(Sub()
@@ -344,21 +344,21 @@ Public Class Form6
     End Sub
     ''' <summary>
     ''' While timerflag is 1, each 30 ms tick moves both text labels up 1 px and counts the tick in
-    ''' loopflag.
+    ''' scrollticks.
     ''' </summary>
-    Private Sub form3(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         If Me.timerflag = 1 Then
-            Me.loopflag = Me.loopflag + 1
-            Me.form6Y2 = 7
-            Me.form6Y = Me.form6label(0).Location.Y - 1
-            Me.form6label(0).Location = New Point(Me.form6Y2, Me.form6Y)
+            Me.scrollticks = Me.scrollticks + 1
+            Me.labelx = 7
+            Me.labely = Me.form6label(0).Location.Y - 1
+            Me.form6label(0).Location = New Point(Me.labelx, Me.labely)
 
-            Me.form6Y = Me.form6label(1).Location.Y - 1
-            Me.form6label(1).Location = New Point(Me.form6Y2, Me.form6Y)
+            Me.labely = Me.form6label(1).Location.Y - 1
+            Me.form6label(1).Location = New Point(Me.labelx, Me.labely)
 
         End If
     End Sub
-    Public Sub musicpreview(ByVal str As String, ByVal extent As String)
+    Public Sub musicpreview(ByVal str As String, ByVal extension As String)
         ' Zeroing flagdata ends the wait loop of any loadmusic thread still playing the previous
         ' song.
         dataentry.flagdata = 0
@@ -368,7 +368,7 @@ Public Class Form6
         Try
 
             ' The comparison ignores case. Any extension other than mp3 goes to the WMA reader.
-            If String.Compare("mp3", extent, True) = 0 Then
+            If String.Compare("mp3", extension, True) = 0 Then
                 dataentry.mp3(str, True)
             Else
                 wmaentry.wma(str)
