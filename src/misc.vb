@@ -15,7 +15,7 @@ Public Class misc
     ''' Runs the lookup on its own thread so the form stays responsive while the page downloads.
     ''' </summary>
     Public Shared Sub searchthread1()
-        searchthreadcontent = New System.Threading.Thread(AddressOf searchthread2)
+        searchthreadcontent = New System.Threading.Thread(AddressOf runlookup)
         searchthreadcontent.Start()
     End Sub
 
@@ -24,11 +24,11 @@ Public Class misc
     ''' isreading or isrunning turns false. It then puts back the normal button size, position and
     ''' image.
     ''' </summary>
-    Public Shared Sub widthgraphics()
+    Public Shared Sub animatebutton()
         Dim curimage As Integer = 0
 
         While constant.isreading And AppState.IsRunning
-            firefox.searchbutton().Image = CType(firefox.Searchimagearray(curimage), System.Drawing.Image)
+            firefox.searchbutton().Image = firefox.Searchimagearray(curimage)
             curimage += 1
             curimage = curimage Mod 12
             System.Threading.Thread.Sleep(80)
@@ -39,7 +39,7 @@ Public Class misc
         firefox.searchbutton().Image = My.Resources.wiki_search_button
     End Sub
 
-    Public Shared Sub searchthread2()
+    Public Shared Sub runlookup()
         Dim myhttp As Net.HttpWebRequest
         Dim mywebresponse As Net.WebResponse
         Dim myreader As System.IO.StreamReader
@@ -53,7 +53,7 @@ Public Class misc
         Dim searchterm As String
 
         ' NemoGraph goes to 1 only when the page reader stops at the contents heading;
-        ' normalquestions then skips past every table before reading paragraphs.
+        ' showarticle then skips past every table before reading paragraphs.
         NemoGraph = 0
         tsize = 16
         firefox.Result(0).Font = New Font("Arial", 15.75)
@@ -61,7 +61,7 @@ Public Class misc
 
         ' The button is resized and given its first frame before this thread starts, so the
         ' animation runs on the enlarged button.
-        graphicsthread = New System.Threading.Thread(AddressOf widthgraphics)
+        graphicsthread = New System.Threading.Thread(AddressOf animatebutton)
 
         firefox.searchbutton().Image = firefox.Searchimagearray(0)
         firefox.searchbutton().Size = New System.Drawing.Size(94, 34)
@@ -99,7 +99,7 @@ Public Class misc
             Try
                 mywebresponse = myhttp.GetResponse()
             Catch
-                ' Clearing isreading here also ends the animation loop in widthgraphics.
+                ' Clearing isreading here also ends the animation loop in animatebutton.
                 firefox.errormessage.Visible = True
                 constant.isreading = False
                 Exit Sub
@@ -159,9 +159,9 @@ Public Class misc
             If pos < 0 Then pos = content.IndexOf("refers to:</p>")
             If pos < 0 Then pos = content.IndexOf("title=" & Chr(34) & "Wikipedia:Disambiguation" & Chr(34))
             If pos > 0 Then
-                multiplequestions(content)
+                showmeanings(content)
             Else
-                normalquestions(content, myhttp, mywebresponse)
+                showarticle(content, myhttp, mywebresponse)
             End If
 
             constant.isreading = False
@@ -179,10 +179,10 @@ Public Class misc
     ''' is dropped from each item, and items are separated by a blank line. When no further item can
     ''' be cut out, the exception ends the loop and the text gathered so far is kept.
     ''' </summary>
-    Private Shared Sub multiplequestions(ByRef content As String)
+    Private Shared Sub showmeanings(ByRef content As String)
         Dim pos As Integer
         Dim mycontent As String
-        Dim benchmark As Object
+        Dim skipmode As Object
         Dim position As Integer
 
         constant.isreading = True
@@ -193,7 +193,7 @@ Public Class misc
 
         firefox.Result(4).text = ""
         pos = 0
-        benchmark = 0
+        skipmode = 0
 
         mycontent = ""
         content = content.Substring(content.IndexOf("<li>"))
@@ -204,17 +204,17 @@ Public Class misc
 
                 For pos = 0 To position
                     If content(pos) = "<" Then
-                        benchmark = 1
+                        skipmode = 1
                     ElseIf content(pos) = "[" Then
-                        benchmark = 2
+                        skipmode = 2
                     Else
                         mycontent &= content(pos)
                     End If
 
-                    If benchmark = 1 Then
-                        While content(pos) <> ">" : pos += 1 : benchmark = 0 : End While
-                    ElseIf benchmark = 2 Then
-                        While content(pos) <> "]" : pos += 1 : benchmark = 0 : End While
+                    If skipmode = 1 Then
+                        While content(pos) <> ">" : pos += 1 : skipmode = 0 : End While
+                    ElseIf skipmode = 2 Then
+                        While content(pos) <> "]" : pos += 1 : skipmode = 0 : End While
                     End If
 
                 Next
@@ -234,18 +234,18 @@ Public Class misc
 
     End Sub
 
-    Public Shared Sub normalquestions(ByRef content As String, ByRef myhttp As System.Net.HttpWebRequest, ByRef mywebresponse As System.Net.WebResponse)
+    Public Shared Sub showarticle(ByRef content As String, ByRef myhttp As System.Net.HttpWebRequest, ByRef mywebresponse As System.Net.WebResponse)
         Dim position As Integer
 
         Try
             Dim pos As Integer
             Dim imagepath As String = Nothing
-            Dim size As Integer = 4000
-            Dim width As Integer = 0
+            Dim minarea As Integer = 4000
+            Dim area As Integer = 0
             Dim imgpath As String = ""
-            Dim benchmark As Integer
-            Dim istagger As Integer
-            Dim tempcontent As String
+            Dim skipmode As Integer
+            Dim taglength As Integer
+            Dim tagtext As String
             Dim certaincontent As String
             Dim certainiter As Integer
             Dim extract As String
@@ -279,10 +279,10 @@ Public Class misc
                         ' Adding 7 skips past width=" and adding 8 skips past height=" to reach
                         ' the digits.
                         query = query.Substring(query.IndexOf("width=") + 7)
-                        width = CInt(query.Substring(0, query.IndexOf("""")))
+                        area = CInt(query.Substring(0, query.IndexOf("""")))
                         query = query.Substring(query.IndexOf("height=") + 8)
-                        width = width * query.Substring(0, query.IndexOf(""""))
-                        If width > size Then
+                        area = area * query.Substring(0, query.IndexOf(""""))
+                        If area > minarea Then
                             imagepath = imgpath
                             Exit While
                         End If
@@ -302,9 +302,9 @@ Public Class misc
 
             pos = content.IndexOf("<p>")
             extract = ""
-            benchmark = 0
-            istagger = 0
-            tempcontent = ""
+            skipmode = 0
+            taglength = 0
+            tagtext = ""
             certaincontent = ""
             certainiter = 0
             Try
@@ -319,29 +319,29 @@ Public Class misc
                     pos = 0
                     While pos <= position
                         If content(pos) = "<" Then
-                            benchmark = 1
+                            skipmode = 1
                         ElseIf content(pos) = "[" Then
-                            benchmark = 2
+                            skipmode = 2
                         Else
                             certaincontent &= content(pos)
                         End If
 
-                        If benchmark <> 0 Then
-                            istagger = 0
-                            tempcontent = ""
-                            If benchmark = 1 Then
+                        If skipmode <> 0 Then
+                            taglength = 0
+                            tagtext = ""
+                            If skipmode = 1 Then
                                 While content(pos) <> ">"
-                                    tempcontent &= content(pos) : pos += 1 : istagger += 1 : benchmark = 0
+                                    tagtext &= content(pos) : pos += 1 : taglength += 1 : skipmode = 0
                                 End While
-                            ElseIf benchmark = 2 Then
-                                While content(pos) <> "]" : pos += 1 : benchmark = 0 : End While
+                            ElseIf skipmode = 2 Then
+                                While content(pos) <> "]" : pos += 1 : skipmode = 0 : End While
                             End If
 
                             ' When the text before > runs longer than three characters and the tag
                             ' does not start with "<a", the text after the tag up to the next < is
                             ' also dropped.
-                            If istagger > 3 Then
-                                If String.Compare("<a", tempcontent.Substring(0, 2)) <> 0 Then
+                            If taglength > 3 Then
+                                If String.Compare("<a", tagtext.Substring(0, 2)) <> 0 Then
                                     While content(pos) <> "<" : pos += 1 : End While
                                     pos -= 1
                                 End If
@@ -377,14 +377,14 @@ Public Class misc
                     mywebresponse.Close()
                     Dim image1 As Image = Bitmap.FromStream(imagedata)
 
-                    imageserial(image1.Size.Height, image1.Size.Width)
+                    fitthumbnail(image1.Size.Height, image1.Size.Width)
                     ' Rounds the thumbnail height to the nearest multiple of 14. For example, 85
                     ' leaves 1 and becomes 84, while 95 leaves 11, so 3 is added and it becomes
                     ' 98.
-                    Dim temptemp As Integer = height Mod 14
-                    If 14 - temptemp < temptemp Then temptemp -= 14
+                    Dim remainder As Integer = height Mod 14
+                    If 14 - remainder < remainder Then remainder -= 14
 
-                    firefox.thumbnail.Size = New Size(misc.width, height - temptemp)
+                    firefox.thumbnail.Size = New Size(misc.width, height - remainder)
 
                     firefox.thumbnail.Image = image1
                 Catch
@@ -412,8 +412,8 @@ Public Class misc
             pos = content.Length - 1
             While pos > 1
                 Try
-                    benchmark = Convert.ToInt16(content(pos))
-                    If benchmark >= 32 And benchmark <= 47 Then Exit While
+                    skipmode = Convert.ToInt16(content(pos))
+                    If skipmode >= 32 And skipmode <= 47 Then Exit While
                 Catch
 
                 End Try
@@ -443,16 +443,16 @@ Public Class misc
     ''' becomes 128 by 85. An image 200 wide by 400 tall first becomes 128 by 256, then is capped to
     ''' 77 by 155.
     ''' </summary>
-    Public Shared Sub imageserial(ByVal hei As Integer, ByVal wid As Integer)
+    Public Shared Sub fitthumbnail(ByVal imageheight As Integer, ByVal imagewidth As Integer)
         height = 0
         width = 0
-        If wid > 128 Then width = 128 Else width = wid
+        If imagewidth > 128 Then width = 128 Else width = imagewidth
         Dim percent As Single = 0
-        percent = hei / wid
+        percent = imageheight / imagewidth
         height = Math.Floor(width * percent)
         If height > 155 Then
             height = 155
-            percent = wid / hei
+            percent = imagewidth / imageheight
             width = Math.Floor(height * percent)
         End If
 
