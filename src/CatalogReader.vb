@@ -7,9 +7,9 @@ Option Explicit On
 ''' </summary>
 Public Class CatalogReader
     'This buffer holds the encoded data which we read from the input file.
-    Private decodedBuffer(8192) As Byte
+    Private encodedBuffer(8192) As Byte
     'This buffer holds the decoded bytes which are turned into characters.
-    Private NewArr(8192) As Byte
+    Private decodedBytes(8192) As Byte
 
     Private Reader_index As Integer = -1
 
@@ -26,18 +26,18 @@ Public Class CatalogReader
     Private position As Integer = 0
 
     'Current position in the key array.
-    Private MagicNumber As Integer
+    Private keyIndex As Integer
 
     'How many bytes are in the input buffer.
-    Private BytesJunked As Integer
+    Private bufferEnd As Integer
 
     Private InputIndex As Integer = 0
 
     'Current position in the input buffer.
-    Private IArrayLastChar As Integer = 0
+    Private bufferIndex As Integer = 0
 
     'Where the next document starts in the input buffer. 0 means the buffer must be refilled.
-    Private CurrentCharacterPosition As Integer = 0
+    Private nextDocumentStart As Integer = 0
 
     'The decoded text of the current document.
     Public EntryText As System.Text.StringBuilder
@@ -51,13 +51,13 @@ Public Class CatalogReader
     Private OutputArraycount As Integer = 0
 
     'How many bytes were read from the file the last time the buffer was filled.
-    Private DoNotWrite As Integer
+    Private bytesRead As Integer
 
     'This stream holds the encoded documents which we are going to read.
     Private InputStream As System.IO.FileStream
 
     'Helper variable used to store the length of the input file
-    Private InputBufferLength As Integer
+    Private fileLength As Integer
 
     Private TotalCount As Integer
 
@@ -68,13 +68,13 @@ Public Class CatalogReader
         'The InputStream is the item that actually holds our documents.
         Me.InputStream = inputFile
 
-        'Initialize the InputBufferLength which we use to track how many bytes are in the 
+        'Initialize the fileLength which we use to track how many bytes are in the 
         'input file.
-        Me.InputBufferLength = CInt(InputStream.Length)
+        Me.fileLength = CInt(InputStream.Length)
         'We have not processed any characters yet so we start at the first one.
 
-        IArrayLastChar = 0
-        CurrentCharacterPosition = 0
+        bufferIndex = 0
+        nextDocumentStart = 0
         ' State 0 with both positions at 0 tells the first call to ReadNext to read the header straight
         ' from the stream.
         EncodingState = 0
@@ -101,22 +101,22 @@ Public Class CatalogReader
         EncodingState = 1
         EntryText.Length = 0
         TotalCount = 0
-        If (IArrayLastChar = 0 And CurrentCharacterPosition = 0 And Me.position < InputBufferLength) Then
+        If (bufferIndex = 0 And nextDocumentStart = 0 And Me.position < fileLength) Then
             ' start of the file, the first byte holds the key position
-            MagicNumber = Me.InputStream.ReadByte() - 190
+            keyIndex = Me.InputStream.ReadByte() - 190
             Me.InputStream.ReadByte()   'discard second byte
             position += 2
         Else
             ' A later document starts right after the previous end marker, which is already in the
             ' buffer, so its header is read from there.
-            MagicNumber = decodedBuffer(IArrayLastChar) - 190
-            IArrayLastChar += 2
-            If CurrentCharacterPosition <> 0 Then
-                CurrentCharacterPosition += 2
+            keyIndex = encodedBuffer(bufferIndex) - 190
+            bufferIndex += 2
+            If nextDocumentStart <> 0 Then
+                nextDocumentStart += 2
             End If
         End If
 
-        Do While Not (EncodingState = 0) And (Me.position < InputBufferLength)
+        Do While Not (EncodingState = 0) And (Me.position < fileLength)
             DecodeNextBlock()
         Loop
         If EncodingState = 0 Then
@@ -135,45 +135,45 @@ Public Class CatalogReader
         Const BufferCapacity As Integer = 4096
 
         ' Here we Actually read the data from our input file into our read buffer.
-        If (CurrentCharacterPosition = 0) Then
+        If (nextDocumentStart = 0) Then
 
-            ' Reads the lesser of the bytes left in the file and the room after IArrayLastChar.
+            ' Reads the lesser of the bytes left in the file and the room after bufferIndex.
             ' With 2 carried bytes, at most 4094 are read.
-            If (InputBufferLength - position > BufferCapacity - IArrayLastChar) Then
-                BytesJunked = BufferCapacity - IArrayLastChar   'max number that can be read
+            If (fileLength - position > BufferCapacity - bufferIndex) Then
+                bufferEnd = BufferCapacity - bufferIndex   'max number that can be read
             Else
-                BytesJunked = InputBufferLength - position      'rem bytes in file
+                bufferEnd = fileLength - position      'rem bytes in file
             End If
 
-            Me.InputStream.Read(decodedBuffer, IArrayLastChar, BytesJunked)
-            DoNotWrite = BytesJunked
-            ' From here on, BytesJunked is the end index of valid data, carried bytes included.
-            BytesJunked = BytesJunked + IArrayLastChar
-            IArrayLastChar = 0   ' start next array at start.
+            Me.InputStream.Read(encodedBuffer, bufferIndex, bufferEnd)
+            bytesRead = bufferEnd
+            ' From here on, bufferEnd is the end index of valid data, carried bytes included.
+            bufferEnd = bufferEnd + bufferIndex
+            bufferIndex = 0   ' start next array at start.
         Else
             If EncodingState = 1 Then
-                CurrentCharacterPosition = IArrayLastChar
+                nextDocumentStart = bufferIndex
             End If
         End If
 
 
-        Do While (IArrayLastChar < BytesJunked)
+        Do While (bufferIndex < bufferEnd)
             ' A full four-byte end marker is only checked when it fits before index 4096. A 231 in
             ' the last three slots is treated as a marker that may be split.
-            If decodedBuffer(IArrayLastChar) = 231 And (BufferCapacity - IArrayLastChar > 3) Then  'magic number beginning
-                If decodedBuffer(IArrayLastChar + 1) = 0 And decodedBuffer(IArrayLastChar + 2) = 231 And decodedBuffer(IArrayLastChar + 3) = 0 Then     'end of document 
+            If encodedBuffer(bufferIndex) = 231 And (BufferCapacity - bufferIndex > 3) Then  'magic number beginning
+                If encodedBuffer(bufferIndex + 1) = 0 And encodedBuffer(bufferIndex + 2) = 231 And encodedBuffer(bufferIndex + 3) = 0 Then     'end of document 
                     EncodingState = 0 ' stop reading flag
                     GoTo 11
                 End If
             Else
-                If (decodedBuffer(IArrayLastChar)) = 231 Then
+                If (encodedBuffer(bufferIndex)) = 231 Then
                     EncodingState = -1 ' magic number may be split over the buffer end
                     GoTo 11
                 End If
             End If
 
             ' Reverses the writer's step: 95 - 150 = -55, and adding 255 gives 200 back.
-            Current = decodedBuffer(IArrayLastChar) - CatalogFormat.ScrambleKey(MagicNumber)
+            Current = encodedBuffer(bufferIndex) - CatalogFormat.ScrambleKey(keyIndex)
 
             'If this value is less than 0 we add 255 to correct for it.
 
@@ -181,37 +181,37 @@ Public Class CatalogReader
                 Current += 255
             End If
 
-            NewArr(OutputArraycount) = CByte(Current)
+            decodedBytes(OutputArraycount) = CByte(Current)
             ' The writer follows an escaped 231 with two filler bytes, and they are skipped here.
-            If decodedBuffer(IArrayLastChar) = 231 Then IArrayLastChar += 2
+            If encodedBuffer(bufferIndex) = 231 Then bufferIndex += 2
             OutputArraycount += 1
             ' The key position runs on across reads, matching the writer.
-            MagicNumber += 1
-            If MagicNumber = 9 Then MagicNumber = 0
-            IArrayLastChar += 1
+            keyIndex += 1
+            If keyIndex = 9 Then keyIndex = 0
+            bufferIndex += 1
         Loop
 
-11:     EntryText.Append(System.Text.Encoding.Unicode.GetChars(NewArr, 0, OutputArraycount))
+11:     EntryText.Append(System.Text.Encoding.Unicode.GetChars(decodedBytes, 0, OutputArraycount))
 
         If EncodingState = 0 Then
-            ' A nonzero CurrentCharacterPosition lets the next document start from the buffer
+            ' A nonzero nextDocumentStart lets the next document start from the buffer
             ' without a new read.
-            IArrayLastChar += 4     ' skip the end of document bytes
-            CurrentCharacterPosition = IArrayLastChar
+            bufferIndex += 4     ' skip the end of document bytes
+            nextDocumentStart = bufferIndex
         ElseIf EncodingState = -1 Then
             'Move the magic number to the buffer start
-            decodedBuffer(0) = 231
-            decodedBuffer(1) = 0
+            encodedBuffer(0) = 231
+            encodedBuffer(1) = 0
             EncodingState = 1        ' restart state
-            CurrentCharacterPosition = 0
-            IArrayLastChar = 2        ' read on after the magic number
-            position = position + DoNotWrite
+            nextDocumentStart = 0
+            bufferIndex = 2        ' read on after the magic number
+            position = position + bytesRead
         End If
         ' Everything read has been used, so the next call refills from the stream.
-        If (IArrayLastChar >= BytesJunked) Then   ' out of chars
-            IArrayLastChar = 0
-            CurrentCharacterPosition = 0
-            position = position + DoNotWrite
+        If (bufferIndex >= bufferEnd) Then   ' out of chars
+            bufferIndex = 0
+            nextDocumentStart = 0
+            position = position + bytesRead
         End If
         Return 0
 
@@ -229,7 +229,7 @@ Public Class CatalogReader
 
         ' The stream position minus the bytes read but not yet consumed gives how far decoding has
         ' gone.
-        TotalCount = CInt(TotalCount + (Me.InputStream.Position - BytesJunked + IArrayLastChar))
+        TotalCount = CInt(TotalCount + (Me.InputStream.Position - bufferEnd + bufferIndex))
         Return TotalCount
     End Function
 End Class

@@ -9,9 +9,9 @@ Public Class CatalogWriter
     'Used as the output file
     Private _outputstream As IO.FileStream
     Private OutBufferCounter As Integer
-    Private BufferLength As Integer
+    Private documentLength As Integer
     Private InputLengthRemaining As Integer
-    Private MagicNumber As Integer
+    Private keyIndex As Integer
     Private _Encode_out_buffer(8192) As Byte
     Private _Encode_in_buffer(8192) As Byte
     Private EndByteString As Byte() = {231, 0, 231, 0}
@@ -37,25 +37,25 @@ Public Class CatalogWriter
         LocalCharacterPosition = 0
         ' An empty document skips the loop below and produces six bytes: the header and the end
         ' marker.
-        BufferLength = Document.Length
+        documentLength = Document.Length
         InputLengthRemaining = 0
 
 
         'The starting position in the key depends on the document length.
-        MagicNumber = Document.Length Mod 9
+        keyIndex = Document.Length Mod 9
 
         'Write the starting key position which we will use when decoding the
         'file.
-        _outputstream.WriteByte(CByte(MagicNumber + 190))
+        _outputstream.WriteByte(CByte(keyIndex + 190))
 
         'We **don't** yet implment defferent encoders. So for now this can be set to 0
         _outputstream.WriteByte(CByte(0))
 
         'Loop that encodes the characters
-        Do While LocalCharacterPosition < BufferLength
+        Do While LocalCharacterPosition < documentLength
 
             'Calculate how many chars remain to be encoded
-            InputLengthRemaining = BufferLength - LocalCharacterPosition
+            InputLengthRemaining = documentLength - LocalCharacterPosition
 
             ' A chunk of 512 characters is 1024 UTF-16 bytes. Even at three bytes out per byte in,
             ' the 3072 bytes fit the output buffer.
@@ -88,20 +88,20 @@ Public Class CatalogWriter
     End Sub
 
     'Function that performs the charater level encoding.
-    Public Function EncodeChunk(ByVal CharacterCount As Integer) As Integer
+    Public Function EncodeChunk(ByVal byteCount As Integer) As Integer
 
-        ' MagicNumber is a field, so the key position continues across chunks, as the reader's
+        ' keyIndex is a field, so the key position continues across chunks, as the reader's
         ' does.
         Dim OutputStreamPosition As Integer = 0
 
         Dim Index As Integer
-        For Index = 0 To CharacterCount - 1
+        For Index = 0 To byteCount - 1
 
             'the decoding sequence goes from 0 to 8 inclusive. This is a total
             'of 9 characters that the encoded can check in 9 increments.
 
             'This cycles through the key array.
-            EncodedByte = _Encode_in_buffer(Index) + CatalogFormat.ScrambleKey(MagicNumber)
+            EncodedByte = _Encode_in_buffer(Index) + CatalogFormat.ScrambleKey(keyIndex)
 
             ' For example, 200 + 150 = 350 wraps to 95. The reader subtracts and then adds 255
             ' back.
@@ -124,9 +124,9 @@ Public Class CatalogWriter
 
             OutputStreamPosition += 1
 
-            MagicNumber += 1
-            If MagicNumber = 9 Then
-                MagicNumber = 0
+            keyIndex += 1
+            If keyIndex = 9 Then
+                keyIndex = 0
             End If
 
         Next
