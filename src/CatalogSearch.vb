@@ -230,7 +230,7 @@ Friend Module CatalogSearch
         Dim iIndex As Integer = 1
         Dim pItem As DictionaryEntry
 
-        Dim x As Integer
+        Dim iMatches As Integer
         Dim iCurrID As Integer
         Dim iParentID As Integer
         Dim iTries As Integer
@@ -238,10 +238,10 @@ Friend Module CatalogSearch
         Dim sbTmp As New Text.StringBuilder
         Dim sCurrDir As String = ""
 
-        Dim FolderList As CatalogReader
+        Dim reader As CatalogReader
 
         iCurrID = 0
-        x = 0
+        iMatches = 0
         iParentID = -1
 
         iResultIndex = -1
@@ -266,17 +266,17 @@ Friend Module CatalogSearch
                 End Try
             End While
 
-            FolderList = New CatalogReader(CatalogStream)
+            reader = New CatalogReader(CatalogStream)
             iCurrID = 0
 
-            While Not FolderList.ReadNext() And Not AppState.StopRequested
+            While Not reader.ReadNext() And Not AppState.StopRequested
                 sbTmp.Length = 0
-                sbTmp.Append(FolderList.CurrentEntry())
+                sbTmp.Append(reader.CurrentEntry())
 
                 If sbTmp(0) = "#" Then
                     sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                 ElseIf MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
-                    x = x + 1
+                    iMatches = iMatches + 1
 
                     Result = New SearchResult()
 
@@ -308,7 +308,7 @@ Friend Module CatalogSearch
             End While
 
             SearchData.SeenPaths.Clear()
-            FolderList = Nothing
+            reader = Nothing
             CatalogStream.Close()
 
             If AppState.StopRequested = True Then Exit For
@@ -321,7 +321,7 @@ Friend Module CatalogSearch
     End Sub
 
     Public Sub SearchCatalog(ByVal iIndex As Integer)
-        Dim x As Integer
+        Dim iBytesConsumed As Integer
 
         ' AppState.Mode counts from 1 and sCatalogFiles from 0, so AppState.Mode 7 reads index 6, the folder catalog.
         iIndex = iIndex - 1
@@ -332,13 +332,13 @@ Friend Module CatalogSearch
         Dim sbTmp As New Text.StringBuilder
         Dim sCurrDir As String = ""
 
-        Dim y As Integer
+        Dim iRowCount As Integer
         Dim z As Integer
 
-        Dim FolderList As CatalogReader
+        Dim reader As CatalogReader
 
-        x = 0
-        y = 0
+        iBytesConsumed = 0
+        iRowCount = 0
         z = -1
 
         Dim Result As New SearchResult
@@ -348,10 +348,10 @@ Friend Module CatalogSearch
         ' here. Its results are appended, and "No Results Found" appears only when both catalogs
         ' are empty.
         If Not iIndex = 2 Then
-            y = 0
+            iRowCount = 0
             iResultIndex = -1
         Else
-            y = iResultIndex + 1
+            iRowCount = iResultIndex + 1
         End If
 
         ShowResultBar(iIndex)
@@ -375,13 +375,13 @@ Friend Module CatalogSearch
                 End Try
             End While
 
-            FolderList = New CatalogReader(CatalogStream)
+            reader = New CatalogReader(CatalogStream)
 
-            x = 0
+            iBytesConsumed = 0
 
-            While Not FolderList.ReadNext() And Not AppState.StopRequested
+            While Not reader.ReadNext() And Not AppState.StopRequested
                 sbTmp.Length = 0
-                sbTmp.Append(FolderList.CurrentEntry())
+                sbTmp.Append(reader.CurrentEntry())
 
                 ' A "#" line sets the directory for the entries that follow it. In the folder
                 ' catalog the header itself also becomes a result, named by the text after the
@@ -397,7 +397,7 @@ Friend Module CatalogSearch
 
                             If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
 
-                                y = y + 1
+                                iRowCount = iRowCount + 1
 
                                 Result = New SearchResult()
 
@@ -421,7 +421,7 @@ Friend Module CatalogSearch
                     ' Unlike the overview, entries here are listed without checking that the file
                     ' still exists.
                     If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
-                        y = y + 1
+                        iRowCount = iRowCount + 1
 
                         Result = New SearchResult()
 
@@ -447,11 +447,11 @@ Friend Module CatalogSearch
                         End If
                     End If
                 End If
-                x = FolderList.BytesConsumed()
+                iBytesConsumed = reader.BytesConsumed()
             End While
 
             SearchData.SeenPaths.Clear()
-            FolderList = Nothing
+            reader = Nothing
             CatalogStream.Close()
 
             If AppState.StopRequested = True Then
@@ -462,7 +462,7 @@ Friend Module CatalogSearch
         ' Index 1 adds no placeholder; its recursive call for index 2 decides whether one is
         ' needed.
         If Not iIndex = 1 Then
-            If y = 0 Then
+            If iRowCount = 0 Then
                 Result = New SearchResult
                 Result.Title = "No Results Found"
                 Result.Folder = ""
@@ -483,14 +483,14 @@ Friend Module CatalogSearch
 
     ''' <summary>
     ''' Lists at most two rows per category for indexes 0 to 6. It pads with a "No Results Found"
-    ''' row and spacers so each block is two rows. Index 1 neither resets y nor pads, so its rows
+    ''' row and spacers so each block is two rows. Index 1 neither resets iRowCount nor pads, so its rows
     ''' and index 2's share one two-row block.
     ''' </summary>
     Public Sub SearchOverview()
         Dim pItem As DictionaryEntry
 
-        Dim x As Integer
-        Dim y As Integer
+        Dim iBytesConsumed As Integer
+        Dim iRowCount As Integer
         Dim iParentID As Integer
         Dim iTries As Integer
 
@@ -498,10 +498,10 @@ Friend Module CatalogSearch
         Dim sCurrDir As String = ""
 
         Dim Current As SearchResult
-        Dim FolderList As CatalogReader
+        Dim reader As CatalogReader
 
-        x = 0
-        y = 0
+        iBytesConsumed = 0
+        iRowCount = 0
         iParentID = -1
 
 
@@ -515,7 +515,7 @@ Friend Module CatalogSearch
             Current = New SearchResult
             AppState.HasUpdates = True
 
-            If Not i = 2 Then y = 0
+            If Not i = 2 Then iRowCount = 0
 
             ShowResultBar(i)
 
@@ -538,20 +538,20 @@ Friend Module CatalogSearch
                     End Try
                 End While
 
-                FolderList = New CatalogReader(CatalogStream)
+                reader = New CatalogReader(CatalogStream)
 
-                x = CInt(CatalogStream.Position)
+                iBytesConsumed = CInt(CatalogStream.Position)
 
-                While Not FolderList.ReadNext() And Not AppState.StopRequested
+                While Not reader.ReadNext() And Not AppState.StopRequested
                     ' Reaching two rows closes the file and leaves the drive loop, so the
                     ' remaining drives of this category are not read.
-                    If y = 2 Then
+                    If iRowCount = 2 Then
                         CatalogStream.Close()
                         Exit For
                     End If
 
                     sbTmp.Length = 0
-                    sbTmp.Append(FolderList.CurrentEntry())
+                    sbTmp.Append(reader.CurrentEntry())
 
                     If sbTmp(0) = "#" Then
                         sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
@@ -576,7 +576,7 @@ Friend Module CatalogSearch
                                         SearchData.Results.Add(Current)
 
                                         iResultIndex = iResultIndex + 1
-                                        y = y + 1
+                                        iRowCount = iRowCount + 1
                                     End If
                                 End If
                             End If
@@ -609,7 +609,7 @@ Friend Module CatalogSearch
                                         Current.IsSelected = False
                                         SearchData.Results.Add(Current)
                                         iResultIndex = iResultIndex + 1
-                                        y = y + 1
+                                        iRowCount = iRowCount + 1
 
                                         AppState.HasUpdates = True
                                     End If
@@ -618,20 +618,20 @@ Friend Module CatalogSearch
                         End If
                     End If
 
-                    x = FolderList.BytesConsumed()
+                    iBytesConsumed = reader.BytesConsumed()
                 End While
 
                 SearchData.SeenPaths.Clear()
-                FolderList = Nothing
+                reader = Nothing
                 CatalogStream.Close()
 
                 If AppState.StopRequested = True Then Exit For
             Next
 
-            ' AddSpacer raises y, so an empty category ends as placeholder plus spacer and a
+            ' AddSpacer raises iRowCount, so an empty category ends as placeholder plus spacer and a
             ' one-row category gains one spacer; both fill two rows.
             If Not i = 1 Then
-                If y = 0 Then
+                If iRowCount = 0 Then
                     Current = New SearchResult
                     Current.Title = "No Results Found"
                     Current.Folder = ""
@@ -643,10 +643,10 @@ Friend Module CatalogSearch
                     iResultIndex = iResultIndex + 1
                     AppState.HasUpdates = True
 
-                    AddSpacer(y)
+                    AddSpacer(iRowCount)
 
-                ElseIf y = 1 Then
-                    AddSpacer(y)
+                ElseIf iRowCount = 1 Then
+                    AddSpacer(iRowCount)
 
                 End If
 
@@ -665,14 +665,13 @@ Friend Module CatalogSearch
     ''' handed a copy, as it lowers the text it is given, so the name keeps its case.
     ''' </summary>
     Public Sub SplitEntry(ByRef sEntry As String, ByRef sName As String, ByRef sExtra As String)
-        Dim x As Short
-        Dim y As String = "::"
+        Dim iPos As Short
 
-        x = PatternFinder.Find((sEntry), y)
+        iPos = PatternFinder.Find((sEntry), "::")
 
-        If Not x = -1 Then
-            sName = sEntry.Substring(0, x)
-            sExtra = sEntry.Substring(x + 2)
+        If Not iPos = -1 Then
+            sName = sEntry.Substring(0, iPos)
+            sExtra = sEntry.Substring(iPos + 2)
         End If
 
     End Sub
@@ -721,7 +720,6 @@ Friend Module CatalogSearch
     ''' </summary>
     Public Function MatchesName(ByRef sbName As StringBuilder) As Integer
         Dim tToken As AppState.SearchToken
-        Dim sName As String
 
         For Each tToken In AppState.QueryTokens
 
@@ -730,9 +728,7 @@ Friend Module CatalogSearch
                     Return 1
                 End If
             Else
-                sName = sbName.ToString
-
-                If Not (PatternFinder.Find(sName, tToken.Text) = -1) Then Return 1
+                If Not (PatternFinder.Find(sbName.ToString, tToken.Text) = -1) Then Return 1
             End If
         Next
 
@@ -747,9 +743,6 @@ Friend Module CatalogSearch
     Public Function MatchesFilter(ByRef sbName As StringBuilder, ByRef sDir As String) As Integer
 
         Dim tToken As AppState.SearchToken
-
-        Dim sName As String
-        Dim sText As String
 
         If AppState.FilterTokens.Count > 0 Then
             For Each tToken In AppState.FilterTokens
@@ -769,10 +762,7 @@ Friend Module CatalogSearch
 
                     Else
 
-                        sName = sbName.ToString
-                        sText = tToken.Text.Substring(1)
-
-                        If Not (PatternFinder.Find(sName, sText) = -1) Then Return 0
+                        If Not (PatternFinder.Find(sbName.ToString, tToken.Text.Substring(1)) = -1) Then Return 0
                     End If
                     Return 1
                 ElseIf (tToken.Text.Length = 1) Then
@@ -780,9 +770,7 @@ Friend Module CatalogSearch
                         Return 1
                     End If
                 Else
-                    sText = sbName.ToString
-
-                    If Not (PatternFinder.Find(sText, tToken.Text) = -1) Then Return 1
+                    If Not (PatternFinder.Find(sbName.ToString, tToken.Text) = -1) Then Return 1
                 End If
             Next
 
@@ -810,8 +798,8 @@ Friend Module CatalogSearch
     Public Sub UpdateCatalogs()
         Dim sw As New Stopwatch()
 
-        Dim x As String
-        Dim y As String
+        Dim sName As String
+        Dim sExtra As String
 
         Dim pItem As DictionaryEntry
 
@@ -825,12 +813,12 @@ Friend Module CatalogSearch
         Dim iIndex As Integer = 0
         Dim iTries As Integer
 
-        Dim MstrIndex As FileInfo
-        Dim MstrStream As FileStream
+        Dim tempFile As FileInfo
+        Dim tempStream As FileStream
 
-        Dim FolderList As CatalogReader
+        Dim reader As CatalogReader
 
-        Dim MstrList As CatalogWriter
+        Dim tempWriter As CatalogWriter
 
         Dim OldStatus As String
         Dim OldEnable As Boolean
@@ -888,38 +876,38 @@ Friend Module CatalogSearch
                             End Try
                         End While
 
-                        FolderList = New CatalogReader(CatalogStream)
+                        reader = New CatalogReader(CatalogStream)
                         ' temp.dat is reused for every catalog; FileMode.Create truncates it each
                         ' time.
-                        MstrStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
-                        MstrList = New CatalogWriter(MstrStream)
-                        While Not FolderList.ReadNext()
+                        tempStream = New FileStream(sCatalogPath & "temp.dat", FileMode.Create)
+                        tempWriter = New CatalogWriter(tempStream)
+                        While Not reader.ReadNext()
                             sbTmp.Length = 0
-                            sbTmp.Append(FolderList.CurrentEntry())
+                            sbTmp.Append(reader.CurrentEntry())
 
                             If sbTmp(0) = "#" Then
                                 sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
-                                MstrList.WriteLine(sbTmp.ToString)
+                                tempWriter.WriteLine(sbTmp.ToString)
                             Else
-                                SplitEntry(sbTmp.ToString, x, y)
-                                If File.Exists(sCurrDir & x) Then
-                                    MstrList.WriteLine(sbTmp.ToString)
+                                SplitEntry(sbTmp.ToString, sName, sExtra)
+                                If File.Exists(sCurrDir & sName) Then
+                                    tempWriter.WriteLine(sbTmp.ToString)
                                 End If
                             End If
                         End While
 
-                        MstrList = Nothing
-                        FolderList = Nothing
+                        tempWriter = Nothing
+                        reader = Nothing
                         ' Both streams must be closed before the delete and move below, as neither
                         ' file can be replaced while open.
                         CatalogStream.Close()
-                        MstrStream.Close()
+                        tempStream.Close()
 
                         ' MoveTo throws when the destination exists, so the old catalog is deleted
                         ' first.
                         File.Delete(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
-                        MstrIndex = New FileInfo(sCatalogPath & "temp.dat")
-                        MstrIndex.MoveTo(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
+                        tempFile = New FileInfo(sCatalogPath & "temp.dat")
+                        tempFile.MoveTo(sCatalogPath & pItem.Key & sCatalogFiles(iIndex))
                     Next
 
                 Next
@@ -929,7 +917,7 @@ Friend Module CatalogSearch
                 ' it stay rewritten.
             Finally
                 CloseCatalog()
-                If IsNothing(MstrStream) = False Then MstrStream.Close()
+                If IsNothing(tempStream) = False Then tempStream.Close()
                 AppState.IsUpdatingCatalogs = False
                 AppState.IndexerPaused = False
                 AppState.MainForm.Invoke(New MethodInvoker(Sub()
