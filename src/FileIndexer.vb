@@ -425,10 +425,9 @@ Public Class FileIndexer
         ' Files are queued straight away. Folders go to the created ring for move matching
         ' instead.
         If System.IO.File.Exists(e.FullPath) Then
-            Dim createdPath As String = New String(e.FullPath)
             ' Each watcher raises its events on a thread of its own.
             SyncLock PendingFiles
-                PendingFiles.Add(createdPath)
+                PendingFiles.Add(New String(e.FullPath))
                 PendingCount += 1
             End SyncLock
         ElseIf System.IO.Directory.Exists(e.FullPath) Then
