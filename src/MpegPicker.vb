@@ -135,8 +135,8 @@ Module MpegPicker
         FrameDecoder = 0
         StreamLength = 0
         StreamStart = 0
-        StreamStart = AVIStreamStart(Convert.ToInt32(videoStream))
-        StreamLength = AVIStreamLength(Convert.ToInt32(videoStream))
+        StreamStart = AVIStreamStart(videoStream)
+        StreamLength = AVIStreamLength(videoStream)
         FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
         AVIStreamGetFrameClose(FrameDecoder)
 
@@ -153,8 +153,8 @@ Module MpegPicker
             .biSize = Marshal.SizeOf(bitmapInfo)
             .biXPelsPerMeter = 0
             .biYPelsPerMeter = 0
-            .biHeight = Convert.ToInt32(streamInfo.rcFrame.Bottom)
-            .biWidth = Convert.ToInt32(streamInfo.rcFrame.Right)
+            .biHeight = streamInfo.rcFrame.Bottom
+            .biWidth = streamInfo.rcFrame.Right
         End With
         Try
             FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
