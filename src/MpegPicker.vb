@@ -158,14 +158,12 @@ Module MpegPicker
         End With
         Try
             FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
-            Dim sleepInterval As Integer = 16
             ' Playback starts one sixteenth into the stream, so a 1600-frame video starts at frame
             ' 100. This first frame only supplies the header whose image size sets the buffer
             ' sizes.
-            framePointer = AVIStreamGetFrame(FrameDecoder, StreamLength / sleepInterval)
+            framePointer = AVIStreamGetFrame(FrameDecoder, StreamLength / 16)
             If framePointer <> 0 Then
-                Dim framePtr As New IntPtr(framePointer)
-                bitmapInfo = CType(Marshal.PtrToStructure(framePtr, bitmapInfo.GetType), BITMAPINFOHEADER)
+                bitmapInfo = CType(Marshal.PtrToStructure(New IntPtr(framePointer), bitmapInfo.GetType), BITMAPINFOHEADER)
                 ' Builds a 14-byte bitmap file header so each frame can be read back as a bitmap
                 ' file. bfOffBits is the pixel offset: 14 plus 40 gives 54.
                 fileHeader = Nothing
