@@ -27,7 +27,7 @@ Module MusicPlayer
         Dim track As SearchResult
         Try
 
-            ' A ne of -1 marks an empty playlist, and the Else branch then blanks all six labels.
+            ' An iResultIndex of -1 marks an empty playlist, and the Else branch then blanks all six labels.
             If Not (CatalogSearch.iResultIndex = -1) Then
                 'if not first song load
 
