@@ -135,8 +135,8 @@ Module MpegPicker
         FrameDecoder = 0
         StreamLength = 0
         StreamStart = 0
-        StreamStart = AVIStreamStart(Convert.ToInt32(videoStream))
-        StreamLength = AVIStreamLength(Convert.ToInt32(videoStream))
+        StreamStart = AVIStreamStart(videoStream)
+        StreamLength = AVIStreamLength(videoStream)
         FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
         AVIStreamGetFrameClose(FrameDecoder)
 
@@ -153,19 +153,17 @@ Module MpegPicker
             .biSize = Marshal.SizeOf(bitmapInfo)
             .biXPelsPerMeter = 0
             .biYPelsPerMeter = 0
-            .biHeight = Convert.ToInt32(streamInfo.rcFrame.Bottom)
-            .biWidth = Convert.ToInt32(streamInfo.rcFrame.Right)
+            .biHeight = streamInfo.rcFrame.Bottom
+            .biWidth = streamInfo.rcFrame.Right
         End With
         Try
             FrameDecoder = AVIStreamGetFrameOpen(CType(videoStream, IntPtr), bitmapInfo)
-            Dim sleepInterval As Integer = 16
             ' Playback starts one sixteenth into the stream, so a 1600-frame video starts at frame
             ' 100. This first frame only supplies the header whose image size sets the buffer
             ' sizes.
-            framePointer = AVIStreamGetFrame(FrameDecoder, StreamLength / sleepInterval)
+            framePointer = AVIStreamGetFrame(FrameDecoder, StreamLength / 16)
             If framePointer <> 0 Then
-                Dim framePtr As New IntPtr(framePointer)
-                bitmapInfo = CType(Marshal.PtrToStructure(framePtr, bitmapInfo.GetType), BITMAPINFOHEADER)
+                bitmapInfo = CType(Marshal.PtrToStructure(New IntPtr(framePointer), bitmapInfo.GetType), BITMAPINFOHEADER)
                 ' Builds a 14-byte bitmap file header so each frame can be read back as a bitmap
                 ' file. bfOffBits is the pixel offset: 14 plus 40 gives 54.
                 fileHeader = Nothing
