@@ -6,11 +6,11 @@ Imports System.Threading
 Public Class Form2
     Inherits System.Windows.Forms.Form
 
-    Public loadthread As System.Threading.Thread
-    Dim rem2 As Integer
-    Dim rems As String
-    Dim firstdigtis As Integer
-    Dim seconddigits As Integer
+    Public ClockThread As System.Threading.Thread
+    Dim timePart As Integer
+    Dim timeText As String
+    Dim tensDigit As Integer
+    Dim unitsDigit As Integer
     Dim thismonth As Integer
     Dim today As Integer
     Dim lastchecked As Date
@@ -33,7 +33,7 @@ Public Class Form2
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
         Me.ShowInTaskbar = False
-        ' loadtime2 runs on a worker thread and sets Label1 and Label2. This turns off the check
+        ' RunClock runs on a worker thread and sets Label1 and Label2. This turns off the check
         ' that would otherwise throw on those cross-thread calls.
         Form.CheckForIllegalCrossThreadCalls = False
 
@@ -41,8 +41,8 @@ Public Class Form2
         BarView.ShowClockView(Me)
         ' A foreground thread by default, so it keeps the process alive until AppState.IsRunning turns
         ' False.
-        loadthread = New System.Threading.Thread(AddressOf Me.loadtime2)
-        loadthread.Start()
+        ClockThread = New System.Threading.Thread(AddressOf Me.RunClock)
+        ClockThread.Start()
         Me.TextBox1.Visible = False
         Me.PictureBox1.Visible = False
         Me.PictureBox3.Visible = False
@@ -97,49 +97,49 @@ Public Class Form2
             Try
 
 
-                rem2 = 0
+                timePart = 0
                 ' TimeOfDay.ToString gives "hh:mm:ss.fffffff" with no day part. The text before the
                 ' first colon is the 24-hour hour, converted to Integer by assignment.
-                rems = Date.Now.TimeOfDay.ToString()
-                rem2 = rems.Substring(0, rems.IndexOf(":"))
-                rems = rems.Substring(rems.IndexOf(":") + 1)
+                timeText = Date.Now.TimeOfDay.ToString()
+                timePart = timeText.Substring(0, timeText.IndexOf(":"))
+                timeText = timeText.Substring(timeText.IndexOf(":") + 1)
 
 
                 ' The hour stays 24-hour here, so 14:05 draws "14" with the pm image.
-                If rem2 >= 12 Then
+                If timePart >= 12 Then
                     g.DrawImage(My.Resources.pm, New Rectangle(154, 0, 27, 32))
                 Else
                     g.DrawImage(My.Resources.am, New Rectangle(154, 0, 27, 32))
                 End If
 
-                ' Splits a two-digit value into tens and units, so 14 gives 1 and 4. hands is indexed
-                ' by digit and must hold entries 0 through 9.
-                seconddigits = rem2 Mod 10
-                firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(52, 0, 15, 32))
-                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(67, 0, 15, 32))
+                ' Splits a two-digit value into tens and units, so 14 gives 1 and 4. ClockDigits is
+                ' indexed by digit and must hold entries 0 through 9.
+                unitsDigit = timePart Mod 10
+                tensDigit = CInt((timePart - unitsDigit) / 10)
+                g.DrawImage(ClockGraphics.ClockDigits(tensDigit), New Rectangle(52, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(unitsDigit), New Rectangle(67, 0, 15, 32))
 
-                Dim ret As Integer = rems.IndexOf(":")
-                rem2 = rems.Substring(0, rems.IndexOf(":"))
-                rems = rems.Substring(rems.IndexOf(":") + 1)
-                seconddigits = rem2 Mod 10
-                firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(87, 0, 15, 32))
-                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(102, 0, 15, 32))
+                Dim ret As Integer = timeText.IndexOf(":")
+                timePart = timeText.Substring(0, timeText.IndexOf(":"))
+                timeText = timeText.Substring(timeText.IndexOf(":") + 1)
+                unitsDigit = timePart Mod 10
+                tensDigit = CInt((timePart - unitsDigit) / 10)
+                g.DrawImage(ClockGraphics.ClockDigits(tensDigit), New Rectangle(87, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(unitsDigit), New Rectangle(102, 0, 15, 32))
 
                 ' The rest is seconds with a fraction, such as "07.1234567". The invariant culture
                 ' makes "." the decimal point in every locale, and Floor yields 7.
-                rem2 = Math.Floor(Convert.ToSingle(rems, CultureInfo.InvariantCulture))
-                seconddigits = rem2 Mod 10
-                firstdigtis = CInt((rem2 - seconddigits) / 10)
-                g.DrawImage(ClockGraphics.ClockDigits(firstdigtis), New Rectangle(122, 0, 15, 32))
-                g.DrawImage(ClockGraphics.ClockDigits(seconddigits), New Rectangle(137, 0, 15, 32))
+                timePart = Math.Floor(Convert.ToSingle(timeText, CultureInfo.InvariantCulture))
+                unitsDigit = timePart Mod 10
+                tensDigit = CInt((timePart - unitsDigit) / 10)
+                g.DrawImage(ClockGraphics.ClockDigits(tensDigit), New Rectangle(122, 0, 15, 32))
+                g.DrawImage(ClockGraphics.ClockDigits(unitsDigit), New Rectangle(137, 0, 15, 32))
 
-                ' Runs checkforl on its own thread at most once per calendar day, during hour 3.
+                ' Runs UpdateCatalogs on its own thread at most once per calendar day, during hour 3.
                 ' Setting lastchecked to Now blocks further runs until the day changes.
                 If Date.Now.Hour = 3 And lastchecked.Day <> Date.Now.Day Then
-                    Dim eql As New Thread(AddressOf CatalogSearch.UpdateCatalogs)
-                    eql.Start()
+                    Dim updateThread As New Thread(AddressOf CatalogSearch.UpdateCatalogs)
+                    updateThread.Start()
                     lastchecked = Now
                 End If
             Catch
@@ -147,10 +147,10 @@ Public Class Form2
         End SyncLock
 
     End Sub
-    Public Sub loadtime2()
+    Public Sub RunClock()
 
         Dim thortn As Integer = 0
-        Dim holss2 As Integer = 0
+        Dim tickCount As Integer = 0
 
         ' One Graphics is created here and reused on every tick of the loop.
         Dim newG As Graphics = Me.CreateGraphics()
@@ -172,9 +172,9 @@ Public Class Form2
                     Style_Analog(newG)
                 End If
 
-                holss2 += 1
+                tickCount += 1
                 ' The loop sleeps 999 ms, so this forces a collection roughly every 100 seconds.
-                If holss2 Mod 100 = 0 Then
+                If tickCount Mod 100 = 0 Then
                     System.GC.Collect()
                 End If
             Catch
@@ -184,34 +184,34 @@ Public Class Form2
 
     End Sub
 #Region "MOUSE"
-    Private Sub PictureBox2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
+    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
         Me.PictureBox1.Image = My.Resources.settings_icon_enter
 
 
     End Sub
 
-    Private Sub PictureBox2_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseLeave
+    Private Sub PictureBox1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseLeave
         Me.PictureBox1.Image = My.Resources.settings_icon
 
 
     End Sub
 
-    Private Sub PictureBox5_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseEnter
+    Private Sub PictureBox2_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseEnter
         Me.PictureBox2.Image = My.Resources.sleep_icon_enter
 
 
     End Sub
 
-    Private Sub PictureBox5_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseLeave
+    Private Sub PictureBox2_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseLeave
         Me.PictureBox2.Image = My.Resources.sleep_icon
 
     End Sub
 
-    Private Sub PictureBox5_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseDown
+    Private Sub PictureBox2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseDown
         Me.PictureBox2.Image = My.Resources.sleep_icon_click
     End Sub
 
-    Private Sub PictureBox5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseUp
+    Private Sub PictureBox2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseUp
 
         If Not modIndex.BL_DialogOpen = 1 Then
             Form1.HideAll()
@@ -236,13 +236,13 @@ Public Class Form2
     Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
         Try
             If Not BarFlags.nosco And sender.enabled = True Then
-                Dim ct2 As String = TextBox1.Text
+                Dim query As String = TextBox1.Text
                 Form1.frm_preview.FilterBox.Text = ""
-                AppState.QueryText = ct2.ToLower
+                AppState.QueryText = query.ToLower
                 AppState.FilterText = ""
 
                 ' Empty text clears the query state but starts no search.
-                If ct2.Length = 0 Then
+                If query.Length = 0 Then
                     Exit Sub
                 End If
 
@@ -333,7 +333,7 @@ Public Class Form2
             If modWait.ML_Expanded = 0 Then
                 If Form1.Expanded_int = 0 Then
                     modWait.ML_Collapsed = 0
-                    ' shownstate is set before fading in, so repeated enters don't start a second
+                    ' Expanded_int is set before fading in, so repeated enters don't start a second
                     ' fade.
                     Form1.Expanded_int = 1
                     BarView.ShowSearchView(Form1.frm_search)
@@ -359,7 +359,7 @@ Public Class Form2
 
     Protected Overrides Function ProcessTabKey(ByVal forward As Boolean) As Boolean
         If TextBox1.Focused Then
-            ' Tab from the search box moves focus to getinitiated only for these chec2 values.
+            ' Tab from the search box moves focus to the filter box only in these modes.
             If AppState.Mode < 8 Or AppState.Mode = 10 Then
                 Form1.frm_preview.FilterBox.Focus()
             End If
