@@ -22,7 +22,7 @@ Public Class Form1
         InitializeComponent()
     End Sub
 
-    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Lets threads started from this form, such as the animation and index-shaking threads,
         ' touch controls without the cross-thread access exception.
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
@@ -297,7 +297,7 @@ Public Class Form1
                         AppState.QueryText = ""
                         frm_search.TextBox1.Text = ""
                         SearchResult_int = 0
-                        ' Only the first Count_int items are disposed, then the count is reset to
+                        ' Only the first WatcherCount items are disposed, then the count is reset to
                         ' zero.
                         For i = 0 To modIndex.GB_HashIndex.WatcherCount - 1
                             modIndex.GB_HashIndex.Watchers(i).Dispose()
@@ -377,8 +377,8 @@ Public Class Form1
         If Not modFlags.GB_IsIndexing Then
             ' Runs on its own thread so the menu does not block, and only when no indexing is
             ' running.
-            Dim shakeThread As New System.Threading.Thread(AddressOf CatalogSearch.UpdateCatalogs)
-            shakeThread.Start()
+            Dim updateThread As New System.Threading.Thread(AddressOf CatalogSearch.UpdateCatalogs)
+            updateThread.Start()
         End If
     End Sub
 
