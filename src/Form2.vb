@@ -278,12 +278,12 @@ Public Class Form2
                         SearchData.TrackAudio.CurrentPosition = SearchData.TrackAudio.Duration
                     End If
 
-                    Form1.frm_preview.buttload.Abort()
+                    Form1.frm_preview.PlayThread.Abort()
                     Form1.frm_preview.bsw = 0
                     BarFlags.musicplaying = False
                     buttono(Form1.frm_preview, 0)
-                    Form1.frm_preview.getbackgroundbutton().Image = My.Resources.music_background
-                    Form1.frm_preview.getplsButton().Image = My.Resources.play_button
+                    Form1.frm_preview.GetMusicBackground().Image = My.Resources.music_background
+                    Form1.frm_preview.GetPlayButton().Image = My.Resources.play_button
                     Form1.frm_preview.TrackIndex = 0
 
 

@@ -56,7 +56,7 @@ Public Class ResultsScreen
     Public HighlightedTab As PictureBox
     Public HighlightedTabDisabledImage As Bitmap
     ''' <summary>The playing thread, 1 while playing, and the playlist index of the track.</summary>
-    Public buttload As System.Threading.Thread
+    Public PlayThread As System.Threading.Thread
     Public bsw As Integer = 0
     Public TrackIndex As Integer = 0
 
@@ -188,10 +188,10 @@ Public Class ResultsScreen
     Public Function FoldersBar() As PictureBox
         Return categoryBars(6)
     End Function
-    Public Function getbackgroundbutton() As PictureBox
+    Public Function GetMusicBackground() As PictureBox
         Return musicBackground
     End Function
-    Public Function getplsButton() As PictureBox
+    Public Function GetPlayButton() As PictureBox
         Return PlayButton
     End Function
 
@@ -441,9 +441,9 @@ Public Class ResultsScreen
             If TrackIndex >= SearchData.Results.Count Then Exit Sub
             bsw = 1
             BarFlags.musicplaying = True
-            buttload = New System.Threading.Thread(AddressOf PlayTrack)
-            buttload.IsBackground = True
-            buttload.Start(CType(SearchData.Results(TrackIndex), SearchResult))
+            PlayThread = New System.Threading.Thread(AddressOf PlayTrack)
+            PlayThread.IsBackground = True
+            PlayThread.Start(CType(SearchData.Results(TrackIndex), SearchResult))
         Else
             bsw = 0
         End If

@@ -39,8 +39,8 @@ Partial Public Class TabModes
             trackLabel.BringToFront()
         Next
         screen.SpareTrackLabel.Visible = False
-        screen.getbackgroundbutton().Visible = True
-        screen.getbackgroundbutton().SendToBack()
+        screen.GetMusicBackground().Visible = True
+        screen.GetMusicBackground().SendToBack()
         For index = 0 To 14
             screen.TitleLabels(index).Location = New Point(27, 212 + 23 * index)
             screen.TitleLabels(index).Text = ""
