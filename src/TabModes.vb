@@ -20,7 +20,7 @@ Partial Public Class TabModes
                 AppState.QueryText = AppState.MainForm.frm_search.TextBox1.Text
             End If
             If mode = 0 Then
-                AppState.MainForm.frm_preview.VisibleRowCount = CInt(ShowOverview(AppState.MainForm.frm_preview))
+                AppState.MainForm.frm_preview.VisibleRowCount = ShowOverview(AppState.MainForm.frm_preview)
             ElseIf mode > 0 And mode < 8 Then
                 AppState.MainForm.frm_preview.VisibleRowCount = ShowSearchResults(AppState.MainForm.frm_preview)
             ElseIf mode = 8 Then
@@ -30,9 +30,9 @@ Partial Public Class TabModes
             ElseIf mode = 11 Then
                 ShowEncyclopedia(AppState.MainForm.frm_preview)
             ElseIf mode = 12 Then
-                CancelSearch(AppState.MainForm.frm_preview)
+                ShowQuickLaunch(AppState.MainForm.frm_preview)
             End If
-            ' Leaving quick launch undoes CancelSearch: its screen is hidden and the results
+            ' Leaving quick launch undoes ShowQuickLaunch: its screen is hidden and the results
             ' screen is made opaque again.
             If AppState.Mode = 12 And Not mode = 12 Then
                 AppState.MainForm.frm_properties.Opacity = 0
@@ -45,7 +45,7 @@ Partial Public Class TabModes
                 SearchData.bd = 0
             End If
             If mode < 8 Or mode = 10 Then
-                ' Coming from e-mail, encyclopedia or quick launch, CancelSearch may have disabled
+                ' Coming from e-mail, encyclopedia or quick launch, ShowQuickLaunch may have disabled
                 ' the box and filled it with "Quick Launch...", so it is cleared and enabled
                 ' again.
                 If AppState.Mode = 8 Or AppState.Mode > 10 Then
@@ -350,7 +350,7 @@ Partial Public Class TabModes
         screen.DeleteSelectedLabel.Text = "Delete Selected"
     End Sub
 
-    Private Shared Sub CancelSearch(ByVal screen As ResultsScreen)
+    Private Shared Sub ShowQuickLaunch(ByVal screen As ResultsScreen)
         '////////////////////////////////////////////////////////////////////////////
         '//   Cancel The Search
         '////////////////////////////////////////////////////////////////////////////
