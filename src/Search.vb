@@ -2,7 +2,7 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 
 ''' <summary>
 ''' Shared state for one search at a time. Results rows are appended in order, and
-''' Formats.Last_Index is raised after every Add so it always holds the index of the last row.
+''' CatalogSearch.iResultIndex is raised after every Add so it always holds the index of the last row.
 ''' </summary>
 Public Class Search
     Private Shared _thread_matches As Integer
@@ -23,7 +23,7 @@ Public Class Search
         ' search runs is ignored.
         If AppState.IsSearching Then Exit Sub
         AppState.IsSearching = True
-        ' Last_Index starts at -1, so the first added row gets index 0.
+        ' iResultIndex starts at -1, so the first added row gets index 0.
         CatalogSearch.iResultIndex = -1
         For _i As Integer = 0 To Search_Area.Folder_Positions.Count - 1
             Search_Area.Folder_Positions(_i) = -1
@@ -38,64 +38,64 @@ Public Class Search
         SearchData.Results.Clear()
         Status = "Initiating Search."
         _search_query = _search_query.ToLower
-        Dim z As Integer = 0
+        Dim _folder_slot As Integer = 0
         For Each mb As Outlook.MAPIFolder In Search_Area.Selected_Folders
             _match_count = 0
             _thread_matches = 0
-            Dim a As New SearchResult
+            Dim _row As New SearchResult
             ' The folder title is pushed right with spaces until it spans the 208 pixel header
             ' width.
-            a.Title = Pad_Left(mb.Name, 208, _header_font)
+            _row.Title = Pad_Left(mb.Name, 208, _header_font)
             _header_index = CatalogSearch.iResultIndex
 
             ' Only mail and contact folders get a header row; row types 13 and 14 mark those
             ' headers.
             If mb.DefaultItemType = Outlook.OlItemType.olMailItem Then
-                SearchData.Results.Add(a)
+                SearchData.Results.Add(_row)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                a.ItemType = 13
+                _row.ItemType = 13
                 Search_Mails(mb)
             ElseIf mb.DefaultItemType = Outlook.OlItemType.olContactItem Then
-                SearchData.Results.Add(a)
+                SearchData.Results.Add(_row)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                a.ItemType = 14
+                _row.ItemType = 14
                 Search_Contacts(mb)
             Else
                 ' Any other folder, such as a calendar, is not searched and gets no rows.
-                z += 1
+                _folder_slot += 1
                 Continue For
             End If
 
             ' The header row is filled in only after the folder is scanned, because the match
             ' count is known only then.
             If _match_count = 0 Then
-                a = SearchData.Results(_header_index)
-                a.Detail = Pad_Left(("No Results Found"), 219, _small_font)
-                a = New SearchResult
-                a.Title = "  "
-                a.Detail = "__________________________________________"
-                a.ItemType = 19
-                SearchData.Results.Add(a)
+                _row = SearchData.Results(_header_index)
+                _row.Detail = Pad_Left(("No Results Found"), 219, _small_font)
+                _row = New SearchResult
+                _row.Title = "  "
+                _row.Detail = "__________________________________________"
+                _row.ItemType = 19
+                SearchData.Results.Add(_row)
                 CatalogSearch.iResultIndex += 1
                 AppState.HasUpdates = True
             Else
-                a = SearchData.Results(_header_index)
-                a.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
-                a = New SearchResult
-                a.Title = "  "
-                a.Detail = "__________________________________________"
-                a.ItemType = 19
-                SearchData.Results.Add(a)
+                _row = SearchData.Results(_header_index)
+                _row.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
+                _row = New SearchResult
+                _row.Title = "  "
+                _row.Detail = "__________________________________________"
+                _row.ItemType = 19
+                SearchData.Results.Add(_row)
                 CatalogSearch.iResultIndex += 1
                 AppState.HasUpdates = True
             End If
             ' One entry per selected folder, in selection order. Folder_Positions must have at
             ' least as many slots as there are selected folders; slots not reached, and those of
             ' folders that are not searched, keep the -1 set by Start.
-            Search_Area.Folder_Positions(z) = _header_index
-            z += 1
+            Search_Area.Folder_Positions(_folder_slot) = _header_index
+            _folder_slot += 1
         Next
 
         Status = ""
@@ -103,55 +103,55 @@ Public Class Search
     End Sub
 
     Public Shared Sub Search_Contacts(ByVal _mb As Outlook.MAPIFolder)
-        Dim _item As Outlook.Items = _mb.Items
-        Dim _c As Object = _item.GetFirst()
+        Dim _items As Outlook.Items = _mb.Items
+        Dim _c As Object = _items.GetFirst()
 
         ' GetFirst and GetNext walk the folder until Nothing is returned.
         Do While Not _c Is Nothing
             ' Only contacts are searched; a distribution list in the folder is passed over.
             If Not TypeOf _c Is Outlook.ContactItem Then
-                _c = _item.GetNext()
+                _c = _items.GetNext()
                 Continue Do
             End If
             ' Fields are joined without separators, so a query can match across the end of one
             ' field and the start of the next.
-            Dim _s As String = " "
-            _s += _c.FullName
-            _s += _c.CompanyName
-            _s += _c.JobTitle
-            _s += _c.Email1Address
-            _s += _c.Email2Address
-            _s += _c.Email3Address
-            _s += _c.WebPage
-            _s += _c.HomeAddress
-            _s += _c.BusinessAddress
-            _s += _c.NickName
-            _s += _c.HomeTelephoneNumber
-            _s += _c.BusinessTelephoneNumber
-            If PatternFinder.Find(_s, _search_query) <> -1 Then
-                Dim _results As New SearchResult
-                _results.Title = _c.FullName
-                _results.Detail = _c.Email1Address
+            Dim _fields As String = " "
+            _fields += _c.FullName
+            _fields += _c.CompanyName
+            _fields += _c.JobTitle
+            _fields += _c.Email1Address
+            _fields += _c.Email2Address
+            _fields += _c.Email3Address
+            _fields += _c.WebPage
+            _fields += _c.HomeAddress
+            _fields += _c.BusinessAddress
+            _fields += _c.NickName
+            _fields += _c.HomeTelephoneNumber
+            _fields += _c.BusinessTelephoneNumber
+            If PatternFinder.Find(_fields, _search_query) <> -1 Then
+                Dim _res As New SearchResult
+                _res.Title = _c.FullName
+                _res.Detail = _c.Email1Address
                 ' _open splits the key at the first "////" into entry id and store id.
-                _results.Key = _c.EntryID & "////" & _mb.StoreID
-                _results.ItemType = 6 ''In case, folder default item type is contact folder.
-                _results.IsSelected = False
-                SearchData.Results.Add(_results)
+                _res.Key = _c.EntryID & "////" & _mb.StoreID
+                _res.ItemType = 6 ''In case, folder default item type is contact folder.
+                _res.IsSelected = False
+                SearchData.Results.Add(_res)
                 CatalogSearch.iResultIndex += 1
                 AppState.HasUpdates = True
                 _match_count += 1
             End If
-            _c = _item.GetNext()
+            _c = _items.GetNext()
         Loop
     End Sub
 
     Public Shared Sub Search_Mails(ByVal _mb As Outlook.MAPIFolder)
-        Dim _sd_less As Object
+        Dim _stored_count As Object
         Dim _temp_date As String
-        Dim _item As Outlook.Items = _mb.Items
+        Dim _items As Outlook.Items = _mb.Items
 
         ''Find the total number of items in current folder
-        Dim _total_item As Integer = _item.Count
+        Dim _total_item As Integer = _items.Count
         ' An empty folder returns before its index file is created or rewritten.
         If _total_item = 0 Then
             Exit Sub
@@ -173,7 +173,7 @@ Public Class Search
             _fs.Close()
         End If
 
-        _sd_less = _get_item_count(_mailbox_name)
+        _stored_count = _get_item_count(_mailbox_name)
         ' Holds the stored received time as 14 digits, yyyymmddhhmmss, one digit per byte.
         Dim _last_item_in_mb As Byte() = New Byte(13) {}
         _get_last_item(_last_item_in_mb, _mailbox_name)
@@ -181,11 +181,11 @@ Public Class Search
         Dim _fp As New IO.FileStream(_index, IO.FileMode.Open, IO.FileAccess.Read)
         Dim _temp_fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & "_temp.dat", IO.FileMode.Create, IO.FileAccess.ReadWrite)
         Try
-            Dim _s As CatalogWriter
+            Dim _writer As CatalogWriter
             ' The empty header goes in first, so the later header writes at offsets 0 and 5 overwrite
             ' it in place.
             _set_empty_header(_temp_fp)
-            _s = New CatalogWriter(_temp_fp)
+            _writer = New CatalogWriter(_temp_fp)
             ' Records start after the 20-byte header.
             _temp_fp.Seek(20, IO.SeekOrigin.Begin)
             _fp.Seek(20, IO.SeekOrigin.Begin)
@@ -196,18 +196,18 @@ Public Class Search
             AppState.HasUpdates = True
             ' Items are walked from the highest index down. New records go into the temp file before
             ' the old ones are copied in after them.
-            For local_ii As Integer = _total_item To 1 Step -1
+            For _i As Integer = _total_item To 1 Step -1
 
                 ''Read a value from OL to memory
                 Try
-                    Status = "Scanning new items in " & _mb.Name & ". " & _total_item - local_ii & "/" & _total_item
-                    Dim _sender As String = _item.Item(local_ii).SenderEmailAddress
-                    Dim _subject As String = _item.Item(local_ii).Subject
-                    Dim _body As String = _item.Item(local_ii).Body
-                    Dim _local_backward_less As Date = _item.Item(local_ii).ReceivedTime
+                    Status = "Scanning new items in " & _mb.Name & ". " & _total_item - _i & "/" & _total_item
+                    Dim _sender As String = _items.Item(_i).SenderEmailAddress
+                    Dim _subject As String = _items.Item(_i).Subject
+                    Dim _body As String = _items.Item(_i).Body
+                    Dim _received_time As Date = _items.Item(_i).ReceivedTime
 
-                    Dim _sender_date As String = _format(_sender, _local_backward_less.ToShortDateString)
-                    _date_conversion(_date_buffer, _local_backward_less)
+                    Dim _sender_date As String = _format(_sender, _received_time.ToShortDateString)
+                    _date_conversion(_date_buffer, _received_time)
 
                     ''We have already added the item earlier.
                     ''So we terminate the search algorithm.
@@ -221,16 +221,16 @@ Public Class Search
                         ' index.
                         _body_search = _body_search.Replace(Environment.NewLine, "\n\")
                     End If
-                    Dim _total_body As String = _sender & " " & _subject & " " & _body_search & _local_backward_less.ToShortDateString()
+                    Dim _total_body As String = _sender & " " & _subject & " " & _body_search & _received_time.ToShortDateString()
                     _total_body = _total_body.ToLower()
                     ' Each record is six words in this order. The copy loop below reads them back in
                     ' the same order.
-                    _s.WriteLine(_sender_date)
-                    _s.WriteLine(_sender)
-                    _s.WriteLine(_subject)
-                    _s.WriteLine(_body_search)
-                    _s.WriteLine(_item.Item(local_ii).EntryID.ToString())
-                    _s.WriteLine(_mb.StoreID.ToString())
+                    _writer.WriteLine(_sender_date)
+                    _writer.WriteLine(_sender)
+                    _writer.WriteLine(_subject)
+                    _writer.WriteLine(_body_search)
+                    _writer.WriteLine(_items.Item(_i).EntryID.ToString())
+                    _writer.WriteLine(_mb.StoreID.ToString())
 
                     If PatternFinder.Find(_total_body, _search_query) <> -1 Then
                         Dim _res As New SearchResult
@@ -238,12 +238,12 @@ Public Class Search
                         _res.Detail = _sender_date
                         _res.ItemType = 7
                         _res.Sender = _sender
-                        _res.Key = _item.Item(local_ii).EntryID & "////" & _mb.StoreID
+                        _res.Key = _items.Item(_i).EntryID & "////" & _mb.StoreID
                         _res.IsSelected = False
                         SearchData.Results.Add(_res)
                         _thread_matches += 1
 
-                        _temp_date = _local_backward_less.ToShortDateString
+                        _temp_date = _received_time.ToShortDateString
                         CatalogSearch.iResultIndex += 1
                         AppState.HasUpdates = True
                         _match_count += 1
@@ -262,29 +262,29 @@ Public Class Search
             ''If matches then add it else just skip!!.
             _fp.Seek(20, IO.SeekOrigin.Begin)
 
-            Dim _temp_dictionary As New CatalogReader(_fp)
+            Dim _old_reader As New CatalogReader(_fp)
             ' Old records are checked against the query and copied after the new ones, so the index
             ' keeps every item it has seen.
-            Do While Not _temp_dictionary.ReadNext()
+            Do While Not _old_reader.ReadNext()
                 ''Extract the values from the file.
                 Try
-                    Dim _sender_date As String = _temp_dictionary.CurrentEntry()
-                    _temp_dictionary.ReadNext()
-                    Dim _sender As String = _temp_dictionary.CurrentEntry()
-                    _temp_dictionary.ReadNext()
-                    Dim _subject As String = _temp_dictionary.CurrentEntry()
-                    _temp_dictionary.ReadNext()
-                    Dim _body As String = _temp_dictionary.CurrentEntry()
-                    _temp_dictionary.ReadNext()
-                    Dim _entry_id As String = _temp_dictionary.CurrentEntry()
-                    _temp_dictionary.ReadNext()
-                    Dim _store_id As String = _temp_dictionary.CurrentEntry()
-                    _s.WriteLine(_sender_date)
-                    _s.WriteLine(_sender)
-                    _s.WriteLine(_subject)
-                    _s.WriteLine(_body)
-                    _s.WriteLine(_entry_id)
-                    _s.WriteLine(_store_id)
+                    Dim _sender_date As String = _old_reader.CurrentEntry()
+                    _old_reader.ReadNext()
+                    Dim _sender As String = _old_reader.CurrentEntry()
+                    _old_reader.ReadNext()
+                    Dim _subject As String = _old_reader.CurrentEntry()
+                    _old_reader.ReadNext()
+                    Dim _body As String = _old_reader.CurrentEntry()
+                    _old_reader.ReadNext()
+                    Dim _entry_id As String = _old_reader.CurrentEntry()
+                    _old_reader.ReadNext()
+                    Dim _store_id As String = _old_reader.CurrentEntry()
+                    _writer.WriteLine(_sender_date)
+                    _writer.WriteLine(_sender)
+                    _writer.WriteLine(_subject)
+                    _writer.WriteLine(_body)
+                    _writer.WriteLine(_entry_id)
+                    _writer.WriteLine(_store_id)
 
                     Dim _temp_body_text As String = _sender & " " & _subject & " " & _body
                     _temp_body_text = _temp_body_text.ToLower()
@@ -313,9 +313,9 @@ Public Class Search
 
             ' Both reads use the highest index. That item's received time becomes the stop point for
             ' the next scan.
-            Dim _first_search_date As Date = _item.Item(_item.Count).ReceivedTime
+            Dim _first_search_date As Date = _items.Item(_items.Count).ReceivedTime
             _set_header(_temp_fp, _total_item, _first_search_date)
-            Dim _last_search_date As Date = _item.Item(_total_item).ReceivedTime
+            Dim _last_search_date As Date = _items.Item(_total_item).ReceivedTime
             _set_parent_mailbox_header(_temp_fp, _last_search_date)
         Finally
             ' Both streams are closed, also after a failure, before the old file is deleted and the
@@ -511,15 +511,15 @@ Public Class Search
 
     Public Shared Function _get_item_count(ByVal _mailbox_name As String) As Integer
         Dim _fp As New IO.FileStream(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight\mailbox_" & _mailbox_name & ".dat", IO.FileMode.Open, IO.FileAccess.Read)
-        Dim _texuBuf As Byte() = New Byte(4) {}
-        _fp.Read(_texuBuf, 0, 5)
+        Dim _count_digits As Byte() = New Byte(4) {}
+        _fp.Read(_count_digits, 0, 5)
         _fp.Close()
         Dim _num As Integer = 0
         Dim _pow As Integer = 10000
         Dim _i As Integer = 0
         ' Reverses _set_header. For example, the bytes 0,1,2,3,4 give 1234.
         Do While _i <= 4
-            _num += _texuBuf(_i) * _pow
+            _num += _count_digits(_i) * _pow
             _pow = _pow / 10
             _i = _i + 1
         Loop
@@ -529,17 +529,17 @@ Public Class Search
     Public Shared Sub _open(ByVal file_type As Integer, ByRef _source As SearchResult)
         ' Key must contain "////", or the Substring calls throw.
         Dim _index As Short = _source.Key.IndexOf("////")
-        Dim m_obj0 As Object = _source.Key.Substring(0, _index)
-        Dim m_obj1 As Object = _source.Key.Substring(_index + 4)
-        Dim _object As New Outlook.Application
-        Dim _source_namespace As Outlook.NameSpace = _object.GetNamespace("MAPI")
+        Dim _entry_id As String = _source.Key.Substring(0, _index)
+        Dim _store_id As String = _source.Key.Substring(_index + 4)
+        Dim _outlook As New Outlook.Application
+        Dim _source_namespace As Outlook.NameSpace = _outlook.GetNamespace("MAPI")
 
         ' Only type 7 (mail) and type 6 (contact) are opened. Any other type does nothing.
         If file_type = 7 Then
-            Dim _m As Outlook.MailItem = _source_namespace.GetItemFromID(CType(m_obj0, String), m_obj1)
+            Dim _m As Outlook.MailItem = _source_namespace.GetItemFromID(_entry_id, _store_id)
             _m.Display()
         ElseIf file_type = 6 Then
-            Dim _c As Outlook.ContactItem = _source_namespace.GetItemFromID(CType(m_obj0, String), m_obj1)
+            Dim _c As Outlook.ContactItem = _source_namespace.GetItemFromID(_entry_id, _store_id)
             _c.Display()
             Exit Sub
         End If
