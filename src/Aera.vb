@@ -98,13 +98,13 @@ Public Class Aera
     End Function
 
     Private Sub searchpicture_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles searchpicture.Click
-        misc.searchthread1()
+        misc.startlookup()
     End Sub
 
     Private Sub searchbox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles searchbox.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            misc.searchthread1()
+            misc.startlookup()
         End If
     End Sub
 

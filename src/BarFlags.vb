@@ -10,7 +10,7 @@ Module BarFlags
     ''' <summary>
     ''' Shows the player's elapsed time, mm:ss in the digits DigitImages, in its time box ElapsedTimeBox.
     ''' </summary>
-    Public Sub buttono(ByRef player As ResultsScreen, ByVal seconds As Integer)
+    Public Sub ShowElapsedTime(ByRef player As ResultsScreen, ByVal seconds As Integer)
         Dim digits As String = ((seconds \ 60) Mod 100).ToString("00") & (seconds Mod 60).ToString("00")
         Dim time As New Bitmap(36, 14)
         Dim g As Graphics = Graphics.FromImage(time)

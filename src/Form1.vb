@@ -47,17 +47,17 @@ Public Class Form1
             frm_properties.Owner = Me
             frm_properties.Show()
             frm_about.Owner = Me
-            modIndex.BL_ThreadCount = 0
-            modIndex.BL_SearchThreadCount = 0
-            modIndex.BL_IndexAddacount = 0
+            modIndex.BL_ResultsScreenOpen = 0
+            modIndex.BL_QuickLaunchOpen = 0
+            modIndex.BL_ResultsPanelOpen = 0
             SearchResult_int = 0
             ' The hash index collection is created before the config loads and indexes are
             ' collected into it.
-            modIndex.GB_HashIndex = New FileIndexer()
+            modIndex.GB_Indexer = New FileIndexer()
             modConfig.Load_Config()
-            modIndex.Collect_AllIndexes_toHash()
-            modSearch.SearchProc = New modIndex.SearchProcInfo
-            modSearch.IndexProc = New modIndex.SearchProcInfo
+            modIndex.IndexNewDrives()
+            modSearch.SearchProc = New modIndex.AnimationTarget
+            modSearch.AnimatedPanel = New modIndex.AnimationTarget
             frm_search.Opacity = 1
             modWait.ML_Wait_IsRunning = 1
             AppState.MainForm = Me
@@ -115,9 +115,9 @@ Public Class Form1
         Expanded_int = 0
         ' While indexing, the remembered panel is kept so it can be restored later.
         If Not modFlags.GB_IsIndexing Then SearchResult_int = 0
-        If modIndex.BL_IndexAddacount = 1 Then
-            modSearch.IndexProc.TargetHeight = 320
-            modSearch.IndexProc.TargetForm = frm_results
+        If modIndex.BL_ResultsPanelOpen = 1 Then
+            modSearch.AnimatedPanel.TargetHeight = 320
+            modSearch.AnimatedPanel.TargetForm = frm_results
             ' A pending reset is used up here, so the results panel is not restored on the next
             ' expand.
             If modFlags.GB_ResetResults = 1 Then
@@ -128,20 +128,20 @@ Public Class Form1
             End If
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
-        ElseIf modIndex.BL_ThreadCount = 1 Then
-            modSearch.IndexProc.TargetHeight = 567
-            modSearch.IndexProc.TargetForm = frm_preview
+        ElseIf modIndex.BL_ResultsScreenOpen = 1 Then
+            modSearch.AnimatedPanel.TargetHeight = 567
+            modSearch.AnimatedPanel.TargetForm = frm_preview
             LastSearchText = frm_search.TextBox1.Text
             SearchResult_int = 2
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
-        ElseIf modIndex.BL_SearchThreadCount = 1 Then
-            modSearch.IndexProc.TargetHeight = 567
-            modSearch.IndexProc.TargetForm = frm_properties
+        ElseIf modIndex.BL_QuickLaunchOpen = 1 Then
+            modSearch.AnimatedPanel.TargetHeight = 567
+            modSearch.AnimatedPanel.TargetForm = frm_properties
             SearchResult_int = 3
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start()
-        ElseIf modSearch.WaitState = 0 Then
+        ElseIf modSearch.Animating = 0 Then
             If Not modFlags.GB_IsIndexing Then BarView.ShowClockView(frm_search)
         End If
     End Sub
@@ -207,17 +207,17 @@ Public Class Form1
         For i = 1 To 3
             If i <> n Then panels(i - 1).Hide()
         Next
-        modIndex.BL_IndexAddacount = If(n = 1, 1, 0)
-        modIndex.BL_ThreadCount = If(n = 2, 1, 0)
-        modIndex.BL_SearchThreadCount = If(n = 3, 1, 0)
+        modIndex.BL_ResultsPanelOpen = If(n = 1, 1, 0)
+        modIndex.BL_ResultsScreenOpen = If(n = 2, 1, 0)
+        modIndex.BL_QuickLaunchOpen = If(n = 3, 1, 0)
         SearchResult_int = n
         panels(n - 1).Location = New Point(Me.Location.X + 5, Me.Location.Y + 41)
         If Not panels(n - 1).Visible Then
             ' Shown here, at no height, so that the caller can give the focus back to the bar.
             panels(n - 1).Height = 0
             panels(n - 1).Show()
-            modSearch.IndexProc.TargetForm = panels(n - 1)
-            modSearch.IndexProc.TargetHeight = heights(n - 1)
+            modSearch.AnimatedPanel.TargetForm = panels(n - 1)
+            modSearch.AnimatedPanel.TargetHeight = heights(n - 1)
             thrAnimate = New System.Threading.Thread(AddressOf modSearch.AnimateForm)
             thrAnimate.Start(True)
         End If
@@ -299,10 +299,10 @@ Public Class Form1
                         SearchResult_int = 0
                         ' Only the first WatcherCount items are disposed, then the count is reset to
                         ' zero.
-                        For i = 0 To modIndex.GB_HashIndex.WatcherCount - 1
-                            modIndex.GB_HashIndex.Watchers(i).Dispose()
+                        For i = 0 To modIndex.GB_Indexer.WatcherCount - 1
+                            modIndex.GB_Indexer.Watchers(i).Dispose()
                         Next
-                        modIndex.GB_HashIndex.WatcherCount = 0
+                        modIndex.GB_Indexer.WatcherCount = 0
                         ' Deletes only files directly in the folder, not subfolders. Any exception
                         ' stops the remaining steps and is shown.
                         files = System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\insight")

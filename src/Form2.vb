@@ -226,7 +226,7 @@ Public Class Form2
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
         Me.PictureBox1.Image = My.Resources.settings_icon_enter
 
-        If modIndex.BL_IndexAddacount = 0 And Not modIndex.BL_DialogOpen = 1 And Not AppState.IsUpdatingCatalogs Then
+        If modIndex.BL_ResultsPanelOpen = 0 And Not modIndex.BL_DialogOpen = 1 And Not AppState.IsUpdatingCatalogs Then
             Form1.ShowSearchPanel(1)
         End If
 
@@ -262,7 +262,7 @@ Public Class Form2
 
                 ' Switches the view, then returns focus and the caret to the end of the text so
                 ' typing continues.
-                If modIndex.BL_ThreadCount = 0 Then
+                If modIndex.BL_ResultsScreenOpen = 0 Then
                     Form1.ShowSearchPanel(2)
                     Me.Focus()
                     TextBox1.Focus()
@@ -279,9 +279,9 @@ Public Class Form2
                     End If
 
                     Form1.frm_preview.PlayThread.Abort()
-                    Form1.frm_preview.bsw = 0
+                    Form1.frm_preview.IsPlaying = 0
                     BarFlags.musicplaying = False
-                    buttono(Form1.frm_preview, 0)
+                    ShowElapsedTime(Form1.frm_preview, 0)
                     Form1.frm_preview.GetMusicBackground().Image = My.Resources.music_background
                     Form1.frm_preview.GetPlayButton().Image = My.Resources.play_button
                     Form1.frm_preview.TrackIndex = 0
@@ -290,7 +290,7 @@ Public Class Form2
                 End If
 
 
-                Form1.frm_preview.bsw = 0
+                Form1.frm_preview.IsPlaying = 0
 
             End If
 
@@ -309,7 +309,7 @@ Public Class Form2
                     area = Form1.ClientRectangle
                     ' Hides only when the cursor is also outside the main window. modWait.ML_Collapsed
                     ' stays 1 until MouseEnter resets it, so this runs once per exit.
-                    If Not Form1.PointerOnBar() And modSearch.WaitState = 0 And Not AppState.Mode = 12 Then
+                    If Not Form1.PointerOnBar() And modSearch.Animating = 0 And Not AppState.Mode = 12 Then
                         modWait.ML_Collapsed = 1
                         modWait.ML_Expanded = 0
                         If Not BarFlags.keepvisible Then

@@ -11,7 +11,7 @@ Public Class Form6
     ''' Fifteen labels, 0 to 14. Indexes 0 to 8 hold music tags and 9 to 14 hold movie details.
     ''' </summary>
     Dim label(14) As Label
-    Public textthread5 As Thread = New Thread(AddressOf Me.threadtext)
+    Public textthread As Thread = New Thread(AddressOf Me.threadtext)
     Public threadmainsong As Thread
     Dim form6label(1) As Label
     Dim sreader2 As StreamReader
@@ -229,16 +229,16 @@ Public Class Form6
         Me.cleartextlabels()
         ' Aborts any earlier reader thread first and waits until it has closed its file, so only
         ' one thread uses sreader2 and filestream2.
-        If Me.textthread5.IsAlive Then
-            Me.textthread5.Abort()
-            Me.textthread5.Join()
+        If Me.textthread.IsAlive Then
+            Me.textthread.Abort()
+            Me.textthread.Join()
         End If
         Try
             Me.filestream2 = New IO.FileStream(str, FileMode.Open, FileAccess.Read)
             Me.sreader2 = New StreamReader(Me.filestream2)
 
-            Me.textthread5 = New Threading.Thread(AddressOf threadtext)
-            Me.textthread5.Start()
+            Me.textthread = New Threading.Thread(AddressOf threadtext)
+            Me.textthread.Start()
             Me.timer1.Start()
         Catch
             Me.Label1.Visible = True
@@ -359,9 +359,9 @@ Public Class Form6
         End If
     End Sub
     Public Sub musicpreview(ByVal str As String, ByVal extension As String)
-        ' Zeroing flagdata ends the wait loop of any loadmusic thread still playing the previous
+        ' Zeroing previewplaying ends the wait loop of any loadmusic thread still playing the previous
         ' song.
-        dataentry.flagdata = 0
+        dataentry.previewplaying = 0
         Me.previewback()
         Me.musicback()
         Me.BackgroundImage = My.Resources.music_backdrop
@@ -423,8 +423,8 @@ Public Class Form6
 
             ' Set only after Play succeeds. Playback continues until the preview hides, the app
             ' stops, or the next musicpreview zeroes this flag.
-            dataentry.flagdata = 1
-            While AppState.ShowPreview And AppState.IsRunning And dataentry.flagdata = 1
+            dataentry.previewplaying = 1
+            While AppState.ShowPreview And AppState.IsRunning And dataentry.previewplaying = 1
                 Thread.Sleep(2)
             End While
             If Not IsNothing(actualaudio) Then

@@ -57,7 +57,7 @@ Public Class ResultsScreen
     Public HighlightedTabDisabledImage As Bitmap
     ''' <summary>The playing thread, 1 while playing, and the playlist index of the track.</summary>
     Public PlayThread As System.Threading.Thread
-    Public bsw As Integer = 0
+    Public IsPlaying As Integer = 0
     Public TrackIndex As Integer = 0
 
     ''' <summary>The row refresh thread; it runs while StopRowRefresh is 0.</summary>
@@ -437,15 +437,15 @@ Public Class ResultsScreen
     ''' Plays the chosen track, or stops the one playing.
     ''' </summary>
     Private Sub PlayButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PlayButton.Click
-        If bsw = 0 Then
+        If IsPlaying = 0 Then
             If TrackIndex >= SearchData.Results.Count Then Exit Sub
-            bsw = 1
+            IsPlaying = 1
             BarFlags.musicplaying = True
             PlayThread = New System.Threading.Thread(AddressOf PlayTrack)
             PlayThread.IsBackground = True
             PlayThread.Start(CType(SearchData.Results(TrackIndex), SearchResult))
         Else
-            bsw = 0
+            IsPlaying = 0
         End If
     End Sub
 
@@ -454,9 +454,9 @@ Public Class ResultsScreen
         Try
             SearchData.TrackAudio = New Microsoft.DirectX.AudioVideoPlayback.Audio(track.Folder & track.Title)
             SearchData.TrackAudio.Play()
-            Do While bsw = 1 And SearchData.TrackAudio.Playing And AppState.IsRunning
+            Do While IsPlaying = 1 And SearchData.TrackAudio.Playing And AppState.IsRunning
                 Me.Invoke(New MethodInvoker(Sub()
-                                                buttono(Me, CInt(Math.Floor(SearchData.TrackAudio.CurrentPosition)))
+                                                ShowElapsedTime(Me, CInt(Math.Floor(SearchData.TrackAudio.CurrentPosition)))
                                                 musicBackground.Image = FrameImages(frame Mod 12)
                                             End Sub))
                 frame += 1
@@ -465,10 +465,10 @@ Public Class ResultsScreen
             SearchData.TrackAudio.Stop()
         Catch
         End Try
-        bsw = 0
+        IsPlaying = 0
         BarFlags.musicplaying = False
         Me.Invoke(New MethodInvoker(Sub()
-                                        buttono(Me, 0)
+                                        ShowElapsedTime(Me, 0)
                                         musicBackground.Image = My.Resources.music_background
                                     End Sub))
     End Sub

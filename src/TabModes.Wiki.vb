@@ -7,17 +7,17 @@ Partial Public Class TabModes
     ''' </summary>
     Private Shared Sub ShowEncyclopedia(ByRef screen As ResultsScreen)
         HideAllControls(screen)
-        StopSearchThread(screen)
+        StopRowRefreshThread(screen)
         For Each tab As PictureBox In New PictureBox() {screen.SearchTab, screen.MailTab, screen.MusicTab, screen.EncyclopediaTab, screen.QuickLaunchTab}
             tab.Visible = True
             tab.Enabled = True
         Next
-        If IsNothing(misc.firefox) Then
-            misc.firefox = New Aera
-            misc.firefox.Location = New Point(0, 0)
-            screen.Controls.Add(misc.firefox)
+        If IsNothing(misc.encyclopedia) Then
+            misc.encyclopedia = New Aera
+            misc.encyclopedia.Location = New Point(0, 0)
+            screen.Controls.Add(misc.encyclopedia)
         End If
-        misc.firefox.Visible = True
-        misc.firefox.Enabled = True
+        misc.encyclopedia.Visible = True
+        misc.encyclopedia.Enabled = True
     End Sub
 End Class

@@ -290,7 +290,7 @@ Partial Public Class TabModes
         MusicPlayer.DrawVolumeBar(screen)
         '// And update quick launch screen
         AppState.ShowPreview = False
-        buttono(screen, 0)
+        ShowElapsedTime(screen, 0)
 
         screen.TabBackground.Visible = True
         screen.TabBackground.Enabled = True
@@ -306,7 +306,7 @@ Partial Public Class TabModes
         Next
     End Sub
 
-    Public Shared Sub StopSearchThread(ByRef screen As ResultsScreen)
+    Public Shared Sub StopRowRefreshThread(ByRef screen As ResultsScreen)
         ' The reference is cleared whether or not the thread was still alive, and the flags are
         ' reset even when no thread exists.
         If Not IsNothing(screen.RowRefreshThread) Then

@@ -10,7 +10,7 @@ Module dataentry
     ''' <summary>
     ''' 1 while Form6.loadmusic plays a preview; setting it to 0 ends that preview.
     ''' </summary>
-    Public flagdata As Integer
+    Public previewplaying As Integer
     Public song As String = ""
     Public album As String = ""
     Public year As String = ""

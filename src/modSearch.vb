@@ -2,32 +2,32 @@
 ''' Grows and shrinks the panels under the bar.
 ''' </summary>
 Module modSearch
-    Public SearchProc As modIndex.SearchProcInfo
-    Public IndexProc As modIndex.SearchProcInfo
+    Public SearchProc As modIndex.AnimationTarget
+    Public AnimatedPanel As modIndex.AnimationTarget
     ''' <summary>1 while a panel is being animated.</summary>
-    Public WaitState As Integer = 0
+    Public Animating As Integer = 0
 
     ''' <summary>
-    ''' The panel of IndexProc grows to TargetHeight when grow is True (ShowSearchPanel);
+    ''' The panel of AnimatedPanel grows to TargetHeight when grow is True (ShowSearchPanel);
     ''' otherwise (Collapse) it shrinks from where it stands and hides, also while it is still
     ''' growing, and the bar goes back to its clock view when the pointer has left it. A growing
     ''' panel stops as soon as a later animation has started (Form1.thrAnimate is then that one),
     ''' also one whose thread ran first, and then leaves the panel to it.
     ''' </summary>
     Public Sub AnimateForm(ByVal grow As Object)
-        Dim target As Form = IndexProc.TargetForm
-        Dim height As Integer = IndexProc.TargetHeight
+        Dim target As Form = AnimatedPanel.TargetForm
+        Dim height As Integer = AnimatedPanel.TargetHeight
         Dim size As Integer
-        WaitState = 1
+        Animating = 1
         Try
             If Not grow Then
                 For size = target.Height To 0 Step -height \ 8
                     SetHeight(target, size)
                 Next
                 target.Invoke(New MethodInvoker(AddressOf target.Hide))
-                If target Is AppState.MainForm.frm_results Then modIndex.BL_IndexAddacount = 0
-                If target Is AppState.MainForm.frm_preview Then modIndex.BL_ThreadCount = 0
-                If target Is AppState.MainForm.frm_properties Then modIndex.BL_SearchThreadCount = 0
+                If target Is AppState.MainForm.frm_results Then modIndex.BL_ResultsPanelOpen = 0
+                If target Is AppState.MainForm.frm_preview Then modIndex.BL_ResultsScreenOpen = 0
+                If target Is AppState.MainForm.frm_properties Then modIndex.BL_QuickLaunchOpen = 0
                 If modWait.ML_Collapsed = 1 Then AppState.MainForm.Invoke(New MethodInvoker(AddressOf CollapseBar))
             Else
                 Dim opening As System.Threading.Thread = System.Threading.Thread.CurrentThread
@@ -41,7 +41,7 @@ Module modSearch
             End If
         Catch
         End Try
-        WaitState = 0
+        Animating = 0
     End Sub
 
     Private Sub CollapseBar()

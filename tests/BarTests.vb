@@ -12,13 +12,13 @@ Public Class BarFixture
         Bar.Show()
         BarTests.Pump(Function() Not Bar.frm_preview.Visible)
         ' The program's own indexer would write the other tests' files into the catalogs meanwhile.
-        modIndex.GB_HashIndex.StopIndexing()
+        modIndex.GB_Indexer.StopIndexing()
         ' Its sweep of the home folder ends with it: the drive joins the drive table now, not while
         ' another test reads that table.
-        modIndex.GB_HashIndex.PendingCount = modIndex.GB_HashIndex.ProcessedCount
+        modIndex.GB_Indexer.PendingCount = modIndex.GB_Indexer.ProcessedCount
         BarTests.Pump(Function() Not modFlags.GB_IsIndexing)
-        For i As Integer = 0 To modIndex.GB_HashIndex.WatcherCount - 1
-            modIndex.GB_HashIndex.Watchers(i).Dispose()
+        For i As Integer = 0 To modIndex.GB_Indexer.WatcherCount - 1
+            modIndex.GB_Indexer.Watchers(i).Dispose()
         Next
     End Sub
 
@@ -62,19 +62,19 @@ Public Class BarTests
         BarView.ShowSearchView(bar.frm_search)
         bar.ShowSearchPanel(1)
         Pump(Function() bar.frm_results.Height = 320)
-        Assert.Equal(1, modIndex.BL_IndexAddacount)
+        Assert.Equal(1, modIndex.BL_ResultsPanelOpen)
         ' Typing opens the results screen in place of the settings.
         bar.frm_search.TextBox1.Text = "zz"
         Pump(Function() Not CatalogSearch.SearchThread.IsAlive)
         Pump(Function() bar.frm_preview.Height = 636)
         Assert.False(bar.frm_results.Visible)
-        Assert.Equal({0, 1}, {modIndex.BL_IndexAddacount, modIndex.BL_ThreadCount})
+        Assert.Equal({0, 1}, {modIndex.BL_ResultsPanelOpen, modIndex.BL_ResultsScreenOpen})
         Assert.Equal(New Point(645, 41), bar.frm_preview.Location)
         modWait.ML_Collapsed = 1
         bar.Collapse()
         Pump(Function() Not bar.frm_preview.Visible)
         Assert.Equal(2, bar.SearchResult_int)
-        Assert.Equal(0, modIndex.BL_ThreadCount)
+        Assert.Equal(0, modIndex.BL_ResultsScreenOpen)
         Pump(Function() BarView.ClockViewShown = 1)
         Assert.Equal(1, BarView.ClockViewShown)
         modWait.ML_Collapsed = 0
@@ -182,7 +182,7 @@ Public Class BarTests
         Assert.Empty(System.IO.Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "/insight"))
         Assert.Empty(SearchData.Results)
         Assert.Equal(0, SearchData.Drives.Count)
-        Assert.Equal(0, modIndex.GB_HashIndex.WatcherCount)
+        Assert.Equal(0, modIndex.GB_Indexer.WatcherCount)
     End Sub
 
     <Fact>
@@ -202,11 +202,11 @@ Public Class BarTests
         GetType(ResultsScreen).GetMethod("PlayButton_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(screen, {Nothing, EventArgs.Empty})
         Pump(Function() Not IsNothing(SearchData.TrackAudio) AndAlso SearchData.TrackAudio.CurrentPosition >= 1)
         Assert.True(BarFlags.musicplaying And SearchData.TrackAudio.Playing)
-        Assert.Equal(1, screen.bsw)
+        Assert.Equal(1, screen.IsPlaying)
         bar.frm_search.TextBox1.Text = "stop"
         Pump(Function() Not BarFlags.musicplaying And Not CatalogSearch.SearchThread.IsAlive)
         Assert.False(SearchData.TrackAudio.Playing)
-        Assert.Equal(0, screen.bsw)
+        Assert.Equal(0, screen.IsPlaying)
         ' The playlist is written as the paths of its tracks.
         SearchData.Results.Clear()
         SearchData.Results.Add(track)
@@ -224,7 +224,7 @@ Public Class BarTests
             GetType(Form2).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(search, {search, EventArgs.Empty})
             Assert.Equal(If(handler.EndsWith("Enter"), 1, 0), bar.Expanded_int)
         Next
-        Pump(Function() modSearch.WaitState = 0)
+        Pump(Function() modSearch.Animating = 0)
     End Sub
 
     <Fact>
@@ -236,9 +236,9 @@ Public Class BarTests
         bar.ShowSearchPanel(1)
         Dim opening As System.Threading.Thread = bar.thrAnimate
         GetType(frmResults).GetMethod("frmResults_MouseLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar.frm_results, {bar.frm_results, EventArgs.Empty})
-        Pump(Function() Not bar.frm_results.Visible And modSearch.WaitState = 0 And Not opening.IsAlive)
+        Pump(Function() Not bar.frm_results.Visible And modSearch.Animating = 0 And Not opening.IsAlive)
         Assert.False(bar.frm_results.Visible)
-        Assert.Equal({0, 0, 1}, {modIndex.BL_IndexAddacount, bar.Expanded_int, BarView.ClockViewShown})
+        Assert.Equal({0, 0, 1}, {modIndex.BL_ResultsPanelOpen, bar.Expanded_int, BarView.ClockViewShown})
         modWait.ML_Collapsed = 0
     End Sub
 

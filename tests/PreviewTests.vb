@@ -90,7 +90,7 @@ Public Class PreviewTests
         ' The next preview stops the reader while it waits, and its file is closed.
         Preview.textpreview(At("missing.txt"))
         System.IO.File.Open(At("a.txt"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
-        Preview.textthread5.Join()
+        Preview.textthread.Join()
     End Sub
 
     <Fact>
