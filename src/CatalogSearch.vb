@@ -230,7 +230,7 @@ Friend Module CatalogSearch
         Dim iIndex As Integer = 1
         Dim pItem As DictionaryEntry
 
-        Dim iMatches As Integer
+        Dim x As Integer
         Dim iCurrID As Integer
         Dim iParentID As Integer
         Dim iTries As Integer
@@ -241,7 +241,7 @@ Friend Module CatalogSearch
         Dim reader As CatalogReader
 
         iCurrID = 0
-        iMatches = 0
+        x = 0
         iParentID = -1
 
         iResultIndex = -1
@@ -276,7 +276,7 @@ Friend Module CatalogSearch
                 If sbTmp(0) = "#" Then
                     sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                 ElseIf MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
-                    iMatches = iMatches + 1
+                    x = x + 1
 
                     Result = New SearchResult()
 
@@ -321,7 +321,7 @@ Friend Module CatalogSearch
     End Sub
 
     Public Sub SearchCatalog(ByVal iIndex As Integer)
-        Dim iBytesConsumed As Integer
+        Dim x As Integer
 
         ' AppState.Mode counts from 1 and sCatalogFiles from 0, so AppState.Mode 7 reads index 6, the folder catalog.
         iIndex = iIndex - 1
@@ -332,13 +332,13 @@ Friend Module CatalogSearch
         Dim sbTmp As New Text.StringBuilder
         Dim sCurrDir As String = ""
 
-        Dim iRowCount As Integer
+        Dim y As Integer
         Dim z As Integer
 
         Dim reader As CatalogReader
 
-        iBytesConsumed = 0
-        iRowCount = 0
+        x = 0
+        y = 0
         z = -1
 
         Dim Result As New SearchResult
@@ -348,10 +348,10 @@ Friend Module CatalogSearch
         ' here. Its results are appended, and "No Results Found" appears only when both catalogs
         ' are empty.
         If Not iIndex = 2 Then
-            iRowCount = 0
+            y = 0
             iResultIndex = -1
         Else
-            iRowCount = iResultIndex + 1
+            y = iResultIndex + 1
         End If
 
         ShowResultBar(iIndex)
@@ -377,7 +377,7 @@ Friend Module CatalogSearch
 
             reader = New CatalogReader(CatalogStream)
 
-            iBytesConsumed = 0
+            x = 0
 
             While Not reader.ReadNext() And Not AppState.StopRequested
                 sbTmp.Length = 0
@@ -397,7 +397,7 @@ Friend Module CatalogSearch
 
                             If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
 
-                                iRowCount = iRowCount + 1
+                                y = y + 1
 
                                 Result = New SearchResult()
 
@@ -421,7 +421,7 @@ Friend Module CatalogSearch
                     ' Unlike the overview, entries here are listed without checking that the file
                     ' still exists.
                     If MatchesName(sbTmp) = 1 And MatchesFilter(sbTmp, sCurrDir) = 1 Then
-                        iRowCount = iRowCount + 1
+                        y = y + 1
 
                         Result = New SearchResult()
 
@@ -447,7 +447,7 @@ Friend Module CatalogSearch
                         End If
                     End If
                 End If
-                iBytesConsumed = reader.BytesConsumed()
+                x = reader.BytesConsumed()
             End While
 
             SearchData.SeenPaths.Clear()
@@ -462,7 +462,7 @@ Friend Module CatalogSearch
         ' Index 1 adds no placeholder; its recursive call for index 2 decides whether one is
         ' needed.
         If Not iIndex = 1 Then
-            If iRowCount = 0 Then
+            If y = 0 Then
                 Result = New SearchResult
                 Result.Title = "No Results Found"
                 Result.Folder = ""
@@ -483,14 +483,14 @@ Friend Module CatalogSearch
 
     ''' <summary>
     ''' Lists at most two rows per category for indexes 0 to 6. It pads with a "No Results Found"
-    ''' row and spacers so each block is two rows. Index 1 neither resets iRowCount nor pads, so its rows
+    ''' row and spacers so each block is two rows. Index 1 neither resets y nor pads, so its rows
     ''' and index 2's share one two-row block.
     ''' </summary>
     Public Sub SearchOverview()
         Dim pItem As DictionaryEntry
 
-        Dim iBytesConsumed As Integer
-        Dim iRowCount As Integer
+        Dim x As Integer
+        Dim y As Integer
         Dim iParentID As Integer
         Dim iTries As Integer
 
@@ -500,8 +500,8 @@ Friend Module CatalogSearch
         Dim Current As SearchResult
         Dim reader As CatalogReader
 
-        iBytesConsumed = 0
-        iRowCount = 0
+        x = 0
+        y = 0
         iParentID = -1
 
 
@@ -515,7 +515,7 @@ Friend Module CatalogSearch
             Current = New SearchResult
             AppState.HasUpdates = True
 
-            If Not i = 2 Then iRowCount = 0
+            If Not i = 2 Then y = 0
 
             ShowResultBar(i)
 
@@ -540,12 +540,12 @@ Friend Module CatalogSearch
 
                 reader = New CatalogReader(CatalogStream)
 
-                iBytesConsumed = CInt(CatalogStream.Position)
+                x = CInt(CatalogStream.Position)
 
                 While Not reader.ReadNext() And Not AppState.StopRequested
                     ' Reaching two rows closes the file and leaves the drive loop, so the
                     ' remaining drives of this category are not read.
-                    If iRowCount = 2 Then
+                    If y = 2 Then
                         CatalogStream.Close()
                         Exit For
                     End If
@@ -576,7 +576,7 @@ Friend Module CatalogSearch
                                         SearchData.Results.Add(Current)
 
                                         iResultIndex = iResultIndex + 1
-                                        iRowCount = iRowCount + 1
+                                        y = y + 1
                                     End If
                                 End If
                             End If
@@ -609,7 +609,7 @@ Friend Module CatalogSearch
                                         Current.IsSelected = False
                                         SearchData.Results.Add(Current)
                                         iResultIndex = iResultIndex + 1
-                                        iRowCount = iRowCount + 1
+                                        y = y + 1
 
                                         AppState.HasUpdates = True
                                     End If
@@ -618,7 +618,7 @@ Friend Module CatalogSearch
                         End If
                     End If
 
-                    iBytesConsumed = reader.BytesConsumed()
+                    x = reader.BytesConsumed()
                 End While
 
                 SearchData.SeenPaths.Clear()
@@ -628,10 +628,10 @@ Friend Module CatalogSearch
                 If AppState.StopRequested = True Then Exit For
             Next
 
-            ' AddSpacer raises iRowCount, so an empty category ends as placeholder plus spacer and a
+            ' AddSpacer raises y, so an empty category ends as placeholder plus spacer and a
             ' one-row category gains one spacer; both fill two rows.
             If Not i = 1 Then
-                If iRowCount = 0 Then
+                If y = 0 Then
                     Current = New SearchResult
                     Current.Title = "No Results Found"
                     Current.Folder = ""
@@ -643,10 +643,10 @@ Friend Module CatalogSearch
                     iResultIndex = iResultIndex + 1
                     AppState.HasUpdates = True
 
-                    AddSpacer(iRowCount)
+                    AddSpacer(y)
 
-                ElseIf iRowCount = 1 Then
-                    AddSpacer(iRowCount)
+                ElseIf y = 1 Then
+                    AddSpacer(y)
 
                 End If
 
@@ -665,13 +665,13 @@ Friend Module CatalogSearch
     ''' handed a copy, as it lowers the text it is given, so the name keeps its case.
     ''' </summary>
     Public Sub SplitEntry(ByRef sEntry As String, ByRef sName As String, ByRef sExtra As String)
-        Dim iPos As Short
+        Dim x As Short
 
-        iPos = PatternFinder.Find((sEntry), "::")
+        x = PatternFinder.Find((sEntry), "::")
 
-        If Not iPos = -1 Then
-            sName = sEntry.Substring(0, iPos)
-            sExtra = sEntry.Substring(iPos + 2)
+        If Not x = -1 Then
+            sName = sEntry.Substring(0, x)
+            sExtra = sEntry.Substring(x + 2)
         End If
 
     End Sub
@@ -798,8 +798,8 @@ Friend Module CatalogSearch
     Public Sub UpdateCatalogs()
         Dim sw As New Stopwatch()
 
-        Dim sName As String
-        Dim sExtra As String
+        Dim x As String
+        Dim y As String
 
         Dim pItem As DictionaryEntry
 
@@ -889,8 +889,8 @@ Friend Module CatalogSearch
                                 sCurrDir = sbTmp.ToString(1, sbTmp.Length - 1)
                                 tempWriter.WriteLine(sbTmp.ToString)
                             Else
-                                SplitEntry(sbTmp.ToString, sName, sExtra)
-                                If File.Exists(sCurrDir & sName) Then
+                                SplitEntry(sbTmp.ToString, x, y)
+                                If File.Exists(sCurrDir & x) Then
                                     tempWriter.WriteLine(sbTmp.ToString)
                                 End If
                             End If

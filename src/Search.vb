@@ -38,64 +38,64 @@ Public Class Search
         SearchData.Results.Clear()
         Status = "Initiating Search."
         _search_query = _search_query.ToLower
-        Dim _folder_slot As Integer = 0
+        Dim z As Integer = 0
         For Each mb As Outlook.MAPIFolder In Search_Area.Selected_Folders
             _match_count = 0
             _thread_matches = 0
-            Dim _row As New SearchResult
+            Dim a As New SearchResult
             ' The folder title is pushed right with spaces until it spans the 208 pixel header
             ' width.
-            _row.Title = Pad_Left(mb.Name, 208, _header_font)
+            a.Title = Pad_Left(mb.Name, 208, _header_font)
             _header_index = CatalogSearch.iResultIndex
 
             ' Only mail and contact folders get a header row; row types 13 and 14 mark those
             ' headers.
             If mb.DefaultItemType = Outlook.OlItemType.olMailItem Then
-                SearchData.Results.Add(_row)
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                _row.ItemType = 13
+                a.ItemType = 13
                 Search_Mails(mb)
             ElseIf mb.DefaultItemType = Outlook.OlItemType.olContactItem Then
-                SearchData.Results.Add(_row)
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 _header_index = CatalogSearch.iResultIndex
-                _row.ItemType = 14
+                a.ItemType = 14
                 Search_Contacts(mb)
             Else
                 ' Any other folder, such as a calendar, is not searched and gets no rows.
-                _folder_slot += 1
+                z += 1
                 Continue For
             End If
 
             ' The header row is filled in only after the folder is scanned, because the match
             ' count is known only then.
             If _match_count = 0 Then
-                _row = SearchData.Results(_header_index)
-                _row.Detail = Pad_Left(("No Results Found"), 219, _small_font)
-                _row = New SearchResult
-                _row.Title = "  "
-                _row.Detail = "__________________________________________"
-                _row.ItemType = 19
-                SearchData.Results.Add(_row)
+                a = SearchData.Results(_header_index)
+                a.Detail = Pad_Left(("No Results Found"), 219, _small_font)
+                a = New SearchResult
+                a.Title = "  "
+                a.Detail = "__________________________________________"
+                a.ItemType = 19
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 AppState.HasUpdates = True
             Else
-                _row = SearchData.Results(_header_index)
-                _row.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
-                _row = New SearchResult
-                _row.Title = "  "
-                _row.Detail = "__________________________________________"
-                _row.ItemType = 19
-                SearchData.Results.Add(_row)
+                a = SearchData.Results(_header_index)
+                a.Detail = Pad_Left(("Found " & _match_count & " results"), 219, _small_font)
+                a = New SearchResult
+                a.Title = "  "
+                a.Detail = "__________________________________________"
+                a.ItemType = 19
+                SearchData.Results.Add(a)
                 CatalogSearch.iResultIndex += 1
                 AppState.HasUpdates = True
             End If
             ' One entry per selected folder, in selection order. Folder_Positions must have at
             ' least as many slots as there are selected folders; slots not reached, and those of
             ' folders that are not searched, keep the -1 set by Start.
-            Search_Area.Folder_Positions(_folder_slot) = _header_index
-            _folder_slot += 1
+            Search_Area.Folder_Positions(z) = _header_index
+            z += 1
         Next
 
         Status = ""

@@ -12,12 +12,12 @@ Partial Public Class TabModes
             tab.Visible = True
             tab.Enabled = True
         Next
-        If IsNothing(misc.encyclopedia) Then
-            misc.encyclopedia = New Aera
-            misc.encyclopedia.Location = New Point(0, 0)
-            screen.Controls.Add(misc.encyclopedia)
+        If IsNothing(misc.encyclopediascreen) Then
+            misc.encyclopediascreen = New Aera
+            misc.encyclopediascreen.Location = New Point(0, 0)
+            screen.Controls.Add(misc.encyclopediascreen)
         End If
-        misc.encyclopedia.Visible = True
-        misc.encyclopedia.Enabled = True
+        misc.encyclopediascreen.Visible = True
+        misc.encyclopediascreen.Enabled = True
     End Sub
 End Class

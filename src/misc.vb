@@ -1,9 +1,9 @@
 ''' <summary>
-''' Holds all search state in Shared fields, so every search writes the same fields. The encyclopedia
+''' Holds all search state in Shared fields, so every search writes the same fields. The encyclopediascreen
 ''' form must be assigned before any method here is called.
 ''' </summary>
 Public Class misc
-    Public Shared encyclopedia As Aera
+    Public Shared encyclopediascreen As Aera
     Private Shared searchthreadcontent As System.Threading.Thread
     Private Shared graphicsthread As System.Threading.Thread
     Private Shared query As String
@@ -28,15 +28,15 @@ Public Class misc
         Dim curimage As Integer = 0
 
         While constant.isreading And AppState.IsRunning
-            encyclopedia.searchbutton().Image = encyclopedia.Searchimagearray(curimage)
+            encyclopediascreen.searchbutton().Image = encyclopediascreen.Searchimagearray(curimage)
             curimage += 1
             curimage = curimage Mod 12
             System.Threading.Thread.Sleep(80)
         End While
 
-        encyclopedia.searchbutton().Location = New Point(195, 26)
-        encyclopedia.searchbutton().Size = New System.Drawing.Size(62, 26)
-        encyclopedia.searchbutton().Image = My.Resources.wiki_search_button
+        encyclopediascreen.searchbutton().Location = New Point(195, 26)
+        encyclopediascreen.searchbutton().Size = New System.Drawing.Size(62, 26)
+        encyclopediascreen.searchbutton().Image = My.Resources.wiki_search_button
     End Sub
 
     Public Shared Sub runlookup()
@@ -56,33 +56,33 @@ Public Class misc
         ' showarticle then skips past every table before reading paragraphs.
         NemoGraph = 0
         tsize = 16
-        encyclopedia.Result(0).Font = New Font("Arial", 15.75)
+        encyclopediascreen.Result(0).Font = New Font("Arial", 15.75)
         constant.isreading = True
 
         ' The button is resized and given its first frame before this thread starts, so the
         ' animation runs on the enlarged button.
         graphicsthread = New System.Threading.Thread(AddressOf animatebutton)
 
-        encyclopedia.searchbutton().Image = encyclopedia.Searchimagearray(0)
-        encyclopedia.searchbutton().Size = New System.Drawing.Size(94, 34)
-        encyclopedia.searchbutton().Location = New Point(215, 26)
+        encyclopediascreen.searchbutton().Image = encyclopediascreen.Searchimagearray(0)
+        encyclopediascreen.searchbutton().Size = New System.Drawing.Size(94, 34)
+        encyclopediascreen.searchbutton().Location = New Point(215, 26)
 
         graphicsthread.Start()
 
-        encyclopedia.Result(0).Visible = False
-        encyclopedia.Result(1).Visible = False
-        encyclopedia.Result(2).Visible = False
-        encyclopedia.Result(3).Visible = False
-        encyclopedia.Result(4).Visible = False
-        encyclopedia.errormessage.Visible = False
-        encyclopedia.thumbnail.Size = New Size(0, 0)
+        encyclopediascreen.Result(0).Visible = False
+        encyclopediascreen.Result(1).Visible = False
+        encyclopediascreen.Result(2).Visible = False
+        encyclopediascreen.Result(3).Visible = False
+        encyclopediascreen.Result(4).Visible = False
+        encyclopediascreen.errormessage.Visible = False
+        encyclopediascreen.thumbnail.Size = New Size(0, 0)
         content = ""
         read = ""
         extract = ""
         position = 0
 
         sw = New Stopwatch
-        searchterm = encyclopedia.searchbox.Text.ToLower()
+        searchterm = encyclopediascreen.searchbox.Text.ToLower()
 
         ' The term is escaped for the query, its spaces given as "+".
         searchterm = Uri.EscapeDataString(searchterm).Replace("%20", "+")
@@ -100,7 +100,7 @@ Public Class misc
                 mywebresponse = myhttp.GetResponse()
             Catch
                 ' Clearing isreading here also ends the animation loop in animatebutton.
-                encyclopedia.errormessage.Visible = True
+                encyclopediascreen.errormessage.Visible = True
                 constant.isreading = False
                 Exit Sub
             End Try
@@ -130,28 +130,28 @@ Public Class misc
             ' page instead.
             If String.Compare(content.Substring(0, content.IndexOf("""")), "search", True) = 0 Then
                 constant.isreading = False
-                encyclopedia.Result(0).Text = "Search"
-                encyclopedia.Result(0).Visible = True
-                encyclopedia.Result(1).Visible = True
-                encyclopedia.Result(2).Location = New Point(0, 103)
-                encyclopedia.Result(2).Visible = True
-                encyclopedia.Result(2).MaximumSize = New Size(264, 300)
-                encyclopedia.Result(2).Text = "You searched for " & encyclopedia.searchbox.Text & " (all pages starting with """ & encyclopedia.searchbox.Text & """ | all pages that link to """ & encyclopedia.searchbox.Text & """)" & vbNewLine & vbNewLine & "No Page Text Matches" & vbNewLine & vbNewLine & "Note: Choosing the right search terms is the key to finding the information you need. If you add terms related to the general subject that the information you are searching for comes under, it may provide better results. Try to avoid searches containing only words in quotes, as they may not find a page you are looking for. In addition, some queries (such as _ or |) do not work for technical reasons; try using terminology instead of characters (""underscore"", ""vertical bar"")."
+                encyclopediascreen.Result(0).Text = "Search"
+                encyclopediascreen.Result(0).Visible = True
+                encyclopediascreen.Result(1).Visible = True
+                encyclopediascreen.Result(2).Location = New Point(0, 103)
+                encyclopediascreen.Result(2).Visible = True
+                encyclopediascreen.Result(2).MaximumSize = New Size(264, 300)
+                encyclopediascreen.Result(2).Text = "You searched for " & encyclopediascreen.searchbox.Text & " (all pages starting with """ & encyclopediascreen.searchbox.Text & """ | all pages that link to """ & encyclopediascreen.searchbox.Text & """)" & vbNewLine & vbNewLine & "No Page Text Matches" & vbNewLine & vbNewLine & "Note: Choosing the right search terms is the key to finding the information you need. If you add terms related to the general subject that the information you are searching for comes under, it may provide better results. Try to avoid searches containing only words in quotes, as they may not find a page you are looking for. In addition, some queries (such as _ or |) do not work for technical reasons; try using terminology instead of characters (""underscore"", ""vertical bar"")."
                 searchthreadcontent.Abort()
             End If
 
             query = content.Substring(0, content.IndexOf(""""))
 
-            encyclopedia.Result(0).Text = content.Substring(0, content.IndexOf(""""))
+            encyclopediascreen.Result(0).Text = content.Substring(0, content.IndexOf(""""))
             ' Shrinks the bold title one point at a time until the label is at most 264 pixels
             ' wide.
-            While encyclopedia.Result(0).Width > 264
-                encyclopedia.Result(0).Font = New Font("Arial", tsize, FontStyle.Bold)
+            While encyclopediascreen.Result(0).Width > 264
+                encyclopediascreen.Result(0).Font = New Font("Arial", tsize, FontStyle.Bold)
                 tsize -= 1
             End While
 
-            encyclopedia.Result(0).Visible = True
-            encyclopedia.Result(1).Visible = True
+            encyclopediascreen.Result(0).Visible = True
+            encyclopediascreen.Result(1).Visible = True
             ' Any of these markers treats the page as a list of meanings rather than a single
             ' article.
             pos = content.IndexOf("All pages beginning with")
@@ -169,7 +169,7 @@ Public Class misc
         Catch ex As Exception
             ' A page of another shape shows the error message; the abort above for the search page
             ' does not.
-            If Not TypeOf ex Is System.Threading.ThreadAbortException Then encyclopedia.errormessage.Visible = True
+            If Not TypeOf ex Is System.Threading.ThreadAbortException Then encyclopediascreen.errormessage.Visible = True
             constant.isreading = False
         End Try
     End Sub
@@ -186,12 +186,12 @@ Public Class misc
         Dim position As Integer
 
         constant.isreading = True
-        encyclopedia.thumbnail.Size = New Size(0, 0)
-        encyclopedia.Result(2).text = ""
-        encyclopedia.Result(2).Location = New Point(0, 120)
-        encyclopedia.Result(2).MaximumSize = New Size(264, 340)
+        encyclopediascreen.thumbnail.Size = New Size(0, 0)
+        encyclopediascreen.Result(2).text = ""
+        encyclopediascreen.Result(2).Location = New Point(0, 120)
+        encyclopediascreen.Result(2).MaximumSize = New Size(264, 340)
 
-        encyclopedia.Result(4).text = ""
+        encyclopediascreen.Result(4).text = ""
         pos = 0
         skipmode = 0
 
@@ -225,12 +225,12 @@ Public Class misc
         Catch
 
         End Try
-        encyclopedia.Result(2).text = mycontent
-        encyclopedia.Result(2).Visible = True
+        encyclopediascreen.Result(2).text = mycontent
+        encyclopediascreen.Result(2).Visible = True
         ' Places the next label 20 pixels below the list, measured after the list text has been
         ' set.
-        encyclopedia.Result(3).Location = New Point(3, encyclopedia.Result(2).Location.Y + encyclopedia.Result(2).Size.Height + 20)
-        encyclopedia.Result(3).Visible = True
+        encyclopediascreen.Result(3).Location = New Point(3, encyclopediascreen.Result(2).Location.Y + encyclopediascreen.Result(2).Size.Height + 20)
+        encyclopediascreen.Result(3).Visible = True
 
     End Sub
 
@@ -290,8 +290,8 @@ Public Class misc
                 End While
             Catch ex As Exception
                 imagepath = Nothing
-                encyclopedia.thumbnail.Size = New Size(0, 0)
-                encyclopedia.Result(2).Location = New Point(0, 120)
+                encyclopediascreen.thumbnail.Size = New Size(0, 0)
+                encyclopediascreen.Result(2).Location = New Point(0, 120)
             End Try
 
             If (NemoGraph = 1) Then
@@ -384,27 +384,27 @@ Public Class misc
                     Dim remainder As Integer = height Mod 14
                     If 14 - remainder < remainder Then remainder -= 14
 
-                    encyclopedia.thumbnail.Size = New Size(misc.width, height - remainder)
+                    encyclopediascreen.thumbnail.Size = New Size(misc.width, height - remainder)
 
-                    encyclopedia.thumbnail.Image = image1
+                    encyclopediascreen.thumbnail.Image = image1
                 Catch
-                    encyclopedia.thumbnail.Size = New Size(0, 0)
-                    encyclopedia.Result(2).Location = New Point(0, 120)
+                    encyclopediascreen.thumbnail.Size = New Size(0, 0)
+                    encyclopediascreen.Result(2).Location = New Point(0, 120)
                 End Try
             End If
 
             ' The intro text sits to the right of the thumbnail. It can be at most 260 minus the
             ' thumbnail width wide, and one 14-pixel step taller than the thumbnail.
-            encyclopedia.Result(2).Location = New Point(encyclopedia.thumbnail.Location.X + encyclopedia.thumbnail.Width + 1, 103)
-            encyclopedia.Result(2).MaximumSize = New Size(260 - encyclopedia.thumbnail.Width, encyclopedia.thumbnail.Size.Height + 14)
-            encyclopedia.Result(2).Visible = False
+            encyclopediascreen.Result(2).Location = New Point(encyclopediascreen.thumbnail.Location.X + encyclopediascreen.thumbnail.Width + 1, 103)
+            encyclopediascreen.Result(2).MaximumSize = New Size(260 - encyclopediascreen.thumbnail.Width, encyclopediascreen.thumbnail.Size.Height + 14)
+            encyclopediascreen.Result(2).Visible = False
             content = ""
             ' Adds one character at a time until the label reaches its maximum height. That way
             ' only as much text as fits beside the thumbnail goes there.
             For pos = 0 To extract.Length - 1
                 content &= extract(pos)
-                encyclopedia.Result(2).text = content
-                If encyclopedia.Result(2).Size.Height = encyclopedia.Result(2).MaximumSize.Height Then Exit For
+                encyclopediascreen.Result(2).text = content
+                If encyclopediascreen.Result(2).Size.Height = encyclopediascreen.Result(2).MaximumSize.Height Then Exit For
             Next
 
             ' Steps back to the last character with a code from 32 to 47, which is a space or
@@ -421,16 +421,16 @@ Public Class misc
             End While
             content = content.Substring(0, pos)
 
-            encyclopedia.Result(2).text = content
-            encyclopedia.Result(2).Visible = True
+            encyclopediascreen.Result(2).text = content
+            encyclopediascreen.Result(2).Visible = True
 
-            encyclopedia.Result(4).Visible = True
-            encyclopedia.Result(4).Location = New Point(0, encyclopedia.thumbnail.Location.Y + encyclopedia.thumbnail.Size.Height - 1)
+            encyclopediascreen.Result(4).Visible = True
+            encyclopediascreen.Result(4).Location = New Point(0, encyclopediascreen.thumbnail.Location.Y + encyclopediascreen.thumbnail.Size.Height - 1)
             ' Whatever did not fit beside the thumbnail continues in the label below it.
-            encyclopedia.Result(4).Text = extract.Substring(content.Length)
-            encyclopedia.Result(4).MaximumSize = New Size(264, 540 - encyclopedia.Result(4).Location.Y)
-            encyclopedia.Result(3).Location = New Point(0, encyclopedia.Result(4).Location.Y + encyclopedia.Result(4).Size.Height)
-            encyclopedia.Result(3).Visible = True
+            encyclopediascreen.Result(4).Text = extract.Substring(content.Length)
+            encyclopediascreen.Result(4).MaximumSize = New Size(264, 540 - encyclopediascreen.Result(4).Location.Y)
+            encyclopediascreen.Result(3).Location = New Point(0, encyclopediascreen.Result(4).Location.Y + encyclopediascreen.Result(4).Size.Height)
+            encyclopediascreen.Result(3).Visible = True
         Catch
 
         End Try

@@ -12,10 +12,10 @@ Public Class WikiTests
         Lookup("Lighthouse", "Lighthouse", "<div class=""thumbinner"">" & Img & "300x200.png"" width=""300"" height=""200"" /></div>",
             "<p>A <b>lighthouse</b> is a <a href=""/wiki/Tower"">tower</a> with a light.<sup class=""reference""><a href=""#cite_note-1"">[1]</a></sup></p>",
             "<p>Most are automatic.</p>")
-        Assert.Equal("Lighthouse", misc.encyclopedia.Result(0).Text)
-        Assert.Equal("A lighthouse is a tower with a light." & vbNewLine & "Most are automatic." & vbNewLine, misc.encyclopedia.Result(2).Text & misc.encyclopedia.Result(4).Text)
+        Assert.Equal("Lighthouse", misc.encyclopediascreen.Result(0).Text)
+        Assert.Equal("A lighthouse is a tower with a light." & vbNewLine & "Most are automatic." & vbNewLine, misc.encyclopediascreen.Result(2).Text & misc.encyclopediascreen.Result(4).Text)
         ' 300 x 200 scales to 128 x 85; 85 is rounded to the nearest multiple of 14.
-        Assert.Equal(New Size(128, 84), misc.encyclopedia.thumbnail.Size)
+        Assert.Equal(New Size(128, 84), misc.encyclopediascreen.thumbnail.Size)
     End Sub
 
     <Fact>
@@ -23,15 +23,15 @@ Public Class WikiTests
         Lookup("Mercury", "Mercury", "<p><b>Mercury</b> may refer to:</p>", "<ul>",
             "<li><a href=""/wiki/Mercury_(planet)"">Mercury (planet)</a>, a planet</li>",
             "<li><a href=""/wiki/Mercury_(element)"">Mercury (element)</a>, a metal</li>", "</ul>")
-        Assert.Equal("Mercury (planet), a planet" & vbNewLine & vbNewLine & "Mercury (element), a metal" & vbNewLine & vbNewLine, misc.encyclopedia.Result(2).Text)
-        Assert.Equal(New Size(0, 0), misc.encyclopedia.thumbnail.Size)
+        Assert.Equal("Mercury (planet), a planet" & vbNewLine & vbNewLine & "Mercury (element), a metal" & vbNewLine & vbNewLine, misc.encyclopediascreen.Result(2).Text)
+        Assert.Equal(New Size(0, 0), misc.encyclopediascreen.thumbnail.Size)
     End Sub
 
     <Fact>
     Public Sub UnknownTermShowsTheSearchText()
         Lookup("Zanzibar", "Search", "<p>No page.</p>")
-        Assert.Equal("Search", misc.encyclopedia.Result(0).Text)
-        Assert.StartsWith("You searched for Zanzibar (all pages starting with ""Zanzibar""", misc.encyclopedia.Result(2).Text)
+        Assert.Equal("Search", misc.encyclopediascreen.Result(0).Text)
+        Assert.StartsWith("You searched for Zanzibar (all pages starting with ""Zanzibar""", misc.encyclopediascreen.Result(2).Text)
     End Sub
 
     <Fact>
@@ -43,10 +43,10 @@ Public Class WikiTests
     <Fact>
     Public Sub NoServerShowsTheErrorAndStopsTheButton()
         Lookup("Lighthouse", Nothing)
-        Assert.True(misc.encyclopedia.errormessage.Visible)
+        Assert.True(misc.encyclopediascreen.errormessage.Visible)
         Assert.False(constant.isreading)
-        Assert.True(Wait(Function() misc.encyclopedia.searchbutton().Size = New Size(62, 26)))
-        Assert.Equal(New Point(195, 26), misc.encyclopedia.searchbutton().Location)
+        Assert.True(Wait(Function() misc.encyclopediascreen.searchbutton().Size = New Size(62, 26)))
+        Assert.Equal(New Point(195, 26), misc.encyclopediascreen.searchbutton().Location)
     End Sub
 
     <Fact>
@@ -55,7 +55,7 @@ Public Class WikiTests
         Lookup("Tower", "Tower", "<table class=""infobox""><tr><td>" & Img & "50x80.png"" width=""50"" height=""80"" />",
             Img & "200x400.png"" width=""200"" height=""400"" /></td></tr></table>", "<p>A tall building.</p>")
         ' 200 x 400 scales to 128 x 256, is capped to 77 x 155, and 155 is rounded to 154.
-        Assert.Equal(New Size(77, 154), misc.encyclopedia.thumbnail.Size)
+        Assert.Equal(New Size(77, 154), misc.encyclopediascreen.thumbnail.Size)
     End Sub
 
     ''' <summary>
@@ -70,12 +70,12 @@ Public Class WikiTests
         listener.Start()
         System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("http://" & listener.LocalEndpoint.ToString())
         If IsNothing(title) Then listener.Stop() Else Call New System.Threading.Thread(Sub() Proxy(listener, page)).Start()
-        misc.encyclopedia = New Aera
-        misc.encyclopedia.searchbox.Text = term
+        misc.encyclopediascreen = New Aera
+        misc.encyclopediascreen.searchbox.Text = term
         constant.isreading = True
         misc.startlookup()
         ' It ends with the credit line shown, the "no match" text, or the error message.
-        Wait(Function() (misc.encyclopedia.Result(3).Visible Or misc.encyclopedia.Result(2).Text.StartsWith("You searched") Or misc.encyclopedia.errormessage.Visible) And Not constant.isreading)
+        Wait(Function() (misc.encyclopediascreen.Result(3).Visible Or misc.encyclopediascreen.Result(2).Text.StartsWith("You searched") Or misc.encyclopediascreen.errormessage.Visible) And Not constant.isreading)
         ' Its thread and its button animation, which the next look-up would otherwise meet, end.
         For Each thread As String In {"searchthreadcontent", "graphicsthread"}
             CType(GetType(misc).GetField(thread, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), System.Threading.Thread).Join()
