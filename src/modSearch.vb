@@ -8,7 +8,7 @@ Module modSearch
     Public Animating As Integer = 0
 
     ''' <summary>
-    ''' The panel of AnimatedPanel grows to TargetHeight when grow is True (ShowSearchPanel);
+    ''' AnimatedPanel's panel grows to TargetHeight when grow is True (ShowSearchPanel);
     ''' otherwise (Collapse) it shrinks from where it stands and hides, also while it is still
     ''' growing, and the bar goes back to its clock view when the pointer has left it. A growing
     ''' panel stops as soon as a later animation has started (Form1.thrAnimate is then that one),
